@@ -1,0 +1,279 @@
+Imports Autodesk.AutoCAD.Runtime
+Imports Autodesk.AutoCAD.ApplicationServices
+Imports Autodesk.AutoCAD.DatabaseServices
+Imports Autodesk.AutoCAD.EditorInput
+Imports Autodesk.AutoCAD.Geometry
+
+
+''' <summary>
+''' Two commands that move selected objects from a base point to a target point and then rotate them
+''' about the target. PXC_COR works on copies and PXC_MOR on the originals.
+''' </summary>
+Public Class TransformUtils1
+
+    ''' <summary>
+    ''' Angle in degrees last used by PXC_COR. It is Shared, so the default carries over between
+    ''' documents in the session.
+    ''' </summary>
+    Private Shared bi As Double
+
+    <CommandMethod("PXC_COR")> _
+    Public Sub COR()
+
+
+        Try
+
+            ' Get the current document editor and database
+            Dim docCurent As Document = Application.DocumentManager.MdiActiveDocument
+            Dim edtCurent As Editor = docCurent.Editor
+            Dim databaseCurrent As Database = docCurent.Database
+
+
+            Dim matCrnt As Matrix3d = edtCurent.CurrentUserCoordinateSystem
+            ' The UCS Z axis is the rotation axis, so the rotation happens in the current UCS XY
+            ' plane.
+            Dim pzvector As Vector3d = matCrnt.CoordinateSystem3d.Zaxis
+
+
+            Dim eSelOpt As PromptSelectionOptions = New PromptSelectionOptions()
+            eSelOpt.AllowDuplicates = False
+            ' Objects on locked layers are refused here, since opening them for write would fail.
+            eSelOpt.RejectObjectsOnLockedLayers = True
+            eSelOpt.MessageForAdding = RM.TUCO040
+            Dim selsRes As PromptSelectionResult = edtCurent.GetSelection(eSelOpt)
+
+
+            If (selsRes.Status = PromptStatus.Error) Then
+                edtCurent.WriteMessage(RM.TUCO041)
+                Return
+            ElseIf (selsRes.Status = PromptStatus.Cancel) Then
+                Return
+            End If
+
+
+            If (selsRes.Status = PromptStatus.OK) AndAlso selsRes IsNot Nothing Then
+                Dim p1 As PromptPointOptions = New PromptPointOptions(" ")
+                p1.AllowNone = False
+                p1.Message = RM.TUCO042
+
+                Dim result1 As PromptPointResult = edtCurent.GetPoint(p1)
+                ' Picked points come back in UCS. The UCS matrix brings them to world coordinates,
+                ' where entities are transformed.
+                Dim point11 As Point3d = result1.Value.TransformBy(matCrnt) ' conversion de coordonnees
+
+                Dim p2 As PromptPointOptions = New PromptPointOptions(" ")
+                p2.AllowNone = False
+                p2.Message = RM.TUCO043
+                Dim result2 As PromptPointResult = edtCurent.GetPoint(p2)
+                Dim point22 As Point3d = result2.Value.TransformBy(matCrnt)
+
+                ' Get the rotation angle
+                Dim peti As PromptDistanceOptions = New PromptDistanceOptions(RM.TUCO045)
+                peti.AllowNone = False
+                peti.AllowZero = False
+                ' The angle is read as a distance, in degrees, and zero is refused.
+                peti.DefaultValue = bi
+
+                Dim pval = edtCurent.GetDistance(peti)
+                bi = pval.Value
+
+                If (pval.Status = PromptStatus.Error) Then
+                    edtCurent.WriteMessage(RM.TUCO046)
+                    Return
+                ElseIf (pval.Status = PromptStatus.Cancel) Then
+                    Return
+                End If
+
+
+                If (selsRes.Status = PromptStatus.OK) Then
+                    If (result1.Status = 5100) Then ' Si le point1 est correct
+                        If (result2.Status = 5100) Then ' Si le point2 est correct
+
+
+                            ' Begin transaction
+                            Dim tranx As TransactionManager = Application.DocumentManager.MdiActiveDocument.Database.TransactionManager
+                            Dim dtrans As Transaction = tranx.StartTransaction
+
+                            Try
+
+
+                                Dim ids() As ObjectId = selsRes.Value.GetObjectIds()
+                                Dim ent As Entity
+                                Dim cln As Entity
+
+                                For Each id As ObjectId In ids
+
+                                    ent = tranx.GetObject(id, OpenMode.ForRead)
+                                    ' Clone gives a copy that is not yet in the database. The
+                                    ' source is only read and stays unchanged.
+                                    cln = TryCast(ent.Clone(), Entity) ' This produces a clone of the entity (a copy of the object)
+                                    Dim v03 As Vector3d = New Vector3d(point11.GetVectorTo(point22).ToArray()) ' translation
+                                    Dim mov As Matrix3d = Matrix3d.Displacement(v03) ' regenerate a matrix for the displacement starting by the vector displacement computed before
+                                    ' Degrees are converted to radians, so 90 gives PI/2.
+                                    Dim rot As Matrix3d = Matrix3d.Rotation(bi * Math.PI / 180.0, pzvector, point22) ' rotation matrix 
+                                    ' Transform the cloned entity            
+                                    cln.TransformBy(mov) 'translation
+                                    ' Order matters here. The move first brings the base point
+                                    ' onto point22, and the rotation about point22 then turns the
+                                    ' copy around its new base. With point11 at 0,0,0, point22 at
+                                    ' 10,0,0 and 90 degrees, a vertex at 1,0,0 moves to 11,0,0 and
+                                    ' then turns to 10,1,0.
+                                    cln.TransformBy(rot) ' rotation
+                                    ' Add the cloned entity to the database    
+                                    Dim bt As BlockTable = dtrans.GetObject(databaseCurrent.BlockTableId, OpenMode.ForRead)
+                                    ' Copies always go to model space, even when the source lies
+                                    ' in another space.
+                                    Dim btr As BlockTableRecord = dtrans.GetObject(bt(BlockTableRecord.ModelSpace), OpenMode.ForWrite)
+                                    btr.AppendEntity(cln)
+                                    ' The new object must be registered with the transaction,
+                                    ' otherwise the transaction does not manage it.
+                                    dtrans.AddNewlyCreatedDBObject(cln, True)
+
+                                Next
+                            Finally
+                                ' Commit runs in Finally, so copies appended before an exception
+                                ' stay in the drawing.
+                                dtrans.Commit()
+                                dtrans.Dispose()
+                            End Try 'end transaction
+
+                        End If
+                    End If
+                End If
+            Else
+                Return
+            End If
+
+        Catch ex As System.Exception
+            Message(ex)
+            Return
+        End Try
+
+
+    End Sub
+
+    ''' <summary>
+    ''' Angle in degrees last used by PXC_MOR, kept apart from the PXC_COR default.
+    ''' </summary>
+    Private Shared bj0 As Double
+
+    <CommandMethod("PXC_MOR")> _
+    Public Sub MOR()
+
+        Try
+
+            ' Get the current document editor and database
+            Dim docCurent As Document = Application.DocumentManager.MdiActiveDocument
+            Dim edtCurent As Editor = docCurent.Editor
+            Dim databaseCurrent As Database = docCurent.Database
+
+
+            Dim matCrnt As Matrix3d = edtCurent.CurrentUserCoordinateSystem
+            Dim pzvector As Vector3d = matCrnt.CoordinateSystem3d.Zaxis
+
+
+            Dim eSelOpt As PromptSelectionOptions = New PromptSelectionOptions()
+            eSelOpt.AllowDuplicates = False
+            eSelOpt.RejectObjectsOnLockedLayers = True
+            eSelOpt.MessageForAdding = RM.TUMO040
+            Dim selsRes As PromptSelectionResult = edtCurent.GetSelection(eSelOpt)
+
+            If (selsRes.Status = PromptStatus.Error) Then
+                edtCurent.WriteMessage(RM.TUMO041)
+                Return
+            ElseIf (selsRes.Status = PromptStatus.Cancel) Then
+                Return
+            End If
+
+            If (selsRes.Status = PromptStatus.OK) AndAlso selsRes IsNot Nothing Then
+                Dim p1 As PromptPointOptions = New PromptPointOptions(" ")
+                p1.AllowNone = False
+                p1.Message = RM.TUMO042
+                Dim result1 As PromptPointResult = edtCurent.GetPoint(p1)
+                Dim point11 As Point3d = result1.Value.TransformBy(matCrnt) ' conversion de coordonnees
+
+                Dim p2 As PromptPointOptions = New PromptPointOptions(" ")
+                p2.AllowNone = False
+                p2.Message = RM.TUCO043
+                Dim result2 As PromptPointResult = edtCurent.GetPoint(p2)
+                Dim point22 As Point3d = result2.Value.TransformBy(matCrnt)
+
+                ' Get the rotation angle
+                Dim peti As PromptDistanceOptions = New PromptDistanceOptions(RM.TUMO044)
+                peti.AllowNone = False
+                peti.AllowZero = False
+                peti.DefaultValue = bj0
+
+                Dim pval = edtCurent.GetDistance(peti)
+                bj0 = pval.Value
+
+                If (pval.Status = PromptStatus.Error) Then
+                    edtCurent.WriteMessage(RM.TUMO045)
+                    Return
+                ElseIf (pval.Status = PromptStatus.Cancel) Then
+                    Return
+                End If
+
+
+                If (selsRes.Status = PromptStatus.OK) Then
+                    If (result1.Status = 5100) Then ' Si le point1 est correct
+                        If (result2.Status = 5100) Then ' Si le point2 est correct
+
+
+                            ' Begin transaction
+                            Dim tranx As TransactionManager = Application.DocumentManager.MdiActiveDocument.Database.TransactionManager
+                            Dim dtrans As Transaction = tranx.StartTransaction
+
+                            Try
+
+
+                                Dim ids() As ObjectId = selsRes.Value.GetObjectIds()
+
+                                Dim ent As Entity
+                                For Each id As ObjectId In ids
+                                    ' Opened through the manager, so it joins the top transaction
+                                    ' dtrans. ForWrite is needed because the originals are changed
+                                    ' in place.
+                                    ent = tranx.GetObject(id, OpenMode.ForWrite)
+                                    Dim v03 As Vector3d = New Vector3d(point11.GetVectorTo(point22).ToArray()) ' translation vector
+                                    Dim mov As Matrix3d = Matrix3d.Displacement(v03)
+                                    Dim rot As Matrix3d = Matrix3d.Rotation(bj0 * Math.PI / 180.0, pzvector, point22) ' rotation matrix
+                                    ent.TransformBy(mov) 'translation
+                                    ' Same move-then-rotate order as PXC_COR: the base point lands
+                                    ' on point22 and the rotation turns the objects around it.
+                                    ent.TransformBy(rot) ' rotation
+                                Next
+                            Finally
+                                ' Commit in Finally keeps the objects that were transformed before
+                                ' an exception.
+                                dtrans.Commit()
+                                dtrans.Dispose()
+                            End Try 'end transaction
+
+                        End If
+                    End If
+                End If
+            Else
+                Return
+            End If
+
+        Catch ex As System.Exception
+            Message(ex)
+            Return
+        End Try
+
+
+    End Sub
+    ''' <summary>
+    ''' Any failure of the message box is swallowed, so error reporting never throws out of the
+    ''' command.
+    ''' </summary>
+    Public Shared Sub Message(ByVal ex As System.Exception)
+        Try
+            System.Windows.Forms.MessageBox.Show(ex.ToString(), RM.TUT040, _
+               System.Windows.Forms.MessageBoxButtons.OK, _
+               System.Windows.Forms.MessageBoxIcon.Error)
+        Catch
+        End Try
+    End Sub
+End Class
