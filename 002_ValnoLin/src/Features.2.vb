@@ -1,8 +1,7 @@
 Imports System.Windows.Forms
 
-Public Class Features
+Partial Public Class Features
 
-    <Flags()> _
     Private Partial Structure FlagSet
 
         Friend Class Holder
@@ -11,6 +10,7 @@ Public Class Features
             End Sub
 
             Friend Partial Structure IntText
+                Public Text As String
                 Public Sub New(ByVal String1 As Integer)
                     Text = String1
                 End Sub
@@ -27,6 +27,7 @@ Public Class Features
             End Structure
 
             Public Partial Structure Acura
+                Public Text As String
                 Public Sub New(ByVal String1 As String)
                     Text = String1
                 End Sub
@@ -92,6 +93,7 @@ Public Class Features
             End Structure
 
             Friend Partial Structure DoubleText
+                Public Text As String
                 Public Sub New(ByVal String1 As Double)
                     Text = String1
                 End Sub

@@ -1,7 +1,7 @@
 Imports Autodesk.AutoCAD.ApplicationServices
 Imports Autodesk.AutoCAD.EditorInput
 Imports System.Windows.Forms
-Public Class Features
+Partial Public Class Features
 
     Public Shared Sub AppTime()
 

@@ -3766,4 +3766,30 @@ Partial Public Class a
     ''' must either check for Nothing or be sure an assignment has already run.
     ''' </summary>
     Public Shared epj As a.bb
+    Public Shared cmrc As String
+    Public Shared cmef As String
+    Public Shared cmef13 As String
+    Public Shared cmef81 As String
+    Public Shared cmef88 As String
+    Public Shared cmef538 As String
+    Public Shared cmef546 As String
+    Public Shared cmef704 As String
+    Public Shared cmef733 As String
+    Public Shared cmef737 As String
+    Public Shared cmef758 As String
+    Public Shared cmef809 As String
+    Public Shared cmef810 As String
+    Public Shared cmef909 As String
+    Public Shared cmw2 As String
+    Public Shared omFp As String
+    Public Shared omFc As String
+    Public Shared omFs As String
+    Public Shared omFn As String
+    Public Shared sdFp As String
+    Public Shared sdFc As String
+    Public Shared sdFs As String
+    Public Shared sdFn As String
+
+    Public Class bb
+    End Class
 End Class

@@ -1,0 +1,555 @@
+' Part of the AutoCAD stand-in: Autodesk.AutoCAD.DatabaseServices, the drawing database held in
+' memory: objects with handles, symbol tables, block records holding entities, transactions and
+' result buffers.
+Imports System.Globalization
+Imports Autodesk.AutoCAD.Geometry
+Imports Autodesk.AutoCAD.Runtime
+
+Namespace Autodesk.AutoCAD.DatabaseServices
+
+    Public Enum OpenMode
+        ForRead = 0
+        ForWrite = 1
+        ForNotify = 2
+    End Enum
+
+    Public Structure Handle
+        Public ReadOnly Value As Long
+
+        Public Sub New(ByVal value As Long)
+            Me.Value = value
+        End Sub
+
+        Public Overrides Function ToString() As String
+            Return Value.ToString("X")
+        End Function
+    End Structure
+
+    ''' <summary>Points at one object of a database; null when it points at none.</summary>
+    Public Structure ObjectId
+        Friend ReadOnly Target As DBObject
+
+        Friend Sub New(ByVal target As DBObject)
+            Me.Target = target
+        End Sub
+
+        Public Shared ReadOnly Property Null As ObjectId = New ObjectId(Nothing)
+
+        Public ReadOnly Property IsNull As Boolean
+            Get
+                Return Target Is Nothing
+            End Get
+        End Property
+
+        Public ReadOnly Property IsValid As Boolean
+            Get
+                Return Target IsNot Nothing
+            End Get
+        End Property
+
+        Public ReadOnly Property IsErased As Boolean
+            Get
+                Return Target IsNot Nothing AndAlso Target.IsErased
+            End Get
+        End Property
+
+        Public ReadOnly Property Handle As Handle
+            Get
+                Return If(Target Is Nothing, New Handle(0), Target.Handle)
+            End Get
+        End Property
+
+        Public ReadOnly Property Database As Database
+            Get
+                Return Target?.Database
+            End Get
+        End Property
+
+        Public Function GetObject(ByVal mode As OpenMode) As DBObject
+            If Target Is Nothing Then Throw New Runtime.Exception(ErrorStatus.NullObjectId)
+            Return Target
+        End Function
+
+        Public Shared Operator =(ByVal a As ObjectId, ByVal b As ObjectId) As Boolean
+            Return a.Target Is b.Target
+        End Operator
+
+        Public Shared Operator <>(ByVal a As ObjectId, ByVal b As ObjectId) As Boolean
+            Return a.Target IsNot b.Target
+        End Operator
+
+        Public Overrides Function Equals(ByVal obj As Object) As Boolean
+            Return TypeOf obj Is ObjectId AndAlso CType(obj, ObjectId) = Me
+        End Function
+
+        Public Overrides Function GetHashCode() As Integer
+            Return If(Target Is Nothing, 0, Target.GetHashCode())
+        End Function
+
+        Public Overrides Function ToString() As String
+            Return "(" & Handle.ToString() & ")"
+        End Function
+    End Structure
+
+    Public Class ObjectIdCollection
+        Inherits Collections.ObjectModel.Collection(Of ObjectId)
+
+        Public Sub New()
+        End Sub
+
+        Public Sub New(ByVal ids As ObjectId())
+            For Each id As ObjectId In ids
+                Add(id)
+            Next
+        End Sub
+    End Class
+
+    Public Structure TypedValue
+        Public ReadOnly TypeCode As Short
+        Public ReadOnly Value As Object
+
+        Public Sub New(ByVal typeCode As Integer, ByVal value As Object)
+            Me.TypeCode = CShort(typeCode)
+            Me.Value = value
+        End Sub
+
+        Public Overrides Function ToString() As String
+            Return "(" & TypeCode & "," & Convert.ToString(Value, CultureInfo.InvariantCulture) & ")"
+        End Function
+    End Structure
+
+    ''' <summary>A list of typed values. UnmanagedObject is a handle that the host turns back into
+    ''' the buffer, where AutoCAD would hand out a native resbuf chain.</summary>
+    Public Class ResultBuffer
+        Implements IEnumerable(Of TypedValue), IDisposable
+
+        Private ReadOnly values As New List(Of TypedValue)
+        Private Shared ReadOnly handedOut As New Dictionary(Of IntPtr, ResultBuffer)
+        Private handleValue As IntPtr
+
+        Public Sub New(ParamArray values As TypedValue())
+            Me.values.AddRange(values)
+        End Sub
+
+        Public Sub Add(ByVal value As TypedValue)
+            values.Add(value)
+        End Sub
+
+        Public Function AsArray() As TypedValue()
+            Return values.ToArray()
+        End Function
+
+        Public ReadOnly Property UnmanagedObject As IntPtr
+            Get
+                SyncLock handedOut
+                    If handleValue = IntPtr.Zero Then
+                        handleValue = New IntPtr(handedOut.Count + 1)
+                        handedOut(handleValue) = Me
+                    End If
+                End SyncLock
+                Return handleValue
+            End Get
+        End Property
+
+        ''' <summary>Host side: the buffer behind a handle from UnmanagedObject.</summary>
+        Public Shared Function FromHandle(ByVal handle As IntPtr) As ResultBuffer
+            SyncLock handedOut
+                Dim rb As ResultBuffer = Nothing
+                handedOut.TryGetValue(handle, rb)
+                Return rb
+            End SyncLock
+        End Function
+
+        Public Function GetEnumerator() As IEnumerator(Of TypedValue) Implements IEnumerable(Of TypedValue).GetEnumerator
+            Return values.GetEnumerator()
+        End Function
+
+        Private Function GetEnumerator1() As IEnumerator Implements IEnumerable.GetEnumerator
+            Return values.GetEnumerator()
+        End Function
+
+        Public Sub Dispose() Implements IDisposable.Dispose
+        End Sub
+    End Class
+
+    Public Class DBObject
+        Implements IDisposable
+
+        Public ReadOnly Property Database As Database
+        Public ReadOnly Property Handle As Handle
+        Public Property OwnerId As ObjectId
+        Public ReadOnly Property IsErased As Boolean
+
+        Public ReadOnly Property ObjectId As ObjectId
+            Get
+                Return If(Database Is Nothing, ObjectId.Null, New ObjectId(Me))
+            End Get
+        End Property
+
+        Public ReadOnly Property Id As ObjectId
+            Get
+                Return ObjectId
+            End Get
+        End Property
+
+        Friend Sub SetDatabase(ByVal db As Database, ByVal handle As Handle)
+            _Database = db
+            _Handle = handle
+        End Sub
+
+        Public Overridable Sub [Erase]()
+            _IsErased = True
+        End Sub
+
+        Public Sub UpgradeOpen()
+        End Sub
+
+        Public Sub DowngradeOpen()
+        End Sub
+
+        Public Sub Dispose() Implements IDisposable.Dispose
+        End Sub
+    End Class
+
+    Public MustInherit Class SymbolTableRecord
+        Inherits DBObject
+        Public Property Name As String
+    End Class
+
+    ''' <summary>A table of named records; names are case-insensitive.</summary>
+    Public MustInherit Class SymbolTable
+        Inherits DBObject
+        Implements IEnumerable
+
+        Private ReadOnly records As New List(Of SymbolTableRecord)
+
+        Public Function Has(ByVal name As String) As Boolean
+            Return Find(name) IsNot Nothing
+        End Function
+
+        Public Function Has(ByVal id As ObjectId) As Boolean
+            Return records.Contains(id.Target) AndAlso Not id.IsErased
+        End Function
+
+        Friend Function Find(ByVal name As String) As SymbolTableRecord
+            Return records.FirstOrDefault(Function(r) Not r.IsErased AndAlso String.Equals(r.Name, name, StringComparison.OrdinalIgnoreCase))
+        End Function
+
+        Default Public ReadOnly Property Item(ByVal name As String) As ObjectId
+            Get
+                Dim r As SymbolTableRecord = Find(name)
+                If r Is Nothing Then Throw New Runtime.Exception(ErrorStatus.KeyNotFound)
+                Return r.ObjectId
+            End Get
+        End Property
+
+        Public Function Add(ByVal record As SymbolTableRecord) As ObjectId
+            If String.IsNullOrEmpty(record.Name) Then Throw New Runtime.Exception(ErrorStatus.InvalidInput)
+            If Has(record.Name) Then Throw New Runtime.Exception(ErrorStatus.DuplicateKey)
+            Database.AddObject(record, ObjectId)
+            records.Add(record)
+            Return record.ObjectId
+        End Function
+
+        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
+            Return records.Where(Function(r) Not r.IsErased).Select(Function(r) r.ObjectId).ToList().GetEnumerator()
+        End Function
+
+        Friend ReadOnly Property Records1 As IEnumerable(Of SymbolTableRecord)
+            Get
+                Return records.Where(Function(r) Not r.IsErased)
+            End Get
+        End Property
+    End Class
+
+    Public Class LayerTable
+        Inherits SymbolTable
+    End Class
+
+    Public Class LayerTableRecord
+        Inherits SymbolTableRecord
+        Public Property ColorIndex As Short = 7
+        Public Property IsOff As Boolean
+        Public Property IsFrozen As Boolean
+        Public Property IsLocked As Boolean
+    End Class
+
+    Public Class TextStyleTable
+        Inherits SymbolTable
+    End Class
+
+    Public Class TextStyleTableRecord
+        Inherits SymbolTableRecord
+        Public Property TextSize As Double
+        Public Property XScale As Double = 1
+        Public Property FileName As String = "txt"
+    End Class
+
+    Public Class RegAppTable
+        Inherits SymbolTable
+    End Class
+
+    Public Class RegAppTableRecord
+        Inherits SymbolTableRecord
+    End Class
+
+    Public Class BlockTable
+        Inherits SymbolTable
+    End Class
+
+    ''' <summary>A block: model space, a paper space or a named block, holding its entities.</summary>
+    Public Class BlockTableRecord
+        Inherits SymbolTableRecord
+        Implements IEnumerable
+
+        Public Const ModelSpace As String = "*Model_Space"
+        Public Const PaperSpace As String = "*Paper_Space"
+
+        Friend ReadOnly Entities As New List(Of Entity)
+
+        Public Function AppendEntity(ByVal entity As Entity) As ObjectId
+            Database.AddObject(entity, ObjectId)
+            Entities.Add(entity)
+            Return entity.ObjectId
+        End Function
+
+        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
+            Return Entities.Where(Function(e) Not e.IsErased).Select(Function(e) e.ObjectId).ToList().GetEnumerator()
+        End Function
+    End Class
+
+    Public MustInherit Class Entity
+        Inherits DBObject
+
+        Public Property Layer As String = "0"
+        ''' <summary>256 is ByLayer, 0 ByBlock.</summary>
+        Public Property ColorIndex As Integer = 256
+
+        ''' <summary>The DXF name, which the drawing file uses.</summary>
+        Public MustOverride ReadOnly Property DxfName As String
+
+        ''' <summary>Drawing-file side: the properties as key=value pairs, and reading one back.</summary>
+        Friend Overridable Sub WriteProperties(ByVal props As List(Of String))
+            props.Add("layer=" & Layer)
+            If ColorIndex <> 256 Then props.Add("colour=" & ColorIndex)
+        End Sub
+
+        Friend Overridable Function ReadProperty(ByVal key As String, ByVal value As String) As Boolean
+            Select Case key
+                Case "layer" : Layer = value
+                Case "colour", "color" : ColorIndex = CInt(value)
+                Case Else : Return False
+            End Select
+            Return True
+        End Function
+
+        Friend Shared Function Num(ByVal d As Double) As String
+            Return Math.Round(d, 10).ToString("R", CultureInfo.InvariantCulture)
+        End Function
+
+        Friend Shared Function Pt(ByVal p As Point3d) As String
+            Return Num(p.X) & "," & Num(p.Y) & "," & Num(p.Z)
+        End Function
+
+        Friend Shared Function ParsePoint(ByVal text As String) As Point3d
+            Dim parts As Double() = text.Split(","c).Select(Function(t) Double.Parse(t, CultureInfo.InvariantCulture)).ToArray()
+            Return New Point3d(parts(0), parts(1), If(parts.Length > 2, parts(2), 0))
+        End Function
+    End Class
+
+    Public Class Line
+        Inherits Entity
+        Public Property StartPoint As Point3d
+        Public Property EndPoint As Point3d
+
+        Public Sub New()
+        End Sub
+
+        Public Sub New(ByVal startPoint As Point3d, ByVal endPoint As Point3d)
+            Me.StartPoint = startPoint
+            Me.EndPoint = endPoint
+        End Sub
+
+        Public Overrides ReadOnly Property DxfName As String = "LINE"
+
+        Friend Overrides Sub WriteProperties(ByVal props As List(Of String))
+            MyBase.WriteProperties(props)
+            props.Add("start=" & Pt(StartPoint))
+            props.Add("end=" & Pt(EndPoint))
+        End Sub
+
+        Friend Overrides Function ReadProperty(ByVal key As String, ByVal value As String) As Boolean
+            Select Case key
+                Case "start" : StartPoint = ParsePoint(value)
+                Case "end" : EndPoint = ParsePoint(value)
+                Case Else : Return MyBase.ReadProperty(key, value)
+            End Select
+            Return True
+        End Function
+    End Class
+
+    Public Class Circle
+        Inherits Entity
+        Public Property Center As Point3d
+        Public Property Radius As Double
+
+        Public Overrides ReadOnly Property DxfName As String = "CIRCLE"
+
+        Friend Overrides Sub WriteProperties(ByVal props As List(Of String))
+            MyBase.WriteProperties(props)
+            props.Add("center=" & Pt(Center))
+            props.Add("radius=" & Num(Radius))
+        End Sub
+
+        Friend Overrides Function ReadProperty(ByVal key As String, ByVal value As String) As Boolean
+            Select Case key
+                Case "center" : Center = ParsePoint(value)
+                Case "radius" : Radius = Double.Parse(value, CultureInfo.InvariantCulture)
+                Case Else : Return MyBase.ReadProperty(key, value)
+            End Select
+            Return True
+        End Function
+    End Class
+
+    ''' <summary>A layout's viewport; the paper space holds the overall one.</summary>
+    Public Class Viewport
+        Inherits Entity
+        Public Overrides ReadOnly Property DxfName As String = "VIEWPORT"
+    End Class
+
+    Public Class Transaction
+        Implements IDisposable
+
+        Public Function GetObject(ByVal id As ObjectId, ByVal mode As OpenMode) As DBObject
+            Return id.GetObject(mode)
+        End Function
+
+        Public Function GetObject(ByVal id As ObjectId, ByVal mode As OpenMode, ByVal openErased As Boolean) As DBObject
+            Return id.GetObject(mode)
+        End Function
+
+        Public Sub AddNewlyCreatedDBObject(ByVal obj As DBObject, ByVal add As Boolean)
+        End Sub
+
+        Public Sub Commit()
+        End Sub
+
+        Public Sub Abort()
+        End Sub
+
+        Public Sub Dispose() Implements IDisposable.Dispose
+        End Sub
+    End Class
+
+    Public Class TransactionManager
+        Public Function StartTransaction() As Transaction
+            Return New Transaction()
+        End Function
+    End Class
+
+    ''' <summary>A new drawing: layer 0, text style Standard, model space, a paper-space layout with
+    ''' its overall viewport, and registered application ACAD.</summary>
+    Public Class Database
+        Implements IDisposable
+
+        Private nextHandle As Long = 1
+        Public ReadOnly Property TransactionManager As New TransactionManager()
+        Public ReadOnly Property LayerTableId As ObjectId
+        Public ReadOnly Property TextStyleTableId As ObjectId
+        Public ReadOnly Property BlockTableId As ObjectId
+        Public ReadOnly Property RegAppTableId As ObjectId
+        Public ReadOnly Property PaperSpaceVportId As ObjectId
+        Public Property Clayer As ObjectId
+        Public Property Textstyle As ObjectId
+        ''' <summary>The UCS of model space and of paper space, UCS to world.</summary>
+        Friend ModelUcs As Matrix3d = Matrix3d.Identity
+        Friend PaperUcs As Matrix3d = Matrix3d.Identity
+
+        Public Sub New()
+            _LayerTableId = AddObject(New LayerTable(), ObjectId.Null)
+            _TextStyleTableId = AddObject(New TextStyleTable(), ObjectId.Null)
+            _BlockTableId = AddObject(New BlockTable(), ObjectId.Null)
+            _RegAppTableId = AddObject(New RegAppTable(), ObjectId.Null)
+            _Clayer = LayerTable().Add(New LayerTableRecord With {.Name = "0"})
+            _Textstyle = TextStyleTable().Add(New TextStyleTableRecord With {.Name = "Standard"})
+            RegAppTable().Add(New RegAppTableRecord With {.Name = "ACAD"})
+            BlockTable().Add(New BlockTableRecord With {.Name = BlockTableRecord.ModelSpace})
+            Dim paper As ObjectId = BlockTable().Add(New BlockTableRecord With {.Name = BlockTableRecord.PaperSpace})
+            _PaperSpaceVportId = CType(paper.Target, BlockTableRecord).AppendEntity(New Viewport())
+        End Sub
+
+        Friend Function AddObject(ByVal obj As DBObject, ByVal owner As ObjectId) As ObjectId
+            If obj.Database IsNot Nothing Then Throw New Runtime.Exception(ErrorStatus.InvalidInput)
+            obj.SetDatabase(Me, New Handle(nextHandle))
+            obj.OwnerId = owner
+            nextHandle += 1
+            Return obj.ObjectId
+        End Function
+
+        Friend Function LayerTable() As LayerTable
+            Return CType(LayerTableId.Target, LayerTable)
+        End Function
+
+        Friend Function TextStyleTable() As TextStyleTable
+            Return CType(TextStyleTableId.Target, TextStyleTable)
+        End Function
+
+        Friend Function BlockTable() As BlockTable
+            Return CType(BlockTableId.Target, BlockTable)
+        End Function
+
+        Friend Function RegAppTable() As RegAppTable
+            Return CType(RegAppTableId.Target, RegAppTable)
+        End Function
+
+        Friend Function ModelSpace() As BlockTableRecord
+            Return CType(BlockTable()(BlockTableRecord.ModelSpace).Target, BlockTableRecord)
+        End Function
+
+        Public ReadOnly Property TileMode As Boolean
+            Get
+                Return CShort(ApplicationServices.Application.GetSystemVariable("TILEMODE")) = 1
+            End Get
+        End Property
+
+        Public ReadOnly Property Ucsorg As Point3d
+            Get
+                Return ModelUcs.CoordinateSystem3d.Origin
+            End Get
+        End Property
+
+        Public ReadOnly Property Ucsxdir As Vector3d
+            Get
+                Return ModelUcs.CoordinateSystem3d.Xaxis
+            End Get
+        End Property
+
+        Public ReadOnly Property Ucsydir As Vector3d
+            Get
+                Return ModelUcs.CoordinateSystem3d.Yaxis
+            End Get
+        End Property
+
+        Public ReadOnly Property Pucsorg As Point3d
+            Get
+                Return PaperUcs.CoordinateSystem3d.Origin
+            End Get
+        End Property
+
+        Public ReadOnly Property Pucsxdir As Vector3d
+            Get
+                Return PaperUcs.CoordinateSystem3d.Xaxis
+            End Get
+        End Property
+
+        Public ReadOnly Property Pucsydir As Vector3d
+            Get
+                Return PaperUcs.CoordinateSystem3d.Yaxis
+            End Get
+        End Property
+
+        Public Sub Dispose() Implements IDisposable.Dispose
+        End Sub
+    End Class
+
+End Namespace
