@@ -100,7 +100,7 @@ Namespace Autodesk.AutoCAD.ApplicationServices
 
         Public Function GetValue(ByVal name As String) As Object
             Dim value As Object = Nothing
-            If name Is Nothing OrElse Not values.TryGetValue(name, value) Then Throw New Runtime.Exception(Runtime.ErrorStatus.InvalidInput)
+            If name Is Nothing OrElse Not values.TryGetValue(name, value) Then Throw New Autodesk.AutoCAD.Runtime.Exception(Autodesk.AutoCAD.Runtime.ErrorStatus.InvalidInput)
             Return value
         End Function
 
@@ -115,7 +115,7 @@ Namespace Autodesk.AutoCAD.ApplicationServices
                     values(name) = Convert.ChangeType(value, old.GetType(), CultureInfo.InvariantCulture)
                 End If
             Catch ex As System.Exception When TypeOf ex Is InvalidCastException OrElse TypeOf ex Is FormatException OrElse TypeOf ex Is OverflowException
-                Throw New Runtime.Exception(Runtime.ErrorStatus.InvalidInput)
+                Throw New Autodesk.AutoCAD.Runtime.Exception(Autodesk.AutoCAD.Runtime.ErrorStatus.InvalidInput)
             End Try
         End Sub
     End Class

@@ -13,6 +13,19 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         ForNotify = 2
     End Enum
 
+    Public Enum DxfCode
+        [Operator] = -4
+        Start = 0
+        LayerName = 8
+        ExtendedDataAsciiString = 1000
+        ExtendedDataRegAppName = 1001
+    End Enum
+
+    Public Enum DistanceUnitFormat
+        Current = -1
+        [Decimal] = 2
+    End Enum
+
     Public Structure Handle
         Public ReadOnly Value As Long
 
@@ -325,6 +338,31 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         ''' <summary>256 is ByLayer, 0 ByBlock.</summary>
         Public Property ColorIndex As Integer = 256
 
+        Public ReadOnly Property IsHighlighted As Boolean
+
+        Public Sub Highlight()
+            _IsHighlighted = True
+        End Sub
+
+        Public Sub Unhighlight()
+            _IsHighlighted = False
+        End Sub
+
+        ''' <summary>Where a pick without a point lands on the entity.</summary>
+        Friend Overridable Function PickPoint() As Point3d
+            Return Point3d.Origin
+        End Function
+
+        ''' <summary>The value a selection filter tests for a DXF group code, or Nothing.</summary>
+        Friend Overridable Function DxfValue(ByVal code As Integer) As Object
+            Select Case code
+                Case 0 : Return DxfName
+                Case 8 : Return Layer
+                Case 62 : Return ColorIndex
+            End Select
+            Return Nothing
+        End Function
+
         ''' <summary>The DXF name, which the drawing file uses.</summary>
         Public MustOverride ReadOnly Property DxfName As String
 
@@ -354,60 +392,6 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         Friend Shared Function ParsePoint(ByVal text As String) As Point3d
             Dim parts As Double() = text.Split(","c).Select(Function(t) Double.Parse(t, CultureInfo.InvariantCulture)).ToArray()
             Return New Point3d(parts(0), parts(1), If(parts.Length > 2, parts(2), 0))
-        End Function
-    End Class
-
-    Public Class Line
-        Inherits Entity
-        Public Property StartPoint As Point3d
-        Public Property EndPoint As Point3d
-
-        Public Sub New()
-        End Sub
-
-        Public Sub New(ByVal startPoint As Point3d, ByVal endPoint As Point3d)
-            Me.StartPoint = startPoint
-            Me.EndPoint = endPoint
-        End Sub
-
-        Public Overrides ReadOnly Property DxfName As String = "LINE"
-
-        Friend Overrides Sub WriteProperties(ByVal props As List(Of String))
-            MyBase.WriteProperties(props)
-            props.Add("start=" & Pt(StartPoint))
-            props.Add("end=" & Pt(EndPoint))
-        End Sub
-
-        Friend Overrides Function ReadProperty(ByVal key As String, ByVal value As String) As Boolean
-            Select Case key
-                Case "start" : StartPoint = ParsePoint(value)
-                Case "end" : EndPoint = ParsePoint(value)
-                Case Else : Return MyBase.ReadProperty(key, value)
-            End Select
-            Return True
-        End Function
-    End Class
-
-    Public Class Circle
-        Inherits Entity
-        Public Property Center As Point3d
-        Public Property Radius As Double
-
-        Public Overrides ReadOnly Property DxfName As String = "CIRCLE"
-
-        Friend Overrides Sub WriteProperties(ByVal props As List(Of String))
-            MyBase.WriteProperties(props)
-            props.Add("center=" & Pt(Center))
-            props.Add("radius=" & Num(Radius))
-        End Sub
-
-        Friend Overrides Function ReadProperty(ByVal key As String, ByVal value As String) As Boolean
-            Select Case key
-                Case "center" : Center = ParsePoint(value)
-                Case "radius" : Radius = Double.Parse(value, CultureInfo.InvariantCulture)
-                Case Else : Return MyBase.ReadProperty(key, value)
-            End Select
-            Return True
         End Function
     End Class
 
@@ -500,6 +484,17 @@ Namespace Autodesk.AutoCAD.DatabaseServices
 
         Friend Function RegAppTable() As RegAppTable
             Return CType(RegAppTableId.Target, RegAppTable)
+        End Function
+
+        ''' <summary>The model-space entity with this handle (hexadecimal), not erased, or Nothing.</summary>
+        Friend Function FindEntity(ByVal handleText As String) As Entity
+            Dim value As Long
+            If Not Long.TryParse(handleText.Trim(), NumberStyles.HexNumber, CultureInfo.InvariantCulture, value) Then Return Nothing
+            Return ModelSpace().Entities.FirstOrDefault(Function(e) e.Handle.Value = value AndAlso Not e.IsErased)
+        End Function
+
+        Friend Function LayerOf(ByVal ent As Entity) As LayerTableRecord
+            Return CType(LayerTable().Find(ent.Layer), LayerTableRecord)
         End Function
 
         Friend Function ModelSpace() As BlockTableRecord

@@ -270,3 +270,40 @@ Namespace Autodesk.AutoCAD.Geometry
     End Structure
 
 End Namespace
+
+Namespace Autodesk.AutoCAD.Geometry
+
+    Public Structure Point2d
+        Public ReadOnly X As Double, Y As Double
+
+        Public Sub New(ByVal x As Double, ByVal y As Double)
+            Me.X = x : Me.Y = y
+        End Sub
+
+        Public Overrides Function ToString() As String
+            Return String.Format(Globalization.CultureInfo.InvariantCulture, "({0},{1})", X, Y)
+        End Function
+    End Structure
+
+    ''' <summary>The segment from StartPoint (parameter 0) to EndPoint (parameter 1).</summary>
+    Public Class LineSegment3d
+        Public ReadOnly Property StartPoint As Point3d
+        Public ReadOnly Property EndPoint As Point3d
+
+        Public Sub New(ByVal startPoint As Point3d, ByVal endPoint As Point3d)
+            Me.StartPoint = startPoint
+            Me.EndPoint = endPoint
+        End Sub
+
+        Public ReadOnly Property Length As Double
+            Get
+                Return StartPoint.DistanceTo(EndPoint)
+            End Get
+        End Property
+
+        Public Function EvaluatePoint(ByVal parameter As Double) As Point3d
+            Return StartPoint + (EndPoint - StartPoint) * parameter
+        End Function
+    End Class
+
+End Namespace

@@ -7,13 +7,23 @@ Namespace Autodesk.AutoCAD.Runtime
         Sub Terminate()
     End Interface
 
+    <Flags>
+    Public Enum CommandFlags
+        Modal = 0
+        Transparent = 1
+        UsePickSet = 2
+        Redraw = 4
+    End Enum
+
     <AttributeUsage(AttributeTargets.Method, AllowMultiple:=True)>
     Public Class CommandMethodAttribute
         Inherits Attribute
         Public ReadOnly Property GlobalName As String
+        Public ReadOnly Property Flags As CommandFlags
 
-        Public Sub New(ByVal globalName As String)
+        Public Sub New(ByVal globalName As String, Optional ByVal flags As CommandFlags = CommandFlags.Modal)
             Me.GlobalName = globalName
+            Me.Flags = flags
         End Sub
     End Class
 
@@ -26,6 +36,36 @@ Namespace Autodesk.AutoCAD.Runtime
             Me.GlobalName = globalName
         End Sub
     End Class
+
+    Public NotInheritable Class Converter
+        ''' <summary>A distance as AutoCAD writes it in decimal units, with the given
+        ''' number of decimal places (trailing zeros kept); Current follows LUNITS.</summary>
+        Public Shared Function DistanceToString(ByVal value As Double, ByVal format As DatabaseServices.DistanceUnitFormat, ByVal precision As Integer) As String
+            If format = DatabaseServices.DistanceUnitFormat.Current Then format = CShort(ApplicationServices.Application.GetSystemVariable("LUNITS"))
+            If format = DatabaseServices.DistanceUnitFormat.Decimal Then Return value.ToString("F" & precision, Globalization.CultureInfo.InvariantCulture)
+            Throw New Exception(ErrorStatus.InvalidInput)
+        End Function
+    End Class
+
+    Public Enum LispDataType
+        None = 5000
+        Real = 5001
+        Point2d = 5002
+        Int16 = 5003
+        Angle = 5004
+        Text = 5005
+        ObjectId = 5006
+        SelectionSet = 5007
+        Orientation = 5008
+        Point3d = 5009
+        Int32 = 5010
+        Void = 5014
+        ListBegin = 5016
+        ListEnd = 5017
+        DottedPair = 5018
+        Nil = 5019
+        T_atom = 5021
+    End Enum
 
     Public Enum ErrorStatus
         OK = 0

@@ -5,7 +5,6 @@ Imports Autodesk.AutoCAD.Runtime
 Imports Autodesk.AutoCAD.ApplicationServices
 Imports Autodesk.AutoCAD.Colors
 
-Imports Microsoft.VisualBasic
 
 Imports System.Runtime.InteropServices
 
@@ -59,7 +58,7 @@ Public Class T1
             Ed.WriteMessage(vbLf & My.Resources.UA)
             ' The user's USERR1 and OSMODE values are kept here and written back on every exit
             ' below, including both cancel paths. Any new exit path must restore both.
-            Dim flagsystemVar861 As Integer = DirectCast(Application.GetSystemVariable("USERR1"), Short)
+            Dim flagsystemVar861 As Double = DirectCast(Application.GetSystemVariable("USERR1"), Double)
             Dim flagsystemVar864 As Integer = DirectCast(Application.GetSystemVariable("OSMODE"), Short)
             Application.SetSystemVariable("OSMODE", 512)
             Application.SetSystemVariable("USERR1", 0)
@@ -112,7 +111,7 @@ Public Class T1
             Ed.WriteMessage(vbLf & My.Resources.OriginSet)
             ' The user's USERR2 value is kept here and written back on both the cancel path and
             ' the completed path.
-            Dim FlagsystemVar As Integer = DirectCast(Application.GetSystemVariable("USERR2"), Short)
+            Dim FlagsystemVar As Double = DirectCast(Application.GetSystemVariable("USERR2"), Double)
             Application.SetSystemVariable("USERR2", 512)
             Dim PtOptions As PromptPointOptions = New PromptPointOptions(" ")
             PtOptions.Message = My.Resources.specifyorigintopoint
@@ -152,8 +151,8 @@ Public Class T1
             Dim Ed As Editor = Application.DocumentManager.MdiActiveDocument.Editor
             Ed.WriteMessage(vbLf & My.Resources.ZMessage)
             ' USERR1 and USERR2 are saved here and restored in the same pair on every exit below.
-            Dim flagsystemVar822 As Integer = DirectCast(Application.GetSystemVariable("USERR1"), Short)
-            Dim FlagsystemVar As Integer = DirectCast(Application.GetSystemVariable("USERR2"), Short)
+            Dim flagsystemVar822 As Double = DirectCast(Application.GetSystemVariable("USERR1"), Double)
+            Dim FlagsystemVar As Double = DirectCast(Application.GetSystemVariable("USERR2"), Double)
             Application.SetSystemVariable("USERR2", 512)
             Application.SetSystemVariable("USERR1", 0)
             Dim PtOptions As PromptPointOptions = New PromptPointOptions(" ")
@@ -197,8 +196,8 @@ Public Class T1
             Ed.WriteMessage(vbLf & My.Resources.ThreePtOrigin)
             ' USERR1 and USERR2 are saved here and restored in the same pair on each of the three
             ' cancel paths and at the end.
-            Dim flagsystemVar80Ucs As Integer = DirectCast(Application.GetSystemVariable("USERR1"), Short)
-            Dim FlagsystemVar As Integer = DirectCast(Application.GetSystemVariable("USERR2"), Short)
+            Dim flagsystemVar80Ucs As Double = DirectCast(Application.GetSystemVariable("USERR1"), Double)
+            Dim FlagsystemVar As Double = DirectCast(Application.GetSystemVariable("USERR2"), Double)
             Application.SetSystemVariable("USERR2", 512)
             Application.SetSystemVariable("USERR1", 0)
 
