@@ -74,7 +74,7 @@ Namespace Autodesk.AutoCAD.ApplicationServices
                 values(name) = 1S
             Next
             values("LUNITS") = 2S : values("DIMLUNIT") = 2S
-            For Each name As String In {"EXPERT", "UCSFOLLOW"}
+            For Each name As String In {"EXPERT", "UCSFOLLOW", "DISTMODE", "USERLOOP"}
                 values(name) = 0S
             Next
             values("RIBBONSTATE") = 1S

@@ -456,3 +456,29 @@ Namespace Autodesk.AutoCAD.DatabaseServices
     End Class
 
 End Namespace
+
+Namespace Autodesk.AutoCAD.DatabaseServices
+
+    Public Class DBPoint
+        Inherits Entity
+        Public Property Position As Point3d
+
+        Public Overrides ReadOnly Property DxfName As String = "POINT"
+
+        Friend Overrides Function PickPoint() As Point3d
+            Return Position
+        End Function
+
+        Friend Overrides Sub WriteProperties(ByVal props As List(Of String))
+            MyBase.WriteProperties(props)
+            props.Add("position=" & Pt(Position))
+        End Sub
+
+        Friend Overrides Function ReadProperty(ByVal key As String, ByVal value As String) As Boolean
+            If key <> "position" Then Return MyBase.ReadProperty(key, value)
+            Position = ParsePoint(value)
+            Return True
+        End Function
+    End Class
+
+End Namespace

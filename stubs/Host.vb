@@ -167,7 +167,7 @@ Namespace AcadHost
         ''' <summary>Sent text: a plug-in command named first runs, its other tokens answering its
         ''' prompts; anything else is AutoCAD's own command and is printed.</summary>
         Private Shared Sub ExecuteSent(ByVal text As String)
-            Dim tokens As List(Of String) = Regex.Split(text, "[ \n\r]").ToList()
+            Dim tokens As List(Of String) = Regex.Split(text, "\r\n|[ \n\r]").ToList()
             If tokens.Count > 1 AndAlso tokens(tokens.Count - 1) = "" Then tokens.RemoveAt(tokens.Count - 1)
             Dim name As String = tokens(0).TrimStart("."c, "_"c)
             If commands.ContainsKey(name) Then
