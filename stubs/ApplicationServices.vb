@@ -12,6 +12,12 @@ Namespace Autodesk.AutoCAD.ApplicationServices
 
         Public Shared ReadOnly Property DocumentManager As New DocumentCollection()
 
+        Public Shared ReadOnly Property StatusBar As Windows.StatusBar
+            Get
+                Return DocumentManager.MdiActiveDocument.StatusBar
+            End Get
+        End Property
+
         ''' <summary>AutoCAD 2010's release, R18.0.</summary>
         Public Shared ReadOnly Property Version As New Version(18, 0, 55, 0)
 
@@ -44,6 +50,7 @@ Namespace Autodesk.AutoCAD.ApplicationServices
         Public ReadOnly Property Database As New Database()
         Public ReadOnly Property Editor As Editor
         Public ReadOnly Property Name As String
+        Public ReadOnly Property StatusBar As New Windows.StatusBar()
         Friend ReadOnly Variables As SystemVariables
 
         Public Sub New(ByVal name As String, ByVal menuName As String)

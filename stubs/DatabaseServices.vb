@@ -214,6 +214,16 @@ Namespace Autodesk.AutoCAD.DatabaseServices
             _IsErased = True
         End Sub
 
+        ''' <summary>A copy that belongs to no database yet.</summary>
+        Public Overridable Function Clone() As Object
+            Dim copy As DBObject = CType(MemberwiseClone(), DBObject)
+            copy._Database = Nothing
+            copy._Handle = New Handle(0)
+            copy._IsErased = False
+            copy.OwnerId = ObjectId.Null
+            Return copy
+        End Function
+
         Public Sub UpgradeOpen()
         End Sub
 
@@ -281,7 +291,7 @@ Namespace Autodesk.AutoCAD.DatabaseServices
 
     Public Class LayerTableRecord
         Inherits SymbolTableRecord
-        Public Property ColorIndex As Short = 7
+        Public Property Color As Colors.Color = Colors.Color.FromColorIndex(Colors.ColorMethod.ByAci, 7)
         Public Property IsOff As Boolean
         Public Property IsFrozen As Boolean
         Public Property IsLocked As Boolean
@@ -335,8 +345,23 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         Inherits DBObject
 
         Public Property Layer As String = "0"
-        ''' <summary>256 is ByLayer, 0 ByBlock.</summary>
-        Public Property ColorIndex As Integer = 256
+        Public Property Color As Colors.Color = Colors.Color.FromColorIndex(Colors.ColorMethod.ByLayer, 256)
+
+        ''' <summary>The colour's ACI index: 256 is ByLayer, 0 ByBlock.</summary>
+        Public Property ColorIndex As Integer
+            Get
+                Return Color.ColorIndex
+            End Get
+            Set(ByVal value As Integer)
+                Color = Colors.Color.FromColorIndex(Colors.ColorMethod.ByAci, CShort(value))
+            End Set
+        End Property
+
+        Public ReadOnly Property EntityColor As Colors.EntityColor
+            Get
+                Return New Colors.EntityColor(Color.ColorMethod, Color.ColorIndex)
+            End Get
+        End Property
 
         Public ReadOnly Property IsHighlighted As Boolean
 
@@ -348,6 +373,44 @@ Namespace Autodesk.AutoCAD.DatabaseServices
             _IsHighlighted = False
         End Sub
 
+        Public MustOverride Sub TransformBy(ByVal transform As Matrix3d)
+
+        ''' <summary>Points whose box is the entity's extents.</summary>
+        Friend MustOverride Function ExtentPoints() As IEnumerable(Of Point3d)
+
+        Public ReadOnly Property GeometricExtents As Extents3d
+            Get
+                Return Extents3d.Around(ExtentPoints())
+            End Get
+        End Property
+
+        ''' <summary>The entity coordinate system; entities here lie in the world XY plane.</summary>
+        Public ReadOnly Property Ecs As Matrix3d
+            Get
+                Return Matrix3d.Identity
+            End Get
+        End Property
+
+        ''' <summary>Prints AutoCAD's listing of the entity: its type, layer, space, handle and properties.</summary>
+        Public Sub List()
+            Dim props As New List(Of String)
+            WriteProperties(props)
+            AcadHost.Output.StartLine()
+            AcadHost.Output.WriteLine(String.Format("{0,-18}Layer: ""{1}""", DxfName, Layer))
+            AcadHost.Output.WriteLine("                  Space: Model space")
+            AcadHost.Output.WriteLine("         Handle = " & Handle.ToString().ToLowerInvariant())
+            For Each prop As String In props.Where(Function(p) Not p.StartsWith("layer="))
+                AcadHost.Output.WriteLine("    " & prop.Replace("=", " = "))
+            Next
+        End Sub
+
+        ''' <summary>The type name in the drawing file.</summary>
+        Friend Overridable ReadOnly Property FileName As String
+            Get
+                Return DxfName
+            End Get
+        End Property
+
         ''' <summary>Where a pick without a point lands on the entity.</summary>
         Friend Overridable Function PickPoint() As Point3d
             Return Point3d.Origin
@@ -358,7 +421,7 @@ Namespace Autodesk.AutoCAD.DatabaseServices
             Select Case code
                 Case 0 : Return DxfName
                 Case 8 : Return Layer
-                Case 62 : Return ColorIndex
+                Case 62 : Return CInt(ColorIndex)
             End Select
             Return Nothing
         End Function
@@ -369,16 +432,25 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         ''' <summary>Drawing-file side: the properties as key=value pairs, and reading one back.</summary>
         Friend Overridable Sub WriteProperties(ByVal props As List(Of String))
             props.Add("layer=" & Layer)
-            If ColorIndex <> 256 Then props.Add("colour=" & ColorIndex)
+            If Not Color.IsByLayer Then props.Add("colour=" & Color.ToString())
         End Sub
 
         Friend Overridable Function ReadProperty(ByVal key As String, ByVal value As String) As Boolean
             Select Case key
                 Case "layer" : Layer = value
-                Case "colour", "color" : ColorIndex = CInt(value)
+                Case "colour", "color" : Color = ParseColor(value)
                 Case Else : Return False
             End Select
             Return True
+        End Function
+
+        ''' <summary>BYLAYER, BYBLOCK, an ACI index or r,g,b.</summary>
+        Friend Shared Function ParseColor(ByVal text As String) As Colors.Color
+            If text.Equals("BYLAYER", StringComparison.OrdinalIgnoreCase) Then Return Colors.Color.FromColorIndex(Colors.ColorMethod.ByLayer, 256)
+            If text.Equals("BYBLOCK", StringComparison.OrdinalIgnoreCase) Then Return Colors.Color.FromColorIndex(Colors.ColorMethod.ByBlock, 0)
+            Dim parts As Byte() = text.Split(","c).Select(Function(t) Byte.Parse(t, CultureInfo.InvariantCulture)).ToArray()
+            If parts.Length = 3 Then Return Colors.Color.FromRgb(parts(0), parts(1), parts(2))
+            Return Colors.Color.FromColorIndex(Colors.ColorMethod.ByAci, parts(0))
         End Function
 
         Friend Shared Function Num(ByVal d As Double) As String
@@ -399,6 +471,15 @@ Namespace Autodesk.AutoCAD.DatabaseServices
     Public Class Viewport
         Inherits Entity
         Public Overrides ReadOnly Property DxfName As String = "VIEWPORT"
+        Public Property CenterPoint As Point3d
+
+        Public Overrides Sub TransformBy(ByVal transform As Matrix3d)
+            CenterPoint = CenterPoint.TransformBy(transform)
+        End Sub
+
+        Friend Overrides Function ExtentPoints() As IEnumerable(Of Point3d)
+            Return {CenterPoint}
+        End Function
     End Class
 
     Public Class Transaction
@@ -426,10 +507,49 @@ Namespace Autodesk.AutoCAD.DatabaseServices
     End Class
 
     Public Class TransactionManager
+        Implements IDisposable
+
         Public Function StartTransaction() As Transaction
             Return New Transaction()
         End Function
+
+        Public Function GetObject(ByVal id As ObjectId, ByVal mode As OpenMode) As DBObject
+            Return id.GetObject(mode)
+        End Function
+
+        Public Function GetObject(ByVal id As ObjectId, ByVal mode As OpenMode, ByVal openErased As Boolean) As DBObject
+            Return id.GetObject(mode)
+        End Function
+
+        Public Sub Dispose() Implements IDisposable.Dispose
+        End Sub
     End Class
+
+    Public NotInheritable Class HostApplicationServices
+        Public Shared ReadOnly Property WorkingDatabase As Database
+            Get
+                Return ApplicationServices.Application.DocumentManager.MdiActiveDocument.Database
+            End Get
+        End Property
+    End Class
+
+    Public Structure Extents3d
+        Public ReadOnly MinPoint As Point3d, MaxPoint As Point3d
+
+        Public Sub New(ByVal min As Point3d, ByVal max As Point3d)
+            MinPoint = min
+            MaxPoint = max
+        End Sub
+
+        Friend Shared Function Around(ByVal points As IEnumerable(Of Point3d)) As Extents3d
+            Return New Extents3d(New Point3d(points.Min(Function(p) p.X), points.Min(Function(p) p.Y), points.Min(Function(p) p.Z)),
+                                 New Point3d(points.Max(Function(p) p.X), points.Max(Function(p) p.Y), points.Max(Function(p) p.Z)))
+        End Function
+
+        Public Overrides Function ToString() As String
+            Return "(" & MinPoint.ToString() & "," & MaxPoint.ToString() & ")"
+        End Function
+    End Structure
 
     ''' <summary>A new drawing: layer 0, text style Standard, model space, a paper-space layout with
     ''' its overall viewport, and registered application ACAD.</summary>

@@ -13,7 +13,7 @@ Namespace AcadHost
             Dim types As New Dictionary(Of String, Type)(StringComparer.OrdinalIgnoreCase)
             For Each t As Type In GetType(Entity).Assembly.GetTypes()
                 If GetType(Entity).IsAssignableFrom(t) AndAlso Not t.IsAbstract AndAlso t.GetConstructor(Type.EmptyTypes) IsNot Nothing Then
-                    types(CType(Activator.CreateInstance(t), Entity).DxfName) = t
+                    types(CType(Activator.CreateInstance(t), Entity).FileName) = t
                 End If
             Next
             Return types
@@ -38,7 +38,7 @@ Namespace AcadHost
                         layer = New LayerTableRecord With {.Name = pairs("name")}
                         db.LayerTable().Add(layer)
                     End If
-                    If pairs.ContainsKey("colour") Then layer.ColorIndex = CShort(pairs("colour"))
+                    If pairs.ContainsKey("colour") Then layer.Color = Entity.ParseColor(pairs("colour"))
                     If pairs.ContainsKey("on") Then layer.IsOff = pairs("on") = "0"
                     If pairs.ContainsKey("frozen") Then layer.IsFrozen = pairs("frozen") = "1"
                     If pairs.ContainsKey("locked") Then layer.IsLocked = pairs("locked") = "1"
@@ -56,12 +56,12 @@ Namespace AcadHost
 
         Public Shared Sub Write(ByVal db As Database)
             For Each layer As LayerTableRecord In db.LayerTable().Records1
-                Output.WriteLine(String.Format("LAYER name={0} colour={1} on={2} frozen={3} locked={4}", Quote(layer.Name), layer.ColorIndex, If(layer.IsOff, 0, 1), If(layer.IsFrozen, 1, 0), If(layer.IsLocked, 1, 0)))
+                Output.WriteLine(String.Format("LAYER name={0} colour={1} on={2} frozen={3} locked={4}", Quote(layer.Name), layer.Color, If(layer.IsOff, 0, 1), If(layer.IsFrozen, 1, 0), If(layer.IsLocked, 1, 0)))
             Next
             For Each ent As Entity In db.ModelSpace().Entities.Where(Function(e) Not e.IsErased)
                 Dim props As New List(Of String) From {"handle=" & ent.Handle.ToString()}
                 ent.WriteProperties(props)
-                Output.WriteLine(ent.DxfName & " " & String.Join(" ", props.Select(Function(p) p.Substring(0, p.IndexOf("="c) + 1) & Quote(p.Substring(p.IndexOf("="c) + 1)))))
+                Output.WriteLine(ent.FileName & " " & String.Join(" ", props.Select(Function(p) p.Substring(0, p.IndexOf("="c) + 1) & Quote(p.Substring(p.IndexOf("="c) + 1)))))
             Next
         End Sub
 

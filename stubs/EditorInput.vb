@@ -89,6 +89,15 @@ Namespace Autodesk.AutoCAD.EditorInput
         End Sub
     End Class
 
+    Public Class PromptKeywordOptions
+        Inherits PromptOptions
+        Public Property AllowNone As Boolean
+
+        Public Sub New(ByVal message As String)
+            MyBase.New(message)
+        End Sub
+    End Class
+
     Public Class PromptNumericalOptions
         Inherits PromptOptions
         Public Property AllowNone As Boolean
@@ -311,11 +320,11 @@ Namespace Autodesk.AutoCAD.EditorInput
     End Class
 
     Public Class Editor
-        Private ReadOnly document As Document
+        Private ReadOnly ownDocument As Document
         Private previousSelection As ObjectId() = {}
 
         Friend Sub New(ByVal document As Document)
-            Me.document = document
+            ownDocument = document
         End Sub
 
         ''' <summary>Written as it is; with arguments, formatted with String.Format.</summary>
@@ -326,17 +335,17 @@ Namespace Autodesk.AutoCAD.EditorInput
         ''' <summary>UCS to world, of model space or paper space as TILEMODE says.</summary>
         Public Property CurrentUserCoordinateSystem As Matrix3d
             Get
-                Return If(document.Database.TileMode, document.Database.ModelUcs, document.Database.PaperUcs)
+                Return If(ownDocument.Database.TileMode, ownDocument.Database.ModelUcs, ownDocument.Database.PaperUcs)
             End Get
             Set(ByVal value As Matrix3d)
-                If document.Database.TileMode Then document.Database.ModelUcs = value Else document.Database.PaperUcs = value
+                If ownDocument.Database.TileMode Then ownDocument.Database.ModelUcs = value Else ownDocument.Database.PaperUcs = value
             End Set
         End Property
 
         ''' <summary>In a layout this is the overall viewport; in model space, none.</summary>
         Public ReadOnly Property CurrentViewportObjectId As ObjectId
             Get
-                Return If(document.Database.TileMode, ObjectId.Null, document.Database.PaperSpaceVportId)
+                Return If(ownDocument.Database.TileMode, ObjectId.Null, ownDocument.Database.PaperSpaceVportId)
             End Get
         End Property
 
@@ -374,6 +383,33 @@ Namespace Autodesk.AutoCAD.EditorInput
             If type Is GetType(PromptIntegerResult) Then Return {PromptStatus.Keyword, name, 0}
             If type Is GetType(PromptEntityResult) Then Return {PromptStatus.Keyword, name, ObjectId.Null, Point3d.Origin}
             Return {PromptStatus.Keyword, name}
+        End Function
+
+        Public ReadOnly Property Document As Document
+            Get
+                Return ownDocument
+            End Get
+        End Property
+
+        ''' <summary>Temporary graphics: the vector is printed with its two points and colour.</summary>
+        Public Sub DrawVector(ByVal from As Point3d, ByVal [to] As Point3d, ByVal color As Integer, ByVal drawHighlighted As Boolean)
+            AcadHost.Output.StartLine()
+            AcadHost.Output.WriteLine("** Vector: " & Entity.Pt(from) & " to " & Entity.Pt([to]) & " colour " & color)
+        End Sub
+
+        ''' <summary>A keyword, or Enter for the default keyword.</summary>
+        Public Function GetKeywords(ByVal options As PromptKeywordOptions) As PromptResult
+            Return Prompt(options.Shown(options.Keywords.Default), Nothing, New PromptResult(PromptStatus.Cancel, Nothing),
+                Function(answer)
+                    If answer.Trim() = "" Then
+                        If options.Keywords.Default IsNot Nothing Then Return New PromptResult(PromptStatus.OK, options.Keywords.Default)
+                        If options.AllowNone Then Return New PromptResult(PromptStatus.None, "")
+                    End If
+                    Dim k As Keyword = options.Keywords.Match(answer)
+                    If k IsNot Nothing Then Return New PromptResult(PromptStatus.OK, k.GlobalName)
+                    AcadHost.Output.WriteLine("Invalid option keyword.")
+                    Return Nothing
+                End Function)
         End Function
 
         Public Function GetPoint(ByVal message As String) As PromptPointResult
@@ -487,7 +523,7 @@ Namespace Autodesk.AutoCAD.EditorInput
                         Return New PromptEntityResult(PromptStatus.Error, Nothing, ObjectId.Null, Point3d.Origin)
                     End If
                     Dim parts As String() = answer.Trim().Split("@"c)
-                    Dim ent As Entity = document.Database.FindEntity(parts(0))
+                    Dim ent As Entity = ownDocument.Database.FindEntity(parts(0))
                     Dim picked As Point3d? = If(parts.Length > 1, ParsePoint(parts(1)), If(ent Is Nothing, Nothing, ent.PickPoint()))
                     If ent Is Nothing OrElse picked Is Nothing Then
                         AcadHost.Output.WriteLine("Nothing selected.")
@@ -521,11 +557,11 @@ Namespace Autodesk.AutoCAD.EditorInput
                 Dim found As New List(Of ObjectId)
                 For Each word As String In answer.Split(New Char() {" "c, ","c}, StringSplitOptions.RemoveEmptyEntries)
                     If word.Equals("ALL", StringComparison.OrdinalIgnoreCase) Then
-                        found.AddRange(document.Database.ModelSpace().Entities.Where(Function(e) Not e.IsErased).Select(Function(e) e.ObjectId))
+                        found.AddRange(ownDocument.Database.ModelSpace().Entities.Where(Function(e) Not e.IsErased).Select(Function(e) e.ObjectId))
                     ElseIf word.Equals("P", StringComparison.OrdinalIgnoreCase) Then
                         found.AddRange(previousSelection.Where(Function(id) Not id.IsErased))
                     Else
-                        Dim ent As Entity = document.Database.FindEntity(word)
+                        Dim ent As Entity = ownDocument.Database.FindEntity(word)
                         If ent IsNot Nothing Then found.Add(ent.ObjectId)
                     End If
                 Next
@@ -548,18 +584,18 @@ Namespace Autodesk.AutoCAD.EditorInput
         End Function
 
         Private Function Allowed(ByVal ent As Entity, ByVal options As PromptSelectionOptions, ByVal filter As SelectionFilter) As Boolean
-            If options.RejectObjectsOnLockedLayers AndAlso document.Database.LayerOf(ent).IsLocked Then Return False
+            If options.RejectObjectsOnLockedLayers AndAlso ownDocument.Database.LayerOf(ent).IsLocked Then Return False
             Return filter Is Nothing OrElse AcadHost.Filter.Matches(ent, filter.Values)
         End Function
 
         ''' <summary>Object snap of a point; "nea" (nearest) takes the closest point on the closest curve
         ''' within the aperture. Other modes, or nothing near, leave the point as it is.</summary>
         Public Function Snap(ByVal snapMode As String, ByVal input As Point3d) As Point3d
-            If Not snapMode.TrimStart("_"c).StartsWith("nea", StringComparison.OrdinalIgnoreCase) Then Return input
+            If snapMode Is Nothing OrElse Not snapMode.TrimStart("_"c).StartsWith("nea", StringComparison.OrdinalIgnoreCase) Then Return input
             Dim aperture As Double = CDbl(Application.GetSystemVariable("VIEWSIZE")) / 50
             Dim best As Point3d = input
             Dim bestDistance As Double = aperture
-            For Each c As Curve In document.Database.ModelSpace().Entities.OfType(Of Curve)().Where(Function(e) Not e.IsErased)
+            For Each c As Curve In ownDocument.Database.ModelSpace().Entities.OfType(Of Curve)().Where(Function(e) Not e.IsErased)
                 Dim p As Point3d = c.GetClosestPointTo(input, False)
                 If p.DistanceTo(input) <= bestDistance Then
                     best = p

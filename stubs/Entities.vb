@@ -30,6 +30,10 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         Friend Overrides Function PickPoint() As Point3d
             Return StartPoint
         End Function
+
+        Friend Overrides Function ExtentPoints() As IEnumerable(Of Point3d)
+            Return Pieces().SelectMany(Function(p) p.Samples())
+        End Function
     End Class
 
     ''' <summary>A straight piece from A to B (a ray or line when unbounded), or an arc about Center
@@ -58,6 +62,12 @@ Namespace Autodesk.AutoCAD.DatabaseServices
             Dim normal As New Vector3d(-(b.Y - a.Y) / chord, (b.X - a.X) / chord, 0)
             Dim center As Point3d = New Point3d((a.X + b.X) / 2, (a.Y + b.Y) / 2, a.Z) + normal * (chord / 2 / Math.Tan(angle / 2))
             Return Circular(center, Math.Abs(chord / 2 / Math.Sin(angle / 2)), Math.Atan2(a.Y - center.Y, a.X - center.X), angle)
+        End Function
+
+        ''' <summary>Its ends, and along an arc enough points for its extents.</summary>
+        Public Function Samples() As IEnumerable(Of Point3d)
+            If Not IsArc Then Return {A, B}
+            Return Enumerable.Range(0, 361).Select(Function(i) At(StartAngle + Sweep * i / 360))
         End Function
 
         Public Function At(ByVal angle As Double) As Point3d
@@ -106,6 +116,17 @@ Namespace Autodesk.AutoCAD.DatabaseServices
 
         Public Overrides ReadOnly Property DxfName As String = "LINE"
 
+        Public ReadOnly Property Length As Double
+            Get
+                Return StartPoint.DistanceTo(EndPoint)
+            End Get
+        End Property
+
+        Public Overrides Sub TransformBy(ByVal transform As Matrix3d)
+            StartPoint = StartPoint.TransformBy(transform)
+            EndPoint = EndPoint.TransformBy(transform)
+        End Sub
+
         Friend Overrides Function Pieces() As IEnumerable(Of Piece)
             Return {Piece.Straight(StartPoint, EndPoint)}
         End Function
@@ -132,6 +153,12 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         Public Property Radius As Double
 
         Public Overrides ReadOnly Property DxfName As String = "CIRCLE"
+
+        ''' <summary>The centre moves; the radius scales with the transform's X axis.</summary>
+        Public Overrides Sub TransformBy(ByVal transform As Matrix3d)
+            Radius *= New Vector3d(1, 0, 0).TransformBy(transform).Length
+            Center = Center.TransformBy(transform)
+        End Sub
 
         Public Overrides Property StartPoint As Point3d
             Get
@@ -178,6 +205,15 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         Public Property EndAngle As Double
 
         Public Overrides ReadOnly Property DxfName As String = "ARC"
+
+        ''' <summary>The ends are turned with the centre, so the angles follow the transform.</summary>
+        Public Overrides Sub TransformBy(ByVal transform As Matrix3d)
+            Dim a As Point3d = StartPoint.TransformBy(transform), b As Point3d = EndPoint.TransformBy(transform)
+            Radius *= New Vector3d(1, 0, 0).TransformBy(transform).Length
+            Center = Center.TransformBy(transform)
+            StartAngle = Math.Atan2(a.Y - Center.Y, a.X - Center.X)
+            EndAngle = Math.Atan2(b.Y - Center.Y, b.X - Center.X)
+        End Sub
 
         Private Function Sweep() As Double
             Dim s As Double = EndAngle - StartAngle
@@ -233,6 +269,11 @@ Namespace Autodesk.AutoCAD.DatabaseServices
 
         Public Overrides ReadOnly Property DxfName As String = "ELLIPSE"
 
+        Public Overrides Sub TransformBy(ByVal transform As Matrix3d)
+            Center = Center.TransformBy(transform)
+            MajorAxis = MajorAxis.TransformBy(transform)
+        End Sub
+
         Friend Function At(ByVal t As Double) As Point3d
             Dim minor As Vector3d = New Vector3d(-MajorAxis.Y, MajorAxis.X, 0) * RadiusRatio
             Return Center + MajorAxis * Math.Cos(t) + minor * Math.Sin(t)
@@ -280,12 +321,34 @@ Namespace Autodesk.AutoCAD.DatabaseServices
     ''' <summary>A lightweight polyline: 2D vertices with bulges, at an elevation, open or closed.</summary>
     Public Class Polyline
         Inherits Curve
-        Friend ReadOnly Vertices As New List(Of Point2d)
-        Friend ReadOnly Bulges As New List(Of Double)
+        Friend ReadOnly Property Vertices As New List(Of Point2d)
+        Friend ReadOnly Property Bulges As New List(Of Double)
         Public Property Closed As Boolean
         Public Property Elevation As Double
 
         Public Overrides ReadOnly Property DxfName As String = "LWPOLYLINE"
+
+        Public Overrides Function Clone() As Object
+            Dim copy As Polyline = CType(MyBase.Clone(), Polyline)
+            copy.SetLists(New List(Of Point2d)(Vertices), New List(Of Double)(Bulges))
+            Return copy
+        End Function
+
+        Private Sub SetLists(ByVal vertices As List(Of Point2d), ByVal bulges As List(Of Double))
+            _Vertices = vertices
+            _Bulges = bulges
+        End Sub
+
+        ''' <summary>Vertices move in the XY plane; a mirror reverses the bulges.</summary>
+        Public Overrides Sub TransformBy(ByVal transform As Matrix3d)
+            Dim mirrored As Boolean = New Vector3d(1, 0, 0).TransformBy(transform).CrossProduct(New Vector3d(0, 1, 0).TransformBy(transform)).Z < 0
+            For i As Integer = 0 To Vertices.Count - 1
+                Dim p As Point3d = GetPoint3dAt(i).TransformBy(transform)
+                Vertices(i) = New Point2d(p.X, p.Y)
+                If mirrored Then Bulges(i) = -Bulges(i)
+            Next
+            Elevation = New Point3d(0, 0, Elevation).TransformBy(transform).Z
+        End Sub
 
         Public ReadOnly Property NumberOfVertices As Integer
             Get
@@ -359,13 +422,24 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         End Function
     End Class
 
-    ''' <summary>The older 2D polyline: straight segments through its vertices.</summary>
-    Public Class Polyline2d
+    ''' <summary>A curve of straight segments through its points: the 2D and 3D polylines, and the
+    ''' spline and helix taken through their fit points.</summary>
+    Public MustInherit Class PointCurve
         Inherits Curve
-        Friend ReadOnly Points As New List(Of Point3d)
+        Friend ReadOnly Property Points As New List(Of Point3d)
         Public Property Closed As Boolean
 
-        Public Overrides ReadOnly Property DxfName As String = "POLYLINE"
+        Public Overrides Function Clone() As Object
+            Dim copy As PointCurve = CType(MyBase.Clone(), PointCurve)
+            copy._Points = New List(Of Point3d)(Points)
+            Return copy
+        End Function
+
+        Public Overrides Sub TransformBy(ByVal transform As Matrix3d)
+            For i As Integer = 0 To Points.Count - 1
+                Points(i) = Points(i).TransformBy(transform)
+            Next
+        End Sub
 
         Public Overrides Property StartPoint As Point3d
             Get
@@ -404,10 +478,31 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         End Function
     End Class
 
-    ''' <summary>A spline, taken as the straight run through its fit points.</summary>
+    Public Class Polyline2d
+        Inherits PointCurve
+        Public Overrides ReadOnly Property DxfName As String = "POLYLINE"
+    End Class
+
+    ''' <summary>Its DXF name is the 2D polyline's; the drawing file calls it POLYLINE3D.</summary>
+    Public Class Polyline3d
+        Inherits PointCurve
+        Public Overrides ReadOnly Property DxfName As String = "POLYLINE"
+
+        Friend Overrides ReadOnly Property FileName As String
+            Get
+                Return "POLYLINE3D"
+            End Get
+        End Property
+    End Class
+
     Public Class Spline
-        Inherits Polyline2d
+        Inherits PointCurve
         Public Overrides ReadOnly Property DxfName As String = "SPLINE"
+    End Class
+
+    Public Class Helix
+        Inherits Spline
+        Public Overrides ReadOnly Property DxfName As String = "HELIX"
     End Class
 
     ''' <summary>Unbounded beyond its second point (Ray), or both ways (Xline).</summary>
@@ -417,6 +512,11 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         Public Property SecondPoint As Point3d
 
         Public Overrides ReadOnly Property DxfName As String = "RAY"
+
+        Public Overrides Sub TransformBy(ByVal transform As Matrix3d)
+            BasePoint = BasePoint.TransformBy(transform)
+            SecondPoint = SecondPoint.TransformBy(transform)
+        End Sub
 
         Public Overrides Property StartPoint As Point3d
             Get
@@ -464,6 +564,14 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         Public Property Position As Point3d
 
         Public Overrides ReadOnly Property DxfName As String = "POINT"
+
+        Public Overrides Sub TransformBy(ByVal transform As Matrix3d)
+            Position = Position.TransformBy(transform)
+        End Sub
+
+        Friend Overrides Function ExtentPoints() As IEnumerable(Of Point3d)
+            Return {Position}
+        End Function
 
         Friend Overrides Function PickPoint() As Point3d
             Return Position

@@ -43,6 +43,18 @@ Namespace Autodesk.AutoCAD.Geometry
             Return m.Apply(X, Y, Z, 0).AsVector()
         End Function
 
+        Public Sub New(ByVal xyz As Double())
+            Me.New(xyz(0), xyz(1), xyz(2))
+        End Sub
+
+        Public Function ToArray() As Double()
+            Return {X, Y, Z}
+        End Function
+
+        Public Function GetAngleTo(ByVal v As Vector3d) As Double
+            Return Math.Acos(Math.Max(-1, Math.Min(1, GetNormal().DotProduct(v.GetNormal()))))
+        End Function
+
         Public Shared Operator +(ByVal a As Vector3d, ByVal b As Vector3d) As Vector3d
             Return New Vector3d(a.X + b.X, a.Y + b.Y, a.Z + b.Z)
         End Operator
@@ -76,6 +88,10 @@ Namespace Autodesk.AutoCAD.Geometry
         End Sub
 
         Public Shared ReadOnly Property Origin As Point3d = New Point3d(0, 0, 0)
+
+        Public Function GetVectorTo(ByVal p As Point3d) As Vector3d
+            Return p - Me
+        End Function
 
         Public Function DistanceTo(ByVal p As Point3d) As Double
             Return (p - Me).Length
@@ -146,6 +162,14 @@ Namespace Autodesk.AutoCAD.Geometry
         End Sub
     End Class
 
+    Public Structure Scale3d
+        Public ReadOnly X As Double, Y As Double, Z As Double
+
+        Public Sub New(ByVal x As Double, ByVal y As Double, ByVal z As Double)
+            Me.X = x : Me.Y = y : Me.Z = z
+        End Sub
+    End Structure
+
     Public Structure Quad
         Public A, B, C, D As Double
 
@@ -181,7 +205,7 @@ Namespace Autodesk.AutoCAD.Geometry
             End Get
         End Property
 
-        Friend Function Apply(ByVal x As Double, ByVal y As Double, ByVal z As Double, ByVal w As Double) As Quad
+        Public Function Apply(ByVal x As Double, ByVal y As Double, ByVal z As Double, ByVal w As Double) As Quad
             Dim c As Double(,) = Cells
             Dim r As New Quad
             r.A = c(0, 0) * x + c(0, 1) * y + c(0, 2) * z + c(0, 3) * w
@@ -202,6 +226,31 @@ Namespace Autodesk.AutoCAD.Geometry
             Next
             Return New Matrix3d(r)
         End Operator
+
+        Friend Shared Function FromCells(ByVal cells As Double(,)) As Matrix3d
+            Return New Matrix3d(cells)
+        End Function
+
+        Public Shared Function Displacement(ByVal vector As Vector3d) As Matrix3d
+            Return New Matrix3d(New Double(,) {{1, 0, 0, vector.X}, {0, 1, 0, vector.Y}, {0, 0, 1, vector.Z}, {0, 0, 0, 1}})
+        End Function
+
+        ''' <summary>Turns by the angle (radians, right-handed) about the axis through the centre.</summary>
+        Public Shared Function Rotation(ByVal angle As Double, ByVal axis As Vector3d, ByVal center As Point3d) As Matrix3d
+            Dim u As Vector3d = axis.GetNormal()
+            Dim c As Double = Math.Cos(angle), s As Double = Math.Sin(angle), t As Double = 1 - c
+            Dim r As New Matrix3d(New Double(,) {
+                {t * u.X * u.X + c, t * u.X * u.Y - s * u.Z, t * u.X * u.Z + s * u.Y, 0},
+                {t * u.X * u.Y + s * u.Z, t * u.Y * u.Y + c, t * u.Y * u.Z - s * u.X, 0},
+                {t * u.X * u.Z - s * u.Y, t * u.Y * u.Z + s * u.X, t * u.Z * u.Z + c, 0},
+                {0, 0, 0, 1}})
+            Return Displacement(center.GetAsVector()) * r * Displacement(-center.GetAsVector())
+        End Function
+
+        Public Overrides Function ToString() As String
+            Dim c As Double(,) = Cells
+            Return "(" & String.Join(",", Enumerable.Range(0, 4).Select(Function(i) "(" & String.Join(",", Enumerable.Range(0, 4).Select(Function(j) c(i, j).ToString(Globalization.CultureInfo.InvariantCulture))) & ")")) & ")"
+        End Function
 
         Public Function PostMultiplyBy(ByVal right As Matrix3d) As Matrix3d
             Return Me * right

@@ -158,6 +158,10 @@ Namespace AcadHost
                     Case "MENUBAR" : CType(Application.AcadApplication, Autodesk.AutoCAD.Interop.AcadApplication).MenuBar.Print()
                     Case "MENUPICK" : PickMenuItem(rest)
                     Case "SETVAR" : SetVariable(rest)
+                    Case "CLICK"
+                        If Not Application.StatusBar.Click(rest) Then Output.WriteLine("No status-bar pane or tray item """ & rest & """.")
+                    Case "CLOSEBUBBLE"
+                        If Application.StatusBar.CloseBubbles() = 0 Then Output.WriteLine("No bubble window is open.")
                     Case Else : Output.WriteLine("Unknown command """ & name.ToUpperInvariant() & """.  Press F1 for help.")
                 End Select
             End If

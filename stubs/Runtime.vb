@@ -90,3 +90,23 @@ Namespace Autodesk.AutoCAD.Runtime
     End Class
 
 End Namespace
+
+Namespace Autodesk.AutoCAD.Runtime
+
+    ''' <summary>Run-time class information; here, a managed entity type's DXF name.</summary>
+    Public Class RXClass
+        Public ReadOnly Property DxfName As String
+        Public ReadOnly Property Name As String
+
+        Private Sub New(ByVal name As String, ByVal dxfName As String)
+            Me.Name = name
+            Me.DxfName = dxfName
+        End Sub
+
+        Public Shared Function GetClass(ByVal type As Type) As RXClass
+            Dim ent As DatabaseServices.Entity = TryCast(Activator.CreateInstance(type), DatabaseServices.Entity)
+            Return New RXClass("AcDb" & type.Name, If(ent Is Nothing, Nothing, ent.DxfName))
+        End Function
+    End Class
+
+End Namespace

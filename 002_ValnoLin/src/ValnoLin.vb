@@ -546,7 +546,7 @@ Public Class color
 
 
                     Dim clrSDtoACI As System.Drawing.Color = obEnt.Color.ColorValue
-                    clrECfromSD = EntityColor.LookUpAci(clrSDtoACI.R, obEnt.Color.ColorValue.B, obEnt.Color.ColorValue.G)
+                    clrECfromSD = EntityColor.LookUpAci(clrSDtoACI.R, obEnt.Color.ColorValue.G, obEnt.Color.ColorValue.B)
                     ed.WriteMessage(My.Resources.acadACI & clrECfromSD & My.Resources.indexACADACI)
 
 
@@ -569,7 +569,7 @@ Public Class color
 
 
                     Dim clrSDtoACI As System.Drawing.Color = obEnt.Color.ColorValue
-                    clrECfromSD = EntityColor.LookUpAci(clrSDtoACI.R, obEnt.Color.ColorValue.B, obEnt.Color.ColorValue.G)
+                    clrECfromSD = EntityColor.LookUpAci(clrSDtoACI.R, obEnt.Color.ColorValue.G, obEnt.Color.ColorValue.B)
                     ed.WriteMessage(My.Resources.clrInACADACITable & clrECfromSD & My.Resources.clrInACADWithoutXent)
 
                 End If

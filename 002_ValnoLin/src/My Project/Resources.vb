@@ -245,6 +245,78 @@ Namespace My.Resources
             End Get
         End Property
 
+        Friend ReadOnly Property CHNG04() As String
+            Get
+                Return Global.ValnoLin.Properties.Resources.ResourceManager.GetString("CHNG04", Global.ValnoLin.Properties.Resources.Culture)
+            End Get
+        End Property
+
+        Friend ReadOnly Property CHNG042() As String
+            Get
+                Return Global.ValnoLin.Properties.Resources.ResourceManager.GetString("CHNG042", Global.ValnoLin.Properties.Resources.Culture)
+            End Get
+        End Property
+
+        Friend ReadOnly Property CHNG044() As String
+            Get
+                Return Global.ValnoLin.Properties.Resources.ResourceManager.GetString("CHNG044", Global.ValnoLin.Properties.Resources.Culture)
+            End Get
+        End Property
+
+        Friend ReadOnly Property CHNG045() As String
+            Get
+                Return Global.ValnoLin.Properties.Resources.ResourceManager.GetString("CHNG045", Global.ValnoLin.Properties.Resources.Culture)
+            End Get
+        End Property
+
+        Friend ReadOnly Property CHNG046() As String
+            Get
+                Return Global.ValnoLin.Properties.Resources.ResourceManager.GetString("CHNG046", Global.ValnoLin.Properties.Resources.Culture)
+            End Get
+        End Property
+
+        Friend ReadOnly Property CHNG047() As String
+            Get
+                Return Global.ValnoLin.Properties.Resources.ResourceManager.GetString("CHNG047", Global.ValnoLin.Properties.Resources.Culture)
+            End Get
+        End Property
+
+        Friend ReadOnly Property CHNG048() As String
+            Get
+                Return Global.ValnoLin.Properties.Resources.ResourceManager.GetString("CHNG048", Global.ValnoLin.Properties.Resources.Culture)
+            End Get
+        End Property
+
+        Friend ReadOnly Property CHNG049() As String
+            Get
+                Return Global.ValnoLin.Properties.Resources.ResourceManager.GetString("CHNG049", Global.ValnoLin.Properties.Resources.Culture)
+            End Get
+        End Property
+
+        Friend ReadOnly Property CHNG050() As String
+            Get
+                Return Global.ValnoLin.Properties.Resources.ResourceManager.GetString("CHNG050", Global.ValnoLin.Properties.Resources.Culture)
+            End Get
+        End Property
+
+        Friend ReadOnly Property CHNG051() As String
+            Get
+                Return Global.ValnoLin.Properties.Resources.ResourceManager.GetString("CHNG051", Global.ValnoLin.Properties.Resources.Culture)
+            End Get
+        End Property
+
+        Friend ReadOnly Property CHNG060() As String
+            Get
+                Return Global.ValnoLin.Properties.Resources.ResourceManager.GetString("CHNG060", Global.ValnoLin.Properties.Resources.Culture)
+            End Get
+        End Property
+
+        Friend ReadOnly Property CHNG061() As String
+            Get
+                Return Global.ValnoLin.Properties.Resources.ResourceManager.GetString("CHNG061", Global.ValnoLin.Properties.Resources.Culture)
+            End Get
+        End Property
+
         Friend ReadOnly Property circle() As String
             Get
                 Return Global.ValnoLin.Properties.Resources.ResourceManager.GetString("circle", Global.ValnoLin.Properties.Resources.Culture)
@@ -1016,6 +1088,78 @@ Namespace My.Resources
         Friend ReadOnly Property ThreePtOrigin() As String
             Get
                 Return Global.ValnoLin.Properties.Resources.ResourceManager.GetString("ThreePtOrigin", Global.ValnoLin.Properties.Resources.Culture)
+            End Get
+        End Property
+
+        Friend ReadOnly Property TUCO040() As String
+            Get
+                Return Global.ValnoLin.Properties.Resources.ResourceManager.GetString("TUCO040", Global.ValnoLin.Properties.Resources.Culture)
+            End Get
+        End Property
+
+        Friend ReadOnly Property TUCO041() As String
+            Get
+                Return Global.ValnoLin.Properties.Resources.ResourceManager.GetString("TUCO041", Global.ValnoLin.Properties.Resources.Culture)
+            End Get
+        End Property
+
+        Friend ReadOnly Property TUCO042() As String
+            Get
+                Return Global.ValnoLin.Properties.Resources.ResourceManager.GetString("TUCO042", Global.ValnoLin.Properties.Resources.Culture)
+            End Get
+        End Property
+
+        Friend ReadOnly Property TUCO043() As String
+            Get
+                Return Global.ValnoLin.Properties.Resources.ResourceManager.GetString("TUCO043", Global.ValnoLin.Properties.Resources.Culture)
+            End Get
+        End Property
+
+        Friend ReadOnly Property TUCO045() As String
+            Get
+                Return Global.ValnoLin.Properties.Resources.ResourceManager.GetString("TUCO045", Global.ValnoLin.Properties.Resources.Culture)
+            End Get
+        End Property
+
+        Friend ReadOnly Property TUCO046() As String
+            Get
+                Return Global.ValnoLin.Properties.Resources.ResourceManager.GetString("TUCO046", Global.ValnoLin.Properties.Resources.Culture)
+            End Get
+        End Property
+
+        Friend ReadOnly Property TUMO040() As String
+            Get
+                Return Global.ValnoLin.Properties.Resources.ResourceManager.GetString("TUMO040", Global.ValnoLin.Properties.Resources.Culture)
+            End Get
+        End Property
+
+        Friend ReadOnly Property TUMO041() As String
+            Get
+                Return Global.ValnoLin.Properties.Resources.ResourceManager.GetString("TUMO041", Global.ValnoLin.Properties.Resources.Culture)
+            End Get
+        End Property
+
+        Friend ReadOnly Property TUMO042() As String
+            Get
+                Return Global.ValnoLin.Properties.Resources.ResourceManager.GetString("TUMO042", Global.ValnoLin.Properties.Resources.Culture)
+            End Get
+        End Property
+
+        Friend ReadOnly Property TUMO044() As String
+            Get
+                Return Global.ValnoLin.Properties.Resources.ResourceManager.GetString("TUMO044", Global.ValnoLin.Properties.Resources.Culture)
+            End Get
+        End Property
+
+        Friend ReadOnly Property TUMO045() As String
+            Get
+                Return Global.ValnoLin.Properties.Resources.ResourceManager.GetString("TUMO045", Global.ValnoLin.Properties.Resources.Culture)
+            End Get
+        End Property
+
+        Friend ReadOnly Property TUT040() As String
+            Get
+                Return Global.ValnoLin.Properties.Resources.ResourceManager.GetString("TUT040", Global.ValnoLin.Properties.Resources.Culture)
             End Get
         End Property
 
