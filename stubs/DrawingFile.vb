@@ -22,6 +22,7 @@ Namespace AcadHost
         Public Shared Sub Read(ByVal path As String, ByVal db As Database)
             Dim types As Dictionary(Of String, Type) = EntityTypes()
             Dim number As Integer = 0
+            Dim layers As New List(Of Dictionary(Of String, String))
             For Each line As String In File.ReadAllLines(path)
                 number += 1
                 If line.Trim() = "" OrElse line.TrimStart().StartsWith(";") Then Continue For
@@ -33,24 +34,29 @@ Namespace AcadHost
                     pairs(m.Groups(1).Value.ToLowerInvariant()) = value
                 Next
                 If kind.Equals("LAYER", StringComparison.OrdinalIgnoreCase) Then
-                    Dim layer As LayerTableRecord = TryCast(db.LayerTable().Find(pairs("name")), LayerTableRecord)
-                    If layer Is Nothing Then
-                        layer = New LayerTableRecord With {.Name = pairs("name")}
-                        db.LayerTable().Add(layer)
-                    End If
-                    If pairs.ContainsKey("colour") Then layer.Color = Entity.ParseColor(pairs("colour"))
-                    If pairs.ContainsKey("on") Then layer.IsOff = pairs("on") = "0"
-                    If pairs.ContainsKey("frozen") Then layer.IsFrozen = pairs("frozen") = "1"
-                    If pairs.ContainsKey("locked") Then layer.IsLocked = pairs("locked") = "1"
+                    layers.Add(pairs)
                 ElseIf types.ContainsKey(kind) Then
                     Dim ent As Entity = CType(Activator.CreateInstance(types(kind)), Entity)
                     For Each pair As KeyValuePair(Of String, String) In pairs
                         If pair.Key <> "handle" AndAlso Not ent.ReadProperty(pair.Key, pair.Value) Then Throw New InvalidDataException(path & ":" & number & ": unknown property " & pair.Key)
                     Next
+                    layers.Add(New Dictionary(Of String, String) From {{"name", ent.Layer}})
                     db.ModelSpace().AppendEntity(ent)
                 Else
                     Throw New InvalidDataException(path & ":" & number & ": unknown object " & kind)
                 End If
+            Next
+            ' Layers are added after the entities, so that entities take the handles from B on.
+            For Each pairs As Dictionary(Of String, String) In layers
+                Dim layer As LayerTableRecord = TryCast(db.LayerTable().Find(pairs("name")), LayerTableRecord)
+                If layer Is Nothing Then
+                    layer = New LayerTableRecord With {.Name = pairs("name")}
+                    db.LayerTable().Add(layer)
+                End If
+                If pairs.ContainsKey("colour") Then layer.Color = Entity.ParseColor(pairs("colour"))
+                If pairs.ContainsKey("on") Then layer.IsOff = pairs("on") = "0"
+                If pairs.ContainsKey("frozen") Then layer.IsFrozen = pairs("frozen") = "1"
+                If pairs.ContainsKey("locked") Then layer.IsLocked = pairs("locked") = "1"
             Next
         End Sub
 

@@ -41,7 +41,7 @@ Namespace AcadHost
 
         Private Shared Function Term(ByVal ent As Entity, ByVal v As TypedValue) As Boolean
             Dim actual As Object = ent.DxfValue(v.TypeCode)
-            If actual Is Nothing Then Return False
+            If actual Is Nothing OrElse v.Value Is Nothing Then Return False
             If TypeOf v.Value Is String Then Return Wildcard(CStr(v.Value), Convert.ToString(actual, Globalization.CultureInfo.InvariantCulture))
             Return Convert.ToDouble(actual) = Convert.ToDouble(v.Value)
         End Function

@@ -2,17 +2,6 @@
 <Collection("host")>
 Public Class T1Tests
 
-    ''' <summary>A new drawing holding these drawing-file lines (handles from B on).</summary>
-    Private Shared Sub Drawing(ByVal ParamArray lines As String())
-        Dim path As String = IO.Path.GetTempFileName()
-        IO.File.WriteAllLines(path, lines)
-        Host.NewDocument(path)
-    End Sub
-
-    Private Shared Function Run(ByVal ParamArray lines As String()) As String
-        Return Host.Run(String.Join(vbLf, lines) & vbLf)
-    End Function
-
     <Fact>
     Public Sub UcsByPickedPointsSendsThePointsAndRestoresTheVariables()
         Host.NewDocument()
