@@ -87,10 +87,12 @@ Namespace Autodesk.AutoCAD.ApplicationServices
             values("RIBBONSTATE") = 1S
             values("OSMODE") = 4133S
             values("SURFTAB1") = 6S : values("SURFTAB2") = 6S
+            values("PDMODE") = 0S : values("LUPREC") = 4S
             For Each name As String In {"USERR1", "USERR2", "ELEVATION"}
                 values(name) = 0.0
             Next
             values("CELTSCALE") = 1.0
+            values("PDSIZE") = 0.0
             values("DIMTXT") = 0.18
             values("VIEWSIZE") = 9.0
             values("VIEWCTR") = New Point3d(6.2, 4.5, 0)

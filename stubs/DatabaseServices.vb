@@ -606,11 +606,12 @@ Namespace Autodesk.AutoCAD.DatabaseServices
             Return CType(RegAppTableId.Target, RegAppTable)
         End Function
 
-        ''' <summary>The model-space entity with this handle (hexadecimal), not erased, or Nothing.</summary>
+        ''' <summary>The model-space entity or attribute with this handle (hexadecimal), not erased, or Nothing.</summary>
         Friend Function FindEntity(ByVal handleText As String) As Entity
             Dim value As Long
             If Not Long.TryParse(handleText.Trim(), NumberStyles.HexNumber, CultureInfo.InvariantCulture, value) Then Return Nothing
-            Return ModelSpace().Entities.FirstOrDefault(Function(e) e.Handle.Value = value AndAlso Not e.IsErased)
+            Dim entities As IEnumerable(Of Entity) = ModelSpace().Entities.Concat(ModelSpace().Entities.OfType(Of BlockReference)().SelectMany(Function(b) b.Attributes))
+            Return entities.FirstOrDefault(Function(e) e.Handle.Value = value AndAlso Not e.IsErased)
         End Function
 
         Friend Function LayerOf(ByVal ent As Entity) As LayerTableRecord
@@ -620,6 +621,13 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         Friend Function ModelSpace() As BlockTableRecord
             Return CType(BlockTable()(BlockTableRecord.ModelSpace).Target, BlockTableRecord)
         End Function
+
+        ''' <summary>Model space, or the paper space when a layout is current.</summary>
+        Public ReadOnly Property CurrentSpaceId As ObjectId
+            Get
+                Return BlockTable()(If(TileMode, BlockTableRecord.ModelSpace, BlockTableRecord.PaperSpace))
+            End Get
+        End Property
 
         Public ReadOnly Property TileMode As Boolean
             Get

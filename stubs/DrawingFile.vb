@@ -41,7 +41,14 @@ Namespace AcadHost
                         If pair.Key <> "handle" AndAlso Not ent.ReadProperty(pair.Key, pair.Value) Then Throw New InvalidDataException(path & ":" & number & ": unknown property " & pair.Key)
                     Next
                     layers.Add(New Dictionary(Of String, String) From {{"name", ent.Layer}})
-                    db.ModelSpace().AppendEntity(ent)
+                    Dim owner As BlockReference = db.ModelSpace().Entities.OfType(Of BlockReference)().LastOrDefault()
+                    If TypeOf ent Is AttributeReference Then
+                        If owner Is Nothing Then Throw New InvalidDataException(path & ":" & number & ": ATTRIB without an INSERT before it")
+                        db.AddObject(ent, owner.ObjectId)
+                        owner.AttributeCollection.AppendAttribute(CType(ent, AttributeReference))
+                    Else
+                        db.ModelSpace().AppendEntity(ent)
+                    End If
                 Else
                     Throw New InvalidDataException(path & ":" & number & ": unknown object " & kind)
                 End If
@@ -64,10 +71,15 @@ Namespace AcadHost
             For Each layer As LayerTableRecord In db.LayerTable().Records1
                 Output.WriteLine(String.Format("LAYER name={0} colour={1} on={2} frozen={3} locked={4}", Quote(layer.Name), layer.Color, If(layer.IsOff, 0, 1), If(layer.IsFrozen, 1, 0), If(layer.IsLocked, 1, 0)))
             Next
-            For Each ent As Entity In db.ModelSpace().Entities.Where(Function(e) Not e.IsErased)
+            WriteEntities(db.ModelSpace().Entities)
+        End Sub
+
+        Private Shared Sub WriteEntities(ByVal entities As IEnumerable(Of Entity))
+            For Each ent As Entity In entities.Where(Function(e) Not e.IsErased).ToList()
                 Dim props As New List(Of String) From {"handle=" & ent.Handle.ToString()}
                 ent.WriteProperties(props)
                 Output.WriteLine(ent.FileName & " " & String.Join(" ", props.Select(Function(p) p.Substring(0, p.IndexOf("="c) + 1) & Quote(p.Substring(p.IndexOf("="c) + 1)))))
+                If TypeOf ent Is BlockReference Then WriteEntities(CType(ent, BlockReference).Attributes)
             Next
         End Sub
 

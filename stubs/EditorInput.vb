@@ -89,6 +89,37 @@ Namespace Autodesk.AutoCAD.EditorInput
         End Sub
     End Class
 
+    Public Class PromptStringOptions
+        Inherits PromptOptions
+        Public Property AllowSpaces As Boolean
+        Public Property UseDefaultValue As Boolean
+        Private defaultText As String
+
+        Public Sub New(ByVal message As String)
+            MyBase.New(message)
+        End Sub
+
+        Public Property DefaultValue As String
+            Get
+                Return defaultText
+            End Get
+            Set(ByVal value As String)
+                defaultText = value
+                UseDefaultValue = True
+            End Set
+        End Property
+    End Class
+
+    Public Class PromptCornerOptions
+        Inherits PromptPointOptions
+
+        Public Sub New(ByVal message As String, ByVal basePoint As Point3d)
+            MyBase.New(message)
+            Me.BasePoint = basePoint
+            UseBasePoint = True
+        End Sub
+    End Class
+
     Public Class PromptKeywordOptions
         Inherits PromptOptions
         Public Property AllowNone As Boolean
@@ -184,6 +215,30 @@ Namespace Autodesk.AutoCAD.EditorInput
 
         Friend Function Allows(ByVal ent As Entity) As Boolean
             Return AllowedClasses.Count = 0 OrElse AllowedClasses.Any(Function(c) If(c.Value, ent.GetType() Is c.Key, c.Key.IsInstanceOfType(ent)))
+        End Function
+    End Class
+
+    Public Class PromptNestedEntityOptions
+        Inherits PromptOptions
+        Public Property AllowNone As Boolean
+
+        Public Sub New(ByVal message As String)
+            MyBase.New(message)
+        End Sub
+    End Class
+
+    ''' <summary>A pick that may reach inside a block reference, to one of its attributes.</summary>
+    Public Class PromptNestedEntityResult
+        Inherits PromptEntityResult
+        Public ReadOnly Property Transform As Matrix3d = Matrix3d.Identity
+
+        Friend Sub New(ByVal status As PromptStatus, ByVal text As String, ByVal id As ObjectId, ByVal picked As Point3d)
+            MyBase.New(status, text, id, picked)
+        End Sub
+
+        Public Function GetContainers() As ObjectId()
+            If ObjectId.IsNull OrElse Not TypeOf ObjectId.Target Is AttributeReference Then Return {}
+            Return {ObjectId.Target.OwnerId}
         End Function
     End Class
 
@@ -514,8 +569,27 @@ Namespace Autodesk.AutoCAD.EditorInput
             Return New PromptResult(PromptStatus.OK, answer)
         End Function
 
+        ''' <summary>Text; without AllowSpaces a space ends it, as AutoCAD takes it. Enter gives the default.</summary>
+        Public Function GetString(ByVal options As PromptStringOptions) As PromptResult
+            Return Prompt(options.Shown(If(options.UseDefaultValue, options.DefaultValue, Nothing)), options.Keywords, New PromptResult(PromptStatus.Cancel, ""),
+                Function(answer)
+                    If answer = "" AndAlso options.UseDefaultValue Then Return New PromptResult(PromptStatus.OK, options.DefaultValue)
+                    Return New PromptResult(PromptStatus.OK, If(options.AllowSpaces, answer, answer.Split(" "c)(0)))
+                End Function)
+        End Function
+
+        ''' <summary>The other corner of a rectangle from the base point.</summary>
+        Public Function GetCorner(ByVal options As PromptCornerOptions) As PromptPointResult
+            Return GetPoint(options)
+        End Function
+
         ''' <summary>An entity's handle, with an optional pick point after "@" ("2A@5,0").</summary>
         Public Function GetEntity(ByVal options As PromptEntityOptions) As PromptEntityResult
+            Return PickEntity(options, False)
+        End Function
+
+        ''' <summary>A pick on an attribute takes its block reference, unless the pick is nested.</summary>
+        Private Function PickEntity(ByVal options As PromptEntityOptions, ByVal nested As Boolean) As PromptEntityResult
             Return Prompt(options.Shown(Nothing), options.Keywords, New PromptEntityResult(PromptStatus.Cancel, Nothing, ObjectId.Null, Point3d.Origin),
                 Function(answer)
                     If answer.Trim() = "" Then
@@ -524,6 +598,7 @@ Namespace Autodesk.AutoCAD.EditorInput
                     End If
                     Dim parts As String() = answer.Trim().Split("@"c)
                     Dim ent As Entity = ownDocument.Database.FindEntity(parts(0))
+                    If Not nested AndAlso TypeOf ent Is AttributeReference Then ent = CType(ent.OwnerId.Target, Entity)
                     Dim picked As Point3d? = If(parts.Length > 1, ParsePoint(parts(1)), If(ent Is Nothing, Nothing, ent.PickPoint()))
                     If ent Is Nothing OrElse picked Is Nothing Then
                         AcadHost.Output.WriteLine("Nothing selected.")
@@ -535,6 +610,12 @@ Namespace Autodesk.AutoCAD.EditorInput
                     End If
                     Return New PromptEntityResult(PromptStatus.OK, Nothing, ent.ObjectId, picked.Value)
                 End Function)
+        End Function
+
+        Public Function GetNestedEntity(ByVal options As PromptNestedEntityOptions) As PromptNestedEntityResult
+            Dim entityOptions As New PromptEntityOptions(options.Message) With {.AllowNone = options.AllowNone, .AppendKeywordsToMessage = options.AppendKeywordsToMessage}
+            Dim r As PromptEntityResult = PickEntity(entityOptions, True)
+            Return New PromptNestedEntityResult(r.Status, r.StringResult, r.ObjectId, r.PickedPoint)
         End Function
 
         Public Function GetEntity(ByVal message As String) As PromptEntityResult

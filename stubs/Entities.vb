@@ -34,6 +34,26 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         Friend Overrides Function ExtentPoints() As IEnumerable(Of Point3d)
             Return Pieces().SelectMany(Function(p) p.Samples())
         End Function
+
+        Friend Function PiecesLength() As Double
+            Return Pieces().Sum(Function(p) p.Length)
+        End Function
+
+        ''' <summary>The parameter at the end: the number of pieces, each taking one unit of parameter.</summary>
+        Public Overridable ReadOnly Property EndParam As Double
+            Get
+                Return Pieces().Count()
+            End Get
+        End Property
+
+        ''' <summary>The length along the curve up to the parameter.</summary>
+        Public Overridable Function GetDistanceAtParameter(ByVal value As Double) As Double
+            Dim list As List(Of Piece) = Pieces().ToList()
+            Dim whole As Integer = CInt(Math.Floor(Math.Min(value, list.Count)))
+            Dim distance As Double = list.Take(whole).Sum(Function(p) p.Length)
+            If whole < list.Count Then distance += list(whole).Length * (value - whole)
+            Return distance
+        End Function
     End Class
 
     ''' <summary>A straight piece from A to B (a ray or line when unbounded), or an arc about Center
@@ -154,6 +174,12 @@ Namespace Autodesk.AutoCAD.DatabaseServices
 
         Public Overrides ReadOnly Property DxfName As String = "CIRCLE"
 
+        Public ReadOnly Property Circumference As Double
+            Get
+                Return 2 * Math.PI * Radius
+            End Get
+        End Property
+
         ''' <summary>The centre moves; the radius scales with the transform's X axis.</summary>
         Public Overrides Sub TransformBy(ByVal transform As Matrix3d)
             Radius *= New Vector3d(1, 0, 0).TransformBy(transform).Length
@@ -205,6 +231,12 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         Public Property EndAngle As Double
 
         Public Overrides ReadOnly Property DxfName As String = "ARC"
+
+        Public ReadOnly Property Length As Double
+            Get
+                Return PiecesLength()
+            End Get
+        End Property
 
         ''' <summary>The ends are turned with the centre, so the angles follow the transform.</summary>
         Public Overrides Sub TransformBy(ByVal transform As Matrix3d)
@@ -269,6 +301,17 @@ Namespace Autodesk.AutoCAD.DatabaseServices
 
         Public Overrides ReadOnly Property DxfName As String = "ELLIPSE"
 
+        ''' <summary>The parameter is the angle from the major axis, 0 to 2π.</summary>
+        Public Overrides ReadOnly Property EndParam As Double
+            Get
+                Return 2 * Math.PI
+            End Get
+        End Property
+
+        Public Overrides Function GetDistanceAtParameter(ByVal value As Double) As Double
+            Return MyBase.GetDistanceAtParameter(value / (2 * Math.PI) * 720)
+        End Function
+
         Public Overrides Sub TransformBy(ByVal transform As Matrix3d)
             Center = Center.TransformBy(transform)
             MajorAxis = MajorAxis.TransformBy(transform)
@@ -327,6 +370,12 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         Public Property Elevation As Double
 
         Public Overrides ReadOnly Property DxfName As String = "LWPOLYLINE"
+
+        Public ReadOnly Property Length As Double
+            Get
+                Return PiecesLength()
+            End Get
+        End Property
 
         Public Overrides Function Clone() As Object
             Dim copy As Polyline = CType(MyBase.Clone(), Polyline)
@@ -488,6 +537,12 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         Inherits PointCurve
         Public Overrides ReadOnly Property DxfName As String = "POLYLINE"
 
+        Public ReadOnly Property Length As Double
+            Get
+                Return PiecesLength()
+            End Get
+        End Property
+
         Friend Overrides ReadOnly Property FileName As String
             Get
                 Return "POLYLINE3D"
@@ -503,6 +558,18 @@ Namespace Autodesk.AutoCAD.DatabaseServices
     Public Class Helix
         Inherits Spline
         Public Overrides ReadOnly Property DxfName As String = "HELIX"
+
+        Public ReadOnly Property TotalLength As Double
+            Get
+                Return PiecesLength()
+            End Get
+        End Property
+    End Class
+
+    ''' <summary>A leader, taken through its vertices.</summary>
+    Public Class Leader
+        Inherits PointCurve
+        Public Overrides ReadOnly Property DxfName As String = "LEADER"
     End Class
 
     ''' <summary>Unbounded beyond its second point (Ray), or both ways (Xline).</summary>
@@ -562,6 +629,13 @@ Namespace Autodesk.AutoCAD.DatabaseServices
     Public Class DBPoint
         Inherits Entity
         Public Property Position As Point3d
+
+        Public Sub New()
+        End Sub
+
+        Public Sub New(ByVal position As Point3d)
+            Me.Position = position
+        End Sub
 
         Public Overrides ReadOnly Property DxfName As String = "POINT"
 

@@ -350,6 +350,12 @@ Namespace Autodesk.AutoCAD.Geometry
             End Get
         End Property
 
+        Public ReadOnly Property MidPoint As Point3d
+            Get
+                Return EvaluatePoint(0.5)
+            End Get
+        End Property
+
         Public Function EvaluatePoint(ByVal parameter As Double) As Point3d
             Return StartPoint + (EndPoint - StartPoint) * parameter
         End Function

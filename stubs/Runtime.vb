@@ -45,6 +45,13 @@ Namespace Autodesk.AutoCAD.Runtime
             If format = DatabaseServices.DistanceUnitFormat.Decimal Then Return value.ToString("F" & precision, Globalization.CultureInfo.InvariantCulture)
             Throw New Exception(ErrorStatus.InvalidInput)
         End Function
+
+        ''' <summary>A distance written in decimal units.</summary>
+        Public Shared Function StringToDistance(ByVal distance As String) As Double
+            Dim value As Double
+            If Not Double.TryParse(distance.Trim(), Globalization.NumberStyles.Float, Globalization.CultureInfo.InvariantCulture, value) Then Throw New Exception(ErrorStatus.InvalidInput)
+            Return value
+        End Function
     End Class
 
     Public Enum LispDataType

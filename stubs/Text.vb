@@ -6,6 +6,23 @@ Imports Autodesk.AutoCAD.Geometry
 
 Namespace Autodesk.AutoCAD.DatabaseServices
 
+    Public Enum TextHorizontalMode
+        TextLeft = 0
+        TextCenter = 1
+        TextRight = 2
+        TextAlign = 3
+        TextMid = 4
+        TextFit = 5
+    End Enum
+
+    Public Enum TextVerticalMode
+        TextBase = 0
+        TextBottom = 1
+        TextVerticalMid = 2
+        TextTop = 3
+    End Enum
+
+    ''' <summary>Left and baseline text sits at Position; any other alignment at AlignmentPoint.</summary>
     Public Class DBText
         Inherits Entity
         Public Property Position As Point3d
@@ -14,6 +31,15 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         Public Property Height As Double = 0.2
         Public Property Rotation As Double
         Public Property WidthFactor As Double = 1
+        Public Property HorizontalMode As TextHorizontalMode
+        Public Property VerticalMode As TextVerticalMode
+        Public Property TextStyleId As ObjectId
+
+        Private ReadOnly Property Aligned As Boolean
+            Get
+                Return HorizontalMode <> TextHorizontalMode.TextLeft OrElse VerticalMode <> TextVerticalMode.TextBase
+            End Get
+        End Property
 
         Public Overrides ReadOnly Property DxfName As String = "TEXT"
 
@@ -29,9 +55,15 @@ Namespace Autodesk.AutoCAD.DatabaseServices
             AlignmentPoint = AlignmentPoint.TransformBy(transform)
         End Sub
 
-        ''' <summary>Each character is as wide as the height times the width factor.</summary>
+        ''' <summary>Each character is as wide as the height times the width factor; the box is placed
+        ''' by the alignment.</summary>
         Friend Overrides Function ExtentPoints() As IEnumerable(Of Point3d)
-            Return TextBox(Position, TextString.Length * Height * WidthFactor, Height, Rotation)
+            Dim width As Double = TextString.Length * Height * WidthFactor
+            If Not Aligned Then Return TextBox(Position, width, Height, Rotation)
+            Dim dx As Double = If(HorizontalMode = TextHorizontalMode.TextRight, -width, If(HorizontalMode = TextHorizontalMode.TextLeft, 0, -width / 2))
+            Dim dy As Double = If(VerticalMode = TextVerticalMode.TextTop, -Height, If(VerticalMode = TextVerticalMode.TextVerticalMid OrElse HorizontalMode = TextHorizontalMode.TextMid, -Height / 2, 0))
+            Dim along As New Vector3d(Math.Cos(Rotation), Math.Sin(Rotation), 0), up As New Vector3d(-Math.Sin(Rotation), Math.Cos(Rotation), 0)
+            Return TextBox(AlignmentPoint + along * dx + up * dy, width, Height, Rotation)
         End Function
 
         Friend Shared Function TextBox(ByVal corner As Point3d, ByVal width As Double, ByVal height As Double, ByVal rotation As Double) As IEnumerable(Of Point3d)
@@ -41,7 +73,13 @@ Namespace Autodesk.AutoCAD.DatabaseServices
 
         Friend Overrides Sub WriteProperties(ByVal props As List(Of String))
             MyBase.WriteProperties(props)
-            props.Add("position=" & Pt(Position))
+            If Aligned Then
+                props.Add("alignment=" & Pt(AlignmentPoint))
+                props.Add("halign=" & HorizontalMode.ToString().Substring(4).ToLowerInvariant())
+                props.Add("valign=" & VerticalMode.ToString().Replace("TextVertical", "").Replace("Text", "").ToLowerInvariant())
+            Else
+                props.Add("position=" & Pt(Position))
+            End If
             props.Add("text=" & TextString)
             props.Add("height=" & Num(Height))
             If Rotation <> 0 Then props.Add("rotation=" & Num(Rotation * 180 / Math.PI))
@@ -50,6 +88,9 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         Friend Overrides Function ReadProperty(ByVal key As String, ByVal value As String) As Boolean
             Select Case key
                 Case "position" : Position = ParsePoint(value)
+                Case "alignment" : AlignmentPoint = ParsePoint(value)
+                Case "halign" : HorizontalMode = CType([Enum].Parse(GetType(TextHorizontalMode), "Text" & value, True), TextHorizontalMode)
+                Case "valign" : VerticalMode = If(value.Equals("mid", StringComparison.OrdinalIgnoreCase), TextVerticalMode.TextVerticalMid, CType([Enum].Parse(GetType(TextVerticalMode), "Text" & value, True), TextVerticalMode))
                 Case "text" : TextString = value
                 Case "height" : Height = Double.Parse(value, CultureInfo.InvariantCulture)
                 Case "rotation" : Rotation = Double.Parse(value, CultureInfo.InvariantCulture) * Math.PI / 180
@@ -67,6 +108,25 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         Public Property Rotation As Double
 
         Public Overrides ReadOnly Property DxfName As String = "MTEXT"
+
+        ''' <summary>The contents without formatting: paragraph breaks become new lines.</summary>
+        Public ReadOnly Property Text As String
+            Get
+                Return Contents.Replace("\P", vbCrLf).Replace("{", "").Replace("}", "")
+            End Get
+        End Property
+
+        ''' <summary>Takes plain text, or the text of a simple RTF document.</summary>
+        Public Function SetContentsRtf(ByVal rtf As String) As Boolean
+            If Not rtf.TrimStart().StartsWith("{\rtf") Then
+                Contents = rtf
+            Else
+                Dim body As String = System.Text.RegularExpressions.Regex.Replace(rtf, "\\par\b ?", "\P")
+                body = System.Text.RegularExpressions.Regex.Replace(body, "\\[a-z]+-?\d* ?|[{}]|\{\\\*[^}]*\}", "")
+                Contents = body.Trim()
+            End If
+            Return True
+        End Function
 
         Friend Overrides Function PickPoint() As Point3d
             Return Location
@@ -114,8 +174,15 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         Public Property Rotation As Double
         Public Property ScaleFactors As Scale3d = New Scale3d(1, 1, 1)
         Public Property Name As String = ""
+        Public ReadOnly Property AttributeCollection As New AttributeCollection()
 
         Public Overrides ReadOnly Property DxfName As String = "INSERT"
+
+        Friend ReadOnly Property Attributes As IEnumerable(Of AttributeReference)
+            Get
+                Return AttributeCollection.Select(Function(id) CType(id.Target, AttributeReference))
+            End Get
+        End Property
 
         Friend Overrides Function PickPoint() As Point3d
             Return Position
@@ -138,6 +205,9 @@ Namespace Autodesk.AutoCAD.DatabaseServices
             ScaleFactors = New Scale3d(ScaleFactors.X * factor, ScaleFactors.Y * factor, ScaleFactors.Z * factor)
             Rotation = Math.Atan2(direction.Y, direction.X)
             Position = Position.TransformBy(transform)
+            For Each attribute As AttributeReference In Attributes
+                attribute.TransformBy(transform)
+            Next
         End Sub
 
         ''' <summary>The block's entities as inserted; an empty or unknown block gives its position.</summary>
@@ -167,6 +237,39 @@ Namespace Autodesk.AutoCAD.DatabaseServices
                 Case Else : Return MyBase.ReadProperty(key, value)
             End Select
             Return True
+        End Function
+    End Class
+
+End Namespace
+
+Namespace Autodesk.AutoCAD.DatabaseServices
+
+    ''' <summary>An attribute of a block reference; in the drawing file an ATTRIB line belongs to the
+    ''' INSERT line before it.</summary>
+    Public Class AttributeReference
+        Inherits DBText
+        Public Property Tag As String = ""
+
+        Public Overrides ReadOnly Property DxfName As String = "ATTRIB"
+
+        Friend Overrides Sub WriteProperties(ByVal props As List(Of String))
+            MyBase.WriteProperties(props)
+            props.Add("tag=" & Tag)
+        End Sub
+
+        Friend Overrides Function ReadProperty(ByVal key As String, ByVal value As String) As Boolean
+            If key <> "tag" Then Return MyBase.ReadProperty(key, value)
+            Tag = value
+            Return True
+        End Function
+    End Class
+
+    Public Class AttributeCollection
+        Inherits Collections.ObjectModel.Collection(Of ObjectId)
+
+        Public Function AppendAttribute(ByVal attribute As AttributeReference) As ObjectId
+            Add(attribute.ObjectId)
+            Return attribute.ObjectId
         End Function
     End Class
 

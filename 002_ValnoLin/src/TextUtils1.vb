@@ -91,7 +91,8 @@ Public Class TextUtils1
         'Get current system settings
         Dim currElevation As Double = CDbl(Application.GetSystemVariable("ELEVATION"))
         Dim currLayer As String = CStr(Application.GetSystemVariable("CLAYER"))
-        Dim currColor As Short = CShort(Application.GetSystemVariable("CECOLOR"))
+        Dim ceColor As String = Application.GetSystemVariable("CECOLOR")
+        Dim currColor As Short = If(IsNumeric(ceColor), CShort(ceColor), If(ceColor.ToUpper() = "BYBLOCK", 0S, 256S))
         ' ELEVATION is used here as a scale factor on DIMTXT. For example, DIMTXT 2.5 with
         ' ELEVATION 100 gives a height of 250. An elevation of 0 gives a height of 0.
         Dim defTextHeight As Double = CDbl(Application.GetSystemVariable("DIMTXT")) * currElevation

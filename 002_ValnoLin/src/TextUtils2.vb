@@ -519,7 +519,7 @@ Public Class TextUtils2
                 numSelObjs += 1
 
                 Dim myID As ObjectId = res2.ObjectId
-                Dim teststr As String = res2.GetType().Name
+                Dim teststr As String = myT.GetObject(res2.ObjectId, OpenMode.ForRead, True).GetType().Name
 
                 'get object type for individual and perform mod
                 Select Case teststr

@@ -1,4 +1,3 @@
-Imports Microsoft.VisualBasic
 Imports System.Math
 Imports System
 Imports System.Windows.Forms

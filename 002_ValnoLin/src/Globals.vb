@@ -1,0 +1,148 @@
+''' <summary>Fixed texts of PXC_TB (TextBoxes) and PXC_DI (Divide): keywords, tags, system variable and command names, prompts and messages.</summary>
+Public Module Globals
+
+    ' ---- PXC_TB (TextBoxes) ----
+
+    ' Style keywords. StringResult returns them as written here; their first letters differ.
+    Public Const TEXTSTYLE1 As String = "Square"
+    Public Const TEXTSTYLE2 As String = "Rounded"
+    Public Const TEXTSTYLE3 As String = "Crossed"
+    ' Ends PXC_TB without drawing.
+    Public Const TEXTSTYLE9 As String = "Exit"
+    ' Default style of the first run. Not TEXTSTYLE1, which TB swaps for TEXTSTYLE9.
+    Public Const STYLE_SAVE1 As String = TEXTSTYLE2
+
+    ' Tags of the chosen style: STYLE1 draws TextBox3*, STYLE2 TextBox2*, STYLE3 TextBox1*.
+    Public Const STYLE1 As String = "STYLE_SQUARE"
+    Public Const STYLE2 As String = "STYLE_ROUNDED"
+    Public Const STYLE3 As String = "STYLE_CROSSED"
+
+    ' Variant keywords; their first letters differ. TEXTTYPE1 maps to no variant, so nothing is drawn for it.
+    Public Const TEXTTYPE1 As String = "Blank"
+    Public Const TEXTTYPE2 As String = "Large"
+    Public Const TEXTTYPE3 As String = "Narrow"
+    Public Const TEXTTYPE4 As String = "Standard"
+    ' Not offered as a keyword; TB ends when the variant answer is this.
+    Public Const TEXTTYPE9 As String = "Exit"
+    ' Default variant of the first run; offered for every style.
+    Public Const TEXTTYPE_SAVE1 As String = TEXTTYPE4
+
+    ' Tags of the chosen variant.
+    Public Const TEXTTYPE21 As String = "VARIANT_LARGE"
+    Public Const TEXTTYPE31 As String = "VARIANT_NARROW"
+    Public Const TEXTTYPE41 As String = "VARIANT_STANDARD"
+    Public Const TEXTTYPE91 As String = "VARIANT_EXIT"
+
+    ' Keywords of the first-corner prompt: pick a text to frame, or abort.
+    Public Const PROMPTC1 As String = "Text"
+    Public Const PROMPTC3 As String = "Exit"
+    ' The abort keyword as tested; the same text as PROMPTC3.
+    Public Const PROMPTC12 As String = PROMPTC3
+    ' Default when PROMPTC1 is offered.
+    Public Const PROMPTC18 As String = PROMPTC1
+    ' Default when only PROMPTC3 is offered.
+    Public Const PROMPTC3L1 As String = PROMPTC3
+
+    ' Keyword of the text selection prompt that stops PXC_TB.
+    Public Const CANCEL_UC As String = "Cancel"
+
+    ' Runtime type names (GetType().Name) of the two text entities.
+    Public Const PARAMETER_DBText As String = "DBText"
+    Public Const PARAMETER_MText As String = "MText"
+
+    ' Prompts. AutoCAD adds the keywords and the default before the final colon.
+    Public Const STYLE_SELECT As String = "Select the frame style: "
+    Public Const TEXTTYPE_SELECT As String = "Select the frame variant: "
+    Public Const PROMPTC19 As String = "Specify first corner: "
+    Public Const PROMPTC20 As String = "Specify opposite corner: "
+    Public Const SELECT_TEXT As String = "Select text to frame: "
+
+    ' Messages. No braces, because WriteMessage may format them.
+    Public Const INVALID_COMMAND As String = "The object must be a single-line or multiline text."
+    Public Const COMMAND_CANCELLED As String = "Command cancelled."
+    ' Shown alone or followed by the prompt status.
+    Public Const PROMPT_ERROR As String = "Invalid input. "
+    ' Followed by the type name and "]".
+    Public Const PROMPT_ERROR2 As String = "The selected object is not text ["
+    ' Caption of the message box that shows an exception.
+    Public Const TITLE_TXT As String = "ValnoLin error"
+
+    ' ---- PXC_DI (Divide) ----
+
+    ' System variables. The point display mode and size are set when they are 0, so the points show.
+    Public Const sysDIMAUNIT As String = "PDMODE"
+    Public Const sysUNITMODE As String = "PDMODE"
+    Public Const sysDIMUNIT As String = "PDSIZE"
+    Public Const sysUNITS As String = "PDSIZE"
+    ' Decimal places of the rounding.
+    Public Const sysLUPREC As String = "LUPREC"
+    ' Command echo: 0 while DIVIDE runs through acedCmd, 1 afterwards.
+    Public Const sysMEASUREMENT As String = "CMDECHO"
+
+    ' Host commands: UCS gets "w" before the point run and "p" after it; DIVIDE gets the object and the count.
+    Public Const _repeat_cmd As String = "_.UCS"
+    Public Const _fontLinear As String = "_.DIVIDE"
+
+    ' Mode keywords; the default is Points.
+    Public Const __points As String = "Points"
+    Public Const __objects As String = "Objects"
+    Public Const _curdefdivide As String = __points
+
+    ' Tags of the running mode; they differ.
+    Public Const p_di_point As String = "DividePoints"
+    Public Const p_di_entity As String = "DivideObject"
+
+    ' Method keywords; the default is Integer.
+    Public Const _integer_variable As String = "Integer"
+    Public Const _distance_variable As String = "Distance"
+    Public Const _curdef_S_DIVIDE As String = _integer_variable
+
+    ' Keywords after each result: ask again, or keep the result. Enter keeps it.
+    Public Const __repeat_divide As String = "Repeat"
+    Public Const _cancel_option As String = "Exit"
+    Public Const _enter_var As String = _cancel_option
+    Public Const __exit As String = _cancel_option
+
+    ' Prompts. AutoCAD adds the keywords and the default before the final colon.
+    Public Const _keyword_divide As String = "Select what to divide: "
+    Public Const _select_method As String = "Divide by number of segments or by distance: "
+    Public Const _select_quantity As String = "Divide again or keep this result: "
+    Public Const _select_distance As String = "Specify the segment distance: "
+    Public Const _select_point As String = "Specify first point: "
+    Public Const _select_second_point As String = "Specify second point: "
+    Public Const _first_entity_selection As String = "Select an object to divide: "
+    ' _point_divide, the length, then _enter_integer or _enter_length.
+    Public Const _point_divide As String = "The length is "
+    Public Const _enter_integer As String = ". Enter the number of segments: "
+    Public Const _enter_length As String = ". Enter the segment distance: "
+    ' Retry of the count: _pXC_integer_message, the length, _pXC_integer_message2.
+    Public Const _pXC_integer_message As String = "The length is "
+    Public Const _pXC_integer_message2 As String = ". Enter a whole number of segments from 2 up to the length: "
+    ' Retry of the distance: message, half the length, message2, the length, __new_length_message.
+    Public Const _pXC_distance_message As String = "The distance must be at most "
+    Public Const _pXC_distance_message2 As String = ", half of the length "
+    Public Const __new_length_message As String = ". Enter the segment distance: "
+
+    ' Result line: {0} count, {1} _segment or _segments, {2} segment distance, {3} length. It ends
+    ' the line, because the Repeat/Exit prompt follows at once.
+    Public Const _select_quantity_again As String = "{0} {1} of {2} along a length of {3}." & Microsoft.VisualBasic.Constants.vbLf
+    Public Const _segment As String = "segment"
+    Public Const _segments As String = "segments"
+
+    ' Messages. No braces, because WriteMessage may format them.
+    Public Const _cancel_PXC_DI As String = "PXC_DI cancelled."
+    ' Shown alone or followed by the prompt status.
+    Public Const _invalid_PXC_DI As String = "Invalid input in PXC_DI. "
+    Public Const _result_string As String = "Unexpected prompt status: "
+    Public Const _cancel_PXC_DIV_int_break As String = "Division cancelled."
+    Public Const _PXC_DI_cancel_integer As String = "Number of segments cancelled."
+    Public Const _invaild_entry_pXC_DI_integer As String = "The number of segments is not valid."
+    Public Const _cancel_PXC_DI_distance As String = "Segment distance cancelled."
+    Public Const _invalid_entry_pXC_DI_distance As String = "The segment distance is not valid."
+    Public Const _find_trim_pXC_DI_entity_first_selection As String = "Object selection cancelled."
+    ' Followed by the type name and "]".
+    Public Const _invalid_divide_selection As String = "This object cannot be divided ["
+    ' Caption of the message box that shows an exception.
+    Public Const _error_caption As String = "ValnoLin error"
+
+End Module
