@@ -454,7 +454,7 @@ Namespace Autodesk.AutoCAD.EditorInput
 
         ''' <summary>A keyword, or Enter for the default keyword.</summary>
         Public Function GetKeywords(ByVal options As PromptKeywordOptions) As PromptResult
-            Return Prompt(options.Shown(options.Keywords.Default), Nothing, New PromptResult(PromptStatus.Cancel, Nothing),
+            Return Prompt(options.Shown(If(options.AppendKeywordsToMessage, options.Keywords.Default, Nothing)), Nothing, New PromptResult(PromptStatus.Cancel, Nothing),
                 Function(answer)
                     If answer.Trim() = "" Then
                         If options.Keywords.Default IsNot Nothing Then Return New PromptResult(PromptStatus.OK, options.Keywords.Default)
