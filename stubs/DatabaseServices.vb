@@ -173,13 +173,51 @@ Namespace Autodesk.AutoCAD.DatabaseServices
             End SyncLock
         End Function
 
-        Public Function GetEnumerator() As IEnumerator(Of TypedValue) Implements IEnumerable(Of TypedValue).GetEnumerator
-            Return values.GetEnumerator()
+        Public Function GetEnumerator() As ResultBufferEnumerator
+            Return New ResultBufferEnumerator(values)
+        End Function
+
+        Private Function GetTypedEnumerator() As IEnumerator(Of TypedValue) Implements IEnumerable(Of TypedValue).GetEnumerator
+            Return GetEnumerator()
         End Function
 
         Private Function GetEnumerator1() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return values.GetEnumerator()
+            Return GetEnumerator()
         End Function
+
+        Public Sub Dispose() Implements IDisposable.Dispose
+        End Sub
+    End Class
+
+    Public Class ResultBufferEnumerator
+        Implements IEnumerator(Of TypedValue)
+        Private ReadOnly values As List(Of TypedValue)
+        Private index As Integer = -1
+
+        Friend Sub New(ByVal values As List(Of TypedValue))
+            Me.values = values
+        End Sub
+
+        Public ReadOnly Property Current As TypedValue Implements IEnumerator(Of TypedValue).Current
+            Get
+                Return values(index)
+            End Get
+        End Property
+
+        Private ReadOnly Property Current1 As Object Implements IEnumerator.Current
+            Get
+                Return Current
+            End Get
+        End Property
+
+        Public Function MoveNext() As Boolean Implements IEnumerator.MoveNext
+            index += 1
+            Return index < values.Count
+        End Function
+
+        Public Sub Reset() Implements IEnumerator.Reset
+            index = -1
+        End Sub
 
         Public Sub Dispose() Implements IDisposable.Dispose
         End Sub
@@ -187,6 +225,55 @@ Namespace Autodesk.AutoCAD.DatabaseServices
 
     Public Class DBObject
         Implements IDisposable
+
+        ''' <summary>Extended data by registered application, in the order the applications came.</summary>
+        Private xdataByApp As New List(Of KeyValuePair(Of String, List(Of TypedValue)))
+
+        ''' <summary>All the extended data: each application's name (1001) followed by its values.
+        ''' Setting it replaces the data of each application the buffer names; an application named
+        ''' with no values loses its data. Each application must be registered.</summary>
+        Public Property XData As ResultBuffer
+            Get
+                If xdataByApp.Count = 0 Then Return Nothing
+                Dim rb As New ResultBuffer()
+                For Each app As KeyValuePair(Of String, List(Of TypedValue)) In xdataByApp
+                    rb.Add(New TypedValue(DxfCode.ExtendedDataRegAppName, app.Key))
+                    app.Value.ForEach(AddressOf rb.Add)
+                Next
+                Return rb
+            End Get
+            Set(ByVal value As ResultBuffer)
+                Dim groups As New List(Of KeyValuePair(Of String, List(Of TypedValue)))
+                For Each tv As TypedValue In value.AsArray()
+                    If tv.TypeCode = DxfCode.ExtendedDataRegAppName Then
+                        groups.Add(New KeyValuePair(Of String, List(Of TypedValue))(CStr(tv.Value), New List(Of TypedValue)))
+                    ElseIf groups.Count = 0 OrElse tv.TypeCode < 1000 Then
+                        Throw New Runtime.Exception(ErrorStatus.InvalidInput)
+                    Else
+                        groups(groups.Count - 1).Value.Add(tv)
+                    End If
+                Next
+                For Each group As KeyValuePair(Of String, List(Of TypedValue)) In groups
+                    If Database IsNot Nothing AndAlso Not Database.RegAppTable().Has(group.Key) Then Throw New Runtime.Exception(ErrorStatus.RegAppIdNotFound)
+                    Dim index As Integer = xdataByApp.FindIndex(Function(a) String.Equals(a.Key, group.Key, StringComparison.OrdinalIgnoreCase))
+                    If group.Value.Count = 0 Then
+                        If index >= 0 Then xdataByApp.RemoveAt(index)
+                    ElseIf index >= 0 Then
+                        xdataByApp(index) = group
+                    Else
+                        xdataByApp.Add(group)
+                    End If
+                Next
+            End Set
+        End Property
+
+        Public Function GetXDataForApplication(ByVal applicationName As String) As ResultBuffer
+            Dim app As KeyValuePair(Of String, List(Of TypedValue)) = xdataByApp.FirstOrDefault(Function(a) String.Equals(a.Key, applicationName, StringComparison.OrdinalIgnoreCase))
+            If app.Key Is Nothing Then Return Nothing
+            Dim rb As New ResultBuffer(New TypedValue(DxfCode.ExtendedDataRegAppName, app.Key))
+            app.Value.ForEach(AddressOf rb.Add)
+            Return rb
+        End Function
 
         Public ReadOnly Property Database As Database
         Public ReadOnly Property Handle As Handle
@@ -217,6 +304,7 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         ''' <summary>A copy that belongs to no database yet.</summary>
         Public Overridable Function Clone() As Object
             Dim copy As DBObject = CType(MemberwiseClone(), DBObject)
+            copy.xdataByApp = New List(Of KeyValuePair(Of String, List(Of TypedValue)))(xdataByApp)
             copy._Database = Nothing
             copy._Handle = New Handle(0)
             copy._IsErased = False
@@ -433,12 +521,35 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         Friend Overridable Sub WriteProperties(ByVal props As List(Of String))
             props.Add("layer=" & Layer)
             If Not Color.IsByLayer Then props.Add("colour=" & Color.ToString())
+            If XData IsNot Nothing Then props.Add("xdata=" & String.Join("/", XData.AsArray().Select(Function(tv) If(tv.TypeCode = DxfCode.ExtendedDataRegAppName, ";" & CStr(tv.Value), tv.TypeCode & ":" & If(TypeOf tv.Value Is Point3d, Pt(CType(tv.Value, Point3d)), Convert.ToString(tv.Value, CultureInfo.InvariantCulture))))).Replace("/;", ";").Substring(1))
+        End Sub
+
+        ''' <summary>Extended data in the drawing file: APP/code:value/...;APP2/...</summary>
+        Private Sub ReadXData(ByVal text As String)
+            Dim rb As New ResultBuffer()
+            For Each group As String In text.Split(";"c)
+                Dim items As String() = group.Split("/"c)
+                rb.Add(New TypedValue(DxfCode.ExtendedDataRegAppName, items(0)))
+                For Each item As String In items.Skip(1)
+                    Dim code As Integer = CInt(item.Substring(0, item.IndexOf(":"c)))
+                    Dim value As String = item.Substring(item.IndexOf(":"c) + 1)
+                    Select Case code
+                        Case 1010 To 1013 : rb.Add(New TypedValue(code, ParsePoint(value)))
+                        Case 1040 To 1042 : rb.Add(New TypedValue(code, Double.Parse(value, CultureInfo.InvariantCulture)))
+                        Case 1070 : rb.Add(New TypedValue(code, Short.Parse(value, CultureInfo.InvariantCulture)))
+                        Case 1071 : rb.Add(New TypedValue(code, Integer.Parse(value, CultureInfo.InvariantCulture)))
+                        Case Else : rb.Add(New TypedValue(code, value))
+                    End Select
+                Next
+            Next
+            XData = rb
         End Sub
 
         Friend Overridable Function ReadProperty(ByVal key As String, ByVal value As String) As Boolean
             Select Case key
                 Case "layer" : Layer = value
                 Case "colour", "color" : Color = ParseColor(value)
+                Case "xdata" : ReadXData(value)
                 Case Else : Return False
             End Select
             Return True
@@ -472,6 +583,12 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         Inherits Entity
         Public Overrides ReadOnly Property DxfName As String = "VIEWPORT"
         Public Property CenterPoint As Point3d
+        Public Property CustomScale As Double = 1
+
+        ''' <summary>Layers are frozen in a viewport only when frozen in the drawing here.</summary>
+        Public Function IsLayerFrozenInViewport(ByVal layerId As ObjectId) As Boolean
+            Return CType(layerId.GetObject(OpenMode.ForRead), LayerTableRecord).IsFrozen
+        End Function
 
         Public Overrides Sub TransformBy(ByVal transform As Matrix3d)
             CenterPoint = CenterPoint.TransformBy(transform)
@@ -484,6 +601,11 @@ Namespace Autodesk.AutoCAD.DatabaseServices
 
     Public Class Transaction
         Implements IDisposable
+        Public ReadOnly Property TransactionManager As TransactionManager
+
+        Friend Sub New(ByVal manager As TransactionManager)
+            TransactionManager = manager
+        End Sub
 
         Public Function GetObject(ByVal id As ObjectId, ByVal mode As OpenMode) As DBObject
             Return id.GetObject(mode)
@@ -510,7 +632,7 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         Implements IDisposable
 
         Public Function StartTransaction() As Transaction
-            Return New Transaction()
+            Return New Transaction(Me)
         End Function
 
         Public Function GetObject(ByVal id As ObjectId, ByVal mode As OpenMode) As DBObject
@@ -520,6 +642,9 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         Public Function GetObject(ByVal id As ObjectId, ByVal mode As OpenMode, ByVal openErased As Boolean) As DBObject
             Return id.GetObject(mode)
         End Function
+
+        Public Sub AddNewlyCreatedDBObject(ByVal obj As DBObject, ByVal add As Boolean)
+        End Sub
 
         Public Sub Dispose() Implements IDisposable.Dispose
         End Sub
@@ -557,6 +682,7 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         Implements IDisposable
 
         Private nextHandle As Long = 1
+        Private ReadOnly byHandle As New Dictionary(Of Long, DBObject)
         Public ReadOnly Property TransactionManager As New TransactionManager()
         Public ReadOnly Property LayerTableId As ObjectId
         Public ReadOnly Property TextStyleTableId As ObjectId
@@ -585,8 +711,16 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         Friend Function AddObject(ByVal obj As DBObject, ByVal owner As ObjectId) As ObjectId
             If obj.Database IsNot Nothing Then Throw New Runtime.Exception(ErrorStatus.InvalidInput)
             obj.SetDatabase(Me, New Handle(nextHandle))
+            byHandle(nextHandle) = obj
             obj.OwnerId = owner
             nextHandle += 1
+            Return obj.ObjectId
+        End Function
+
+        ''' <summary>The object with this handle; a handle no object has throws, as AutoCAD does.</summary>
+        Public Function GetObjectId(ByVal createIfNotFound As Boolean, ByVal objHandle As Handle, ByVal identifier As Integer) As ObjectId
+            Dim obj As DBObject = Nothing
+            If Not byHandle.TryGetValue(objHandle.Value, obj) Then Throw New Runtime.Exception(ErrorStatus.UnknownHandle)
             Return obj.ObjectId
         End Function
 

@@ -23,6 +23,7 @@ Namespace AcadHost
             Dim types As Dictionary(Of String, Type) = EntityTypes()
             Dim number As Integer = 0
             Dim layers As New List(Of Dictionary(Of String, String))
+            Dim apps As New List(Of String)
             For Each line As String In File.ReadAllLines(path)
                 number += 1
                 If line.Trim() = "" OrElse line.TrimStart().StartsWith(";") Then Continue For
@@ -41,6 +42,7 @@ Namespace AcadHost
                         If pair.Key <> "handle" AndAlso Not ent.ReadProperty(pair.Key, pair.Value) Then Throw New InvalidDataException(path & ":" & number & ": unknown property " & pair.Key)
                     Next
                     layers.Add(New Dictionary(Of String, String) From {{"name", ent.Layer}})
+                    If ent.XData IsNot Nothing Then apps.AddRange(ent.XData.AsArray().Where(Function(tv) tv.TypeCode = DxfCode.ExtendedDataRegAppName).Select(Function(tv) CStr(tv.Value)))
                     Dim owner As BlockReference = db.ModelSpace().Entities.OfType(Of BlockReference)().LastOrDefault()
                     If TypeOf ent Is AttributeReference Then
                         If owner Is Nothing Then Throw New InvalidDataException(path & ":" & number & ": ATTRIB without an INSERT before it")
@@ -53,7 +55,11 @@ Namespace AcadHost
                     Throw New InvalidDataException(path & ":" & number & ": unknown object " & kind)
                 End If
             Next
-            ' Layers are added after the entities, so that entities take the handles from B on.
+            ' Layers and the applications of extended data are added after the entities, so that
+            ' entities take the handles from B on.
+            For Each app As String In apps.Distinct(StringComparer.OrdinalIgnoreCase)
+                If Not db.RegAppTable().Has(app) Then db.RegAppTable().Add(New RegAppTableRecord With {.Name = app})
+            Next
             For Each pairs As Dictionary(Of String, String) In layers
                 Dim layer As LayerTableRecord = TryCast(db.LayerTable().Find(pairs("name")), LayerTableRecord)
                 If layer Is Nothing Then

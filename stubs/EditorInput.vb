@@ -625,6 +625,11 @@ Namespace Autodesk.AutoCAD.EditorInput
         ''' <summary>ALL, P (the previous set) or handles; only what the filter and options allow is kept.
         ''' A keyword raises KeywordInput and the prompt goes on.</summary>
         Public Function GetSelection(ByVal options As PromptSelectionOptions, ByVal filter As SelectionFilter) As PromptSelectionResult
+            If UsesPickSet AndAlso ImpliedSelection.Any(Function(id) Not id.IsErased) Then
+                Dim picked As List(Of ObjectId) = ImpliedSelection.Where(Function(id) Not id.IsErased AndAlso Allowed(CType(id.Target, Entity), options, filter)).ToList()
+                ImpliedSelection = {}
+                If picked.Count > 0 Then Return New PromptSelectionResult(PromptStatus.OK, New SelectionSet(picked))
+            End If
             Dim message As String = If(options.MessageForAdding, "Select objects: ")
             If options.Keywords.Count > 0 Then message = message.TrimEnd(":"c, " "c) & " [" & options.Keywords.Display() & "]: "
             Do
@@ -655,6 +660,36 @@ Namespace Autodesk.AutoCAD.EditorInput
                 Return New PromptSelectionResult(PromptStatus.OK, New SelectionSet(kept))
             Loop
         End Function
+
+        ''' <summary>The pickfirst set: objects selected before a command. The host clears it when a
+        ''' command that doesn't use it starts, and after a command without the Redraw flag.</summary>
+        Friend Property ImpliedSelection As ObjectId() = {}
+        ''' <summary>Set by the host while a command with the UsePickSet flag runs.</summary>
+        Friend Property UsesPickSet As Boolean
+
+        Public Function SelectImplied() As PromptSelectionResult
+            Dim kept As ObjectId() = ImpliedSelection.Where(Function(id) Not id.IsErased).ToArray()
+            Return New PromptSelectionResult(If(kept.Length = 0, PromptStatus.Error, PromptStatus.OK), If(kept.Length = 0, Nothing, New SelectionSet(kept)))
+        End Function
+
+        Public Sub SetImpliedSelection(ByVal selectedObjects As ObjectId())
+            ImpliedSelection = selectedObjects.ToArray()
+        End Sub
+
+        ''' <summary>Every entity of the drawing that the filter allows; Error when none.</summary>
+        Public Function SelectAll(ByVal filter As SelectionFilter) As PromptSelectionResult
+            Dim kept As List(Of ObjectId) = ownDocument.Database.ModelSpace().Entities.Where(Function(e) Not e.IsErased AndAlso (filter Is Nothing OrElse AcadHost.Filter.Matches(e, filter.Values))).Select(Function(e) e.ObjectId).ToList()
+            Return New PromptSelectionResult(If(kept.Count = 0, PromptStatus.Error, PromptStatus.OK), If(kept.Count = 0, Nothing, New SelectionSet(kept)))
+        End Function
+
+        Public Function SelectAll() As PromptSelectionResult
+            Return SelectAll(Nothing)
+        End Function
+
+        Public Sub Regen()
+            AcadHost.Output.StartLine()
+            AcadHost.Output.WriteLine("Regenerating model.")
+        End Sub
 
         Public Function GetSelection(ByVal options As PromptSelectionOptions) As PromptSelectionResult
             Return GetSelection(options, Nothing)

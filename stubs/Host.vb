@@ -33,6 +33,7 @@ Namespace AcadHost
         End Sub
 
         Private Shared ReadOnly commands As New Dictionary(Of String, MethodInfo)(StringComparer.OrdinalIgnoreCase)
+        Private Shared ReadOnly flagsOf As New Dictionary(Of MethodInfo, CommandFlags)
         Private Shared ReadOnly lispFunctions As New Dictionary(Of String, MethodInfo)(StringComparer.OrdinalIgnoreCase)
         Private Shared ReadOnly instances As New Dictionary(Of Type, Object)
         Private Shared ReadOnly loaded As New HashSet(Of Assembly)
@@ -78,6 +79,7 @@ Namespace AcadHost
                 For Each method As MethodInfo In type.GetMethods(BindingFlags.Public Or BindingFlags.NonPublic Or BindingFlags.Static Or BindingFlags.Instance Or BindingFlags.DeclaredOnly)
                     For Each attribute As CommandMethodAttribute In method.GetCustomAttributes(GetType(CommandMethodAttribute), False)
                         commands(attribute.GlobalName) = method
+                        flagsOf(method) = attribute.Flags
                     Next
                     For Each attribute As LispFunctionAttribute In method.GetCustomAttributes(GetType(LispFunctionAttribute), False)
                         lispFunctions(attribute.GlobalName) = method
@@ -193,7 +195,13 @@ Namespace AcadHost
             Return instances(method.DeclaringType)
         End Function
 
+        ''' <summary>Runs a command. One that doesn't use the pickfirst set clears it first; one
+        ''' without the Redraw flag clears it when it ends.</summary>
         Private Shared Sub RunCommand(ByVal method As MethodInfo)
+            Dim editor As Autodesk.AutoCAD.EditorInput.Editor = Application.DocumentManager.MdiActiveDocument.Editor
+            Dim flags As CommandFlags = flagsOf(method)
+            If (flags And CommandFlags.UsePickSet) = 0 Then editor.ImpliedSelection = {}
+            editor.UsesPickSet = (flags And CommandFlags.UsePickSet) <> 0
             running = True
             cancelsAtEnd = 0
             Try
@@ -201,6 +209,8 @@ Namespace AcadHost
             Catch ex As TargetInvocationException
                 Report(ex.InnerException)
             Finally
+                editor.UsesPickSet = False
+                If (flags And CommandFlags.Redraw) = 0 Then editor.ImpliedSelection = {}
                 running = False
                 For i As Integer = deferred.Count - 1 To 0 Step -1
                     typed.AddFirst(SentMark & deferred(i))

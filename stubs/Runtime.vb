@@ -83,6 +83,8 @@ Namespace Autodesk.AutoCAD.Runtime
         WasErased = 13
         NotOpenForWrite = 37
         InvalidKey = 11
+        UnknownHandle = 96
+        RegAppIdNotFound = 123
     End Enum
 
     ''' <summary>AutoCAD's exception: its message is the error status' name.</summary>

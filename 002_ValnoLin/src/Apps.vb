@@ -485,7 +485,7 @@ Public Class Apps
         ' FileShare.ReadWrite lets the file be hashed while another process holds it open for
         ' writing.
         Using fileStream As System.IO.Stream = New System.IO.FileStream(filePath _
-           , System.IO.FileMode.Open, System.IO.FileAccess.Read, IO.FileShare.ReadWrite)
+           , System.IO.FileMode.Open, System.IO.FileAccess.Read, System.IO.FileShare.ReadWrite)
             hashValue = algorthim.ComputeHash(fileStream)
         End Using
         ' ToString gives pairs like "AB-01"; removing the dashes leaves "AB01". An MD5 gives 32
