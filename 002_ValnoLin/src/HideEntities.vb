@@ -126,7 +126,7 @@ Public Class HideEntities
                 ed.WriteMessage(bfj, Count, If(Count = 1, "", "s"))
 
             End If
-        Catch ex As Exception
+        Catch ex As System.Exception
             Message(ex)
         End Try
     End Sub
@@ -168,7 +168,7 @@ Public Class HideEntities
                 ed.WriteMessage(bgb + kRes.Status.ToString())
             End If
 
-        Catch ex As Exception
+        Catch ex As System.Exception
             Message(ex)
         End Try
     End Sub
@@ -323,7 +323,7 @@ Public Class HideEntities
                     If Count > 0 Then ed.WriteMessage(bhh, Count, If(Count = 1, "", "s"))
                 End Using
             End If
-        Catch ex As Exception
+        Catch ex As System.Exception
             Message(ex)
         End Try
     End Sub
@@ -478,7 +478,7 @@ Public Class HideEntities
             End If
             CommandLine.Command(bix, biz, bjb, "")
 
-        Catch ex As Exception
+        Catch ex As System.Exception
             Message(ex)
         End Try
     End Sub
@@ -574,7 +574,7 @@ Public Class HideEntities
                     End If
                 End Using
             End If
-        Catch ex As Exception
+        Catch ex As System.Exception
             Message(ex)
         End Try
     End Sub
@@ -621,7 +621,7 @@ Public Class HideEntities
                 ts.Dispose()
             End Using
 
-        Catch ex As Exception
+        Catch ex As System.Exception
             Message(ex)
         End Try
 
@@ -774,7 +774,7 @@ Public Class HideEntities
 
             End Using
 
-        Catch ex As Exception
+        Catch ex As System.Exception
             Message(ex)
         End Try
 
@@ -901,7 +901,7 @@ Public Class HideEntities
                 ts.Commit()
                 ts.Dispose()
             End Using
-        Catch ex As Exception
+        Catch ex As System.Exception
             Message(ex)
         End Try
     End Sub
@@ -928,7 +928,7 @@ Public Class HideEntities
                 ts.Commit()
                 ts.Dispose()
             End Using
-        Catch ex As Exception
+        Catch ex As System.Exception
             Message(ex)
         End Try
     End Sub
@@ -1024,7 +1024,7 @@ Public Class HideEntities
                 End Using
             End If
 
-        Catch ex As Exception
+        Catch ex As System.Exception
             Message(ex)
         End Try
     End Sub
@@ -1064,7 +1064,7 @@ Public Class HideEntities
     ''' Errors from showing the box are swallowed, so this can be called from Catch blocks without
     ''' throwing again.
     ''' </summary>
-    Public Shared Sub Message(ByVal ex As Exception)
+    Public Shared Sub Message(ByVal ex As System.Exception)
         Try
             System.Windows.Forms.MessageBox.Show(ex.ToString(), bmj, System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Error)
         Catch
