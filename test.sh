@@ -6,7 +6,7 @@ here=$(cd "$(dirname "$0")" && pwd)
 dotnet build "$here/tests/ValnoLin.Tests.vbproj" -nologo -v q -clp:ErrorsOnly
 cd "$here/tests/bin/Debug/net48"
 set +e
-MONO_IOMAP=all mono runner/xunit.console.exe ValnoLin.Tests.dll -parallel none -noshadow > xunit.log 2>&1
+MONO_IOMAP=all mono runner/xunit.console.exe ValnoLin.Tests.exe -parallel none -noshadow > xunit.log 2>&1
 status=$?
 set -e
 cat xunit.log

@@ -6,7 +6,7 @@ Public Class HostFixture
     Public Shared StatusAfterLoad As String
 
     Public Sub New()
-        Host.Start({GetType(ValnoLin.Apps).Assembly.Location})
+        Host.Start({GetType(ValnoLin.Apps).Assembly.Location, GetType(ValnoLin.NetUpdate).Assembly.Location})
         StatusAfterLoad = ValnoLin.Apps.status
     End Sub
 

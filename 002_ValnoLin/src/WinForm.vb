@@ -41,6 +41,10 @@ Partial Public Class WinForm
 
 
 #Region " Windows Form Designer "
+    Public Sub New()
+        InitializeComponent()
+    End Sub
+
     ''' <summary>
     ''' Entry point that runs the dialog as its own Windows Forms application.
     ''' </summary>
