@@ -286,12 +286,6 @@ Namespace Autodesk.AutoCAD.DatabaseServices
             End Get
         End Property
 
-        Public ReadOnly Property Id As ObjectId
-            Get
-                Return ObjectId
-            End Get
-        End Property
-
         Friend Sub SetDatabase(ByVal db As Database, ByVal handle As Handle)
             _Database = db
             _Handle = handle
@@ -313,9 +307,6 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         End Function
 
         Public Sub UpgradeOpen()
-        End Sub
-
-        Public Sub DowngradeOpen()
         End Sub
 
         Public Sub Dispose() Implements IDisposable.Dispose
@@ -392,8 +383,6 @@ Namespace Autodesk.AutoCAD.DatabaseServices
     Public Class TextStyleTableRecord
         Inherits SymbolTableRecord
         Public Property TextSize As Double
-        Public Property XScale As Double = 1
-        Public Property FileName As String = "txt"
     End Class
 
     Public Class RegAppTable
@@ -621,9 +610,6 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         Public Sub Commit()
         End Sub
 
-        Public Sub Abort()
-        End Sub
-
         Public Sub Dispose() Implements IDisposable.Dispose
         End Sub
     End Class
@@ -689,8 +675,6 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         Public ReadOnly Property BlockTableId As ObjectId
         Public ReadOnly Property RegAppTableId As ObjectId
         Public ReadOnly Property PaperSpaceVportId As ObjectId
-        Public Property Clayer As ObjectId
-        Public Property Textstyle As ObjectId
         ''' <summary>The UCS of model space and of paper space, UCS to world.</summary>
         Friend ModelUcs As Matrix3d = Matrix3d.Identity
         Friend PaperUcs As Matrix3d = Matrix3d.Identity
@@ -700,8 +684,8 @@ Namespace Autodesk.AutoCAD.DatabaseServices
             _TextStyleTableId = AddObject(New TextStyleTable(), ObjectId.Null)
             _BlockTableId = AddObject(New BlockTable(), ObjectId.Null)
             _RegAppTableId = AddObject(New RegAppTable(), ObjectId.Null)
-            _Clayer = LayerTable().Add(New LayerTableRecord With {.Name = "0"})
-            _Textstyle = TextStyleTable().Add(New TextStyleTableRecord With {.Name = "Standard"})
+            LayerTable().Add(New LayerTableRecord With {.Name = "0"})
+            TextStyleTable().Add(New TextStyleTableRecord With {.Name = "Standard"})
             RegAppTable().Add(New RegAppTableRecord With {.Name = "ACAD"})
             BlockTable().Add(New BlockTableRecord With {.Name = BlockTableRecord.ModelSpace})
             Dim paper As ObjectId = BlockTable().Add(New BlockTableRecord With {.Name = BlockTableRecord.PaperSpace})

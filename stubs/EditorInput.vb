@@ -82,7 +82,6 @@ Namespace Autodesk.AutoCAD.EditorInput
         Public Property UseBasePoint As Boolean
         Public Property BasePoint As Point3d
         Public Property UseDashedLine As Boolean
-        Public Property LimitsChecked As Boolean
 
         Public Sub New(ByVal message As String)
             MyBase.New(message)
@@ -166,7 +165,6 @@ Namespace Autodesk.AutoCAD.EditorInput
         Public Property UseBasePoint As Boolean
         Public Property BasePoint As Point3d
         Public Property UseDashedLine As Boolean
-        Public Property Only2d As Boolean
 
         Public Sub New(ByVal message As String)
             MyBase.New(message)
@@ -255,7 +253,6 @@ Namespace Autodesk.AutoCAD.EditorInput
 
     Public Class PromptSelectionOptions
         Public Property MessageForAdding As String
-        Public Property MessageForRemoval As String
         Public Property SingleOnly As Boolean
         Public Property AllowDuplicates As Boolean
         Public Property RejectObjectsOnLockedLayers As Boolean
@@ -500,7 +497,6 @@ Namespace Autodesk.AutoCAD.EditorInput
                                                                          first = p.Value
                                                                          p = ParsePoint(second)
                                                                      End If
-                                                                     If options.Only2d Then Return New Vector3d(p.Value.X - first.X, p.Value.Y - first.Y, 0).Length
                                                                      Return first.DistanceTo(p.Value)
                                                                  End Function)
         End Function

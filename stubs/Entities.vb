@@ -399,12 +399,6 @@ Namespace Autodesk.AutoCAD.DatabaseServices
             Elevation = New Point3d(0, 0, Elevation).TransformBy(transform).Z
         End Sub
 
-        Public ReadOnly Property NumberOfVertices As Integer
-            Get
-                Return Vertices.Count
-            End Get
-        End Property
-
         Public Sub AddVertexAt(ByVal index As Integer, ByVal pt As Point2d, ByVal bulge As Double, ByVal startWidth As Double, ByVal endWidth As Double)
             Vertices.Insert(index, pt)
             Bulges.Insert(index, bulge)
@@ -412,10 +406,6 @@ Namespace Autodesk.AutoCAD.DatabaseServices
 
         Public Function GetPoint3dAt(ByVal index As Integer) As Point3d
             Return New Point3d(Vertices(index).X, Vertices(index).Y, Elevation)
-        End Function
-
-        Public Function GetBulgeAt(ByVal index As Integer) As Double
-            Return Bulges(index)
         End Function
 
         Public Overrides Property StartPoint As Point3d

@@ -51,10 +51,6 @@ Namespace Autodesk.AutoCAD.Geometry
             Return {X, Y, Z}
         End Function
 
-        Public Function GetAngleTo(ByVal v As Vector3d) As Double
-            Return Math.Acos(Math.Max(-1, Math.Min(1, GetNormal().DotProduct(v.GetNormal()))))
-        End Function
-
         Public Shared Operator +(ByVal a As Vector3d, ByVal b As Vector3d) As Vector3d
             Return New Vector3d(a.X + b.X, a.Y + b.Y, a.Z + b.Z)
         End Operator
@@ -193,12 +189,6 @@ Namespace Autodesk.AutoCAD.Geometry
             End Get
         End Property
 
-        Default Public ReadOnly Property Item(ByVal row As Integer, ByVal column As Integer) As Double
-            Get
-                Return Cells(row, column)
-            End Get
-        End Property
-
         Public Shared ReadOnly Property Identity As Matrix3d
             Get
                 Return New Matrix3d(Nothing)
@@ -250,14 +240,6 @@ Namespace Autodesk.AutoCAD.Geometry
         Public Overrides Function ToString() As String
             Dim c As Double(,) = Cells
             Return "(" & String.Join(",", Enumerable.Range(0, 4).Select(Function(i) "(" & String.Join(",", Enumerable.Range(0, 4).Select(Function(j) c(i, j).ToString(Globalization.CultureInfo.InvariantCulture))) & ")")) & ")"
-        End Function
-
-        Public Function PostMultiplyBy(ByVal right As Matrix3d) As Matrix3d
-            Return Me * right
-        End Function
-
-        Public Function PreMultiplyBy(ByVal left As Matrix3d) As Matrix3d
-            Return left * Me
         End Function
 
         ''' <summary>The matrix taking the frame's coordinates to world coordinates.</summary>

@@ -48,9 +48,7 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         End Function
 
         Public Overrides Sub TransformBy(ByVal transform As Matrix3d)
-            Dim direction As Vector3d = New Vector3d(Math.Cos(Rotation), Math.Sin(Rotation), 0).TransformBy(transform)
-            Height *= New Vector3d(-Math.Sin(Rotation), Math.Cos(Rotation), 0).TransformBy(transform).Length
-            Rotation = Math.Atan2(direction.Y, direction.X)
+            Rotation = Turned(Rotation, Height, transform)
             Position = Position.TransformBy(transform)
             AlignmentPoint = AlignmentPoint.TransformBy(transform)
         End Sub
@@ -64,6 +62,14 @@ Namespace Autodesk.AutoCAD.DatabaseServices
             Dim dy As Double = If(VerticalMode = TextVerticalMode.TextTop, -Height, If(VerticalMode = TextVerticalMode.TextVerticalMid OrElse HorizontalMode = TextHorizontalMode.TextMid, -Height / 2, 0))
             Dim along As New Vector3d(Math.Cos(Rotation), Math.Sin(Rotation), 0), up As New Vector3d(-Math.Sin(Rotation), Math.Cos(Rotation), 0)
             Return TextBox(AlignmentPoint + along * dx + up * dy, width, Height, Rotation)
+        End Function
+
+        ''' <summary>The text direction after the transform, as a rotation; the height is scaled by
+        ''' how much the transform stretches the text's up direction.</summary>
+        Friend Shared Function Turned(ByVal rotation As Double, ByRef height As Double, ByVal transform As Matrix3d) As Double
+            Dim direction As Vector3d = New Vector3d(Math.Cos(rotation), Math.Sin(rotation), 0).TransformBy(transform)
+            height *= New Vector3d(-Math.Sin(rotation), Math.Cos(rotation), 0).TransformBy(transform).Length
+            Return Math.Atan2(direction.Y, direction.X)
         End Function
 
         Friend Shared Function TextBox(ByVal corner As Point3d, ByVal width As Double, ByVal height As Double, ByVal rotation As Double) As IEnumerable(Of Point3d)
@@ -133,9 +139,7 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         End Function
 
         Public Overrides Sub TransformBy(ByVal transform As Matrix3d)
-            Dim direction As Vector3d = New Vector3d(Math.Cos(Rotation), Math.Sin(Rotation), 0).TransformBy(transform)
-            TextHeight *= New Vector3d(-Math.Sin(Rotation), Math.Cos(Rotation), 0).TransformBy(transform).Length
-            Rotation = Math.Atan2(direction.Y, direction.X)
+            Rotation = DBText.Turned(Rotation, TextHeight, transform)
             Location = Location.TransformBy(transform)
         End Sub
 

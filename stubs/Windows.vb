@@ -20,9 +20,6 @@ Namespace Autodesk.AutoCAD.Windows
     Public Class StatusBarMouseDownEventArgs
         Inherits EventArgs
         Public ReadOnly Property Button As StatusBarMouseButton
-        Public ReadOnly Property X As Integer
-        Public ReadOnly Property Y As Integer
-        Public ReadOnly Property DoubleClick As Boolean
 
         Friend Sub New(ByVal button As StatusBarMouseButton)
             Me.Button = button
