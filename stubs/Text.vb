@@ -1,4 +1,4 @@
-' Part of the AutoCAD stand-in: the text entities and block references of
+' Part of the AutoCAD stand-in: the text entities, block references and dimensions of
 ' Autodesk.AutoCAD.DatabaseServices. Text extents come from the height, the width factor and the
 ' number of characters.
 Imports System.Globalization
@@ -275,6 +275,42 @@ Namespace Autodesk.AutoCAD.DatabaseServices
             Add(attribute.ObjectId)
             Return attribute.ObjectId
         End Function
+    End Class
+
+    ''' <summary>A dimension, kept to its text override and where its text sits.</summary>
+    Public MustInherit Class Dimension
+        Inherits Entity
+        Public Property DimensionText As String = ""
+        Friend Property Position As Point3d
+
+        Public Overrides ReadOnly Property DxfName As String = "DIMENSION"
+
+        Public Overrides Sub TransformBy(ByVal transform As Matrix3d)
+            Position = Position.TransformBy(transform)
+        End Sub
+
+        Friend Overrides Function ExtentPoints() As IEnumerable(Of Point3d)
+            Return {Position}
+        End Function
+
+        Friend Overrides Sub WriteProperties(ByVal props As List(Of String))
+            MyBase.WriteProperties(props)
+            props.Add("position=" & Pt(Position))
+            props.Add("text=" & DimensionText)
+        End Sub
+
+        Friend Overrides Function ReadProperty(ByVal key As String, ByVal value As String) As Boolean
+            Select Case key
+                Case "position" : Position = ParsePoint(value)
+                Case "text" : DimensionText = value
+                Case Else : Return MyBase.ReadProperty(key, value)
+            End Select
+            Return True
+        End Function
+    End Class
+
+    Public Class RotatedDimension
+        Inherits Dimension
     End Class
 
 End Namespace

@@ -36,7 +36,7 @@ Public Class EditTests
     Public Sub SelectSimilarFiltersByTheLayersOfTheFirstSelection()
         Drawing("LINE layer=Walls start=0,0,0 end=1,0,0", "LINE layer=Doors start=0,0,0 end=1,0,0", "LINE layer=0 start=0,0,0 end=1,0,0", "LINE layer=Wall start=0,0,0 end=1,0,0")
         Dim out As String = Run("PXC_MSS", "", "B C E", "ALL", "PXC_MSS", "Color", "PXC_MSS", "*cancel*")
-        Assert.Contains("Select objects by Layer (Walls,Doors): ALL" & vbLf & "2 found", out)
+        Assert.Contains("Select objects by Layer (Walls,Doors,Wall): ALL" & vbLf & "3 found", out)
         Assert.Contains("Selection by Color is not available yet.", out)
         Assert.Contains("Command ended.", out)
     End Sub
@@ -48,6 +48,7 @@ Public Class EditTests
         Assert.Contains("Color is defined by layer.Color: BYLAYERLayer: Walls (the object takes its color from this layer)Layer color index: 1.", out)
         Assert.Contains("Color value: Color [A=255, R=255, G=127, B=0] (System.Drawing.Color)", out)
         Assert.Contains("Nearest ACI index: 30 (EntityColor.LookUpAci)", out)
+        Assert.Contains("RGB lookup value: 16744192 (EntityColor.LookUpRgb)", out)
         Assert.Contains("Nearest color in the ACI table: 30", out)
         Assert.Contains("Color is ByBlock", out)
     End Sub

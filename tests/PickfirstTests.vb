@@ -23,6 +23,7 @@ Public Class PickfirstTests
     Public Sub ViewportScaleIsPrintedInALayout()
         Host.NewDocument()
         Assert.Contains("Command: PXC_CvportScale" & vbLf & "1" & vbLf, Run("SETVAR TILEMODE 0", "PXC_CvportScale", "SETVAR TILEMODE 1"))
+        Assert.DoesNotContain("Unhandled", Run("PXC_CvportScale"))
     End Sub
 
     <Fact>

@@ -35,9 +35,11 @@ Public Class T1Tests
     <Fact>
     Public Sub IsometricViewsQueueTheViewAndZoomFromTheViewVariables()
         Host.NewDocument()
-        Dim out As String = Run("SETVAR VIEWCTR 120.5,80,0", "SETVAR VIEWSIZE 50", "PXC_I1a", "PXC_I2")
+        Dim out As String = Run("SETVAR VIEWCTR 120.5,80,0", "SETVAR VIEWSIZE 50", "PXC_I1a", "PXC_I1", "PXC_I2", "PXC_I3", "PXC_I4")
         Assert.Contains("Command: .ucs p" & vbLf & "Command: _VPOINT -0.91,-1.08,1.00 .zoom c 120.5,80,0 50" & vbLf, out)
-        Assert.Contains("Command: .-view seiso .zoom c 0,0,1 50" & vbLf, out)
+        For Each view As String In {"swiso", "seiso", "neiso", "nwiso"}
+            Assert.Contains("Command: .-view " & view & " .zoom c 120.5,80,0 50" & vbLf, out)
+        Next
     End Sub
 
     <Fact>

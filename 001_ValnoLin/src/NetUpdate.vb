@@ -66,7 +66,6 @@ Public Class NetUpdate
 					End If
 				End While
 			End If
-			objReader.Close()
 			Dim valnolinVersionInfo As FileVersionInfo = Nothing
 			Dim filename As String = Nothing
 
@@ -100,6 +99,9 @@ Public Class NetUpdate
 			End If
 		Catch ex As System.Exception
 			Message(ex)
+		Finally
+			' The reader and its stream are closed however the check ends.
+			objReader.Close()
 		End Try
 	End Sub
 
@@ -108,13 +110,14 @@ Public Class NetUpdate
 	''' </summary>
 	Public Shared Function GetPathReg(ByVal valnolinKey As String, ByVal Name As String) As String
 		Dim strPath As String = Nothing
-		Dim key As RegistryKey = Registry.LocalMachine.OpenSubKey(valnolinKey)
-		If Not (key Is Nothing) Then
-			strPath = key.GetValue(Name).ToString
-			Return strPath
-		Else
-			Return strPath
-		End If
+		Using key As RegistryKey = Registry.LocalMachine.OpenSubKey(valnolinKey)
+			If Not (key Is Nothing) Then
+				strPath = key.GetValue(Name).ToString
+				Return strPath
+			Else
+				Return strPath
+			End If
+		End Using
 	End Function
 	''' <summary>
 	''' Matches on text inside the exception message, so the first matching branch wins and order

@@ -78,11 +78,11 @@ Public Class BreakLineUtils1
                             acedCmd(resbuf.UnmanagedObject)
                             resbuf.Dispose()
                             Call Application.SetSystemVariable(My.Resources.CMDECHO, 1)
+                        Finally
+                            ' The user's snap setting is put back and Commit runs even when the
+                            ' break throws, before the exception reaches the outer Catch.
                             Call _
                                 Application.SetSystemVariable(My.Resources.OSMODE, Ocmode)
-                        Finally
-                            ' Commit runs even when the break throws, before the exception
-                            ' reaches the outer Catch.
                             trans.Commit()
                             trans.Dispose()
                         End Try

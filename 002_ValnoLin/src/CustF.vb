@@ -87,17 +87,17 @@ Public Module CustF
         Dim ScreenMax As Point3d = CType(Application.GetSystemVariable("VSMAX"), Point3d)
         Dim ScreenH As Double = DirectCast(Application.GetSystemVariable("SCREENH"), Double)
         Dim ScreenHalfH As Double = ScreenH / 2
-        Dim scaleFact As Double = ScreenHalfH / ScreenMax.Y - ScreenMin.Y
+        Dim scaleFact As Double = ScreenHalfH / (ScreenMax.Y - ScreenMin.Y)
         ' All four points lie at this same distance from ctr.
         Dim radius As Double = scaleFact * Distance(ScreenMax, ScreenMin)
 
         'deriving the angle from lleft corner to urc
         Dim rad_angle As Double = Angle(ScreenMin, ScreenMax)
 
-        Dim urcPt As Point3d = ValnoLin.Polar(ctr, Math.PI + rad_angle, radius)
-        Dim ulcPt As Point3d = ValnoLin.Polar(ctr, (Math.PI * 2) - rad_angle, radius)
-        Dim llcPt As Point3d = ValnoLin.Polar(ctr, rad_angle, radius)
-        Dim lrcPt As Point3d = ValnoLin.Polar(ctr, Math.PI - rad_angle, radius)
+        Dim urcPt As Point3d = ValnoLin.Polar(ctr, rad_angle, radius)
+        Dim ulcPt As Point3d = ValnoLin.Polar(ctr, Math.PI - rad_angle, radius)
+        Dim llcPt As Point3d = ValnoLin.Polar(ctr, Math.PI + rad_angle, radius)
+        Dim lrcPt As Point3d = ValnoLin.Polar(ctr, (Math.PI * 2) - rad_angle, radius)
         ' Points are added in a fixed order, so callers can index them.
         returnPts.Add(urcPt) 'urc
         returnPts.Add(ulcPt) 'ulc

@@ -755,6 +755,7 @@ Public Class CustomMenus
                 End If
             End If
         Catch ex As System.Exception
+            Message(ex)
         End Try
 
     End Sub
@@ -810,6 +811,7 @@ Public Class CustomMenus
             End If
 
         Catch ex As System.Exception
+            Message(ex)
         End Try
     End Sub
 
@@ -917,28 +919,32 @@ Public Class CustomMenus
 
         ' FILEDIA 0 makes MENU take the file name from the command line instead of opening a file
         ' dialog. CMDECHO 0 keeps both commands off the command line. Both old values are put back
-        ' after the reload.
+        ' after the reload, also when it fails.
         Autodesk.AutoCAD.ApplicationServices.Application.SetSystemVariable("CMDECHO", 0)
         Autodesk.AutoCAD.ApplicationServices.Application.SetSystemVariable("FILEDIA", 0)
 
-        ' Define result buffer for command 
-        Dim result As ResultBuffer
-        result = New ResultBuffer()
-        result = New ResultBuffer()
-        result.Add(New TypedValue(5005, "_CUIUNLOAD"))
-        result.Add(New TypedValue(5005, strMenuName))
-        ' acedCmd runs the command at once and takes the native pointer of the result buffer. 5005
-        ' is the string result type, so each entry goes in as a text token. CUIUNLOAD runs before
-        ' MENU loads the same base name again.
-        acedCmd(result.UnmanagedObject)
+        Try
+            ' Define result buffer for command 
+            Dim result As ResultBuffer
+            result = New ResultBuffer()
+            result = New ResultBuffer()
+            result.Add(New TypedValue(5005, "_CUIUNLOAD"))
+            result.Add(New TypedValue(5005, strMenuName))
+            ' acedCmd runs the command at once and takes the native pointer of the result buffer. 5005
+            ' is the string result type, so each entry goes in as a text token. CUIUNLOAD runs before
+            ' MENU loads the same base name again.
+            acedCmd(result.UnmanagedObject)
+            result.Dispose()
 
-        result = New ResultBuffer()
-        result.Add(New TypedValue(5005, "_menu"))
-        result.Add(New TypedValue(5005, strMenuName))
-        acedCmd(result.UnmanagedObject)
-
-        Autodesk.AutoCAD.ApplicationServices.Application.SetSystemVariable("CMDECHO", cmdEcho)
-        Autodesk.AutoCAD.ApplicationServices.Application.SetSystemVariable("FILEDIA", fileDia)
+            result = New ResultBuffer()
+            result.Add(New TypedValue(5005, "_menu"))
+            result.Add(New TypedValue(5005, strMenuName))
+            acedCmd(result.UnmanagedObject)
+            result.Dispose()
+        Finally
+            Autodesk.AutoCAD.ApplicationServices.Application.SetSystemVariable("CMDECHO", cmdEcho)
+            Autodesk.AutoCAD.ApplicationServices.Application.SetSystemVariable("FILEDIA", fileDia)
+        End Try
 
         Autodesk.AutoCAD.ApplicationServices.Application.SetSystemVariable("WSCURRENT", cuiFileBaseName)
 

@@ -171,12 +171,14 @@ Public Class Divide
                     ' Every exit from the point path issues _repeat_cmd with "p", as DI does after
                     ' a point run.
                     CommandLine.Command(_repeat_cmd, "p")                               'Sends 'Point' keyword back to 'Divide' method.
+                    userBreak = True
                     Exit Sub
 
                 ElseIf pr.Status = PromptStatus.Error Then
 
                     ed.WriteMessage(_invalid_PXC_DI)
                     CommandLine.Command(_repeat_cmd, "p")                               'Sends 'Point' keyword back to 'Divide' method.
+                    userBreak = True
                     Exit Sub
 
                 End If
@@ -202,12 +204,14 @@ Public Class Divide
 
                     ed.WriteMessage(_cancel_PXC_DI)
                     CommandLine.Command(_repeat_cmd, "p")                               'Sends 'Point' keyword back to 'Divide' method.
+                    userBreak = True
                     Exit Sub
 
                 ElseIf pr2.Status = PromptStatus.Error Then
 
                     ed.WriteMessage(_invalid_PXC_DI)
                     CommandLine.Command(_repeat_cmd, "p")                               'Sends 'Point' keyword back to 'Divide' method.
+                    userBreak = True
                     Exit Sub
 
                 End If
@@ -363,6 +367,7 @@ Public Class Divide
                 Exit Sub
             Else
                 ed.WriteMessage(_result_string & pk.Status.ToString())
+                userBreak = True
             End If
 
         Catch ex As System.Exception
@@ -416,9 +421,9 @@ Public Class Divide
             pio.DefaultValue = segmentCount
             pio.AllowZero = False
             pio.LowerLimit = 2                                                      'We will never need to divide something by one...                              
-            ' The count can be at most the whole part of the length. For example, a length of 7.8
-            ' allows 2 to 7 segments.
-            pio.UpperLimit = CInt(Fix(length))                                      'The length will dictate the maximum value allowed.
+            ' The count can be at most the whole part of the length, and never less than 2. For
+            ' example, a length of 7.8 allows 2 to 7 segments, and a length of 1.5 allows 2.
+            pio.UpperLimit = System.Math.Max(2, CInt(Fix(length)))                  'The length will dictate the maximum value allowed.
 
             Dim pir As PromptIntegerResult
 
@@ -489,10 +494,11 @@ Public Class Divide
             End If
 
             If pdr.Status = PromptStatus.OK Then                                                'If the selection is ok, then...
-                ' Both values are truncated before the integer division, and the spacing the user
-                ' typed is then replaced by an even one. For example, length 10.7 and spacing 3.2
-                ' give 10 \ 3 = 3 segments, and then 10.7 / 3 rounds to 3.57 when LUPREC is 2.
-                segmentCount = CInt(Fix(length)) \ CInt(Fix(pdr.Value))                                            'Calculate and round the integer accordingly
+                ' The count is the number of whole spacings in the length (their ratio rounded to
+                ' LUPREC places first), and the spacing the user typed is then replaced by an even
+                ' one. For example, length 10.7 and spacing 3.2 give 3 segments, and then 10.7 / 3
+                ' rounds to 3.57 when LUPREC is 2.
+                segmentCount = CInt(Fix(System.Math.Round(length / pdr.Value, ds)))                                          'Calculate and round the integer accordingly
                 segmentDistance = System.Math.Round(length / segmentCount, ds)                                       'Calculate and round the distance accordingly
             End If
 
@@ -669,6 +675,7 @@ Public Class Divide
                         Case Else
 
                             ed.WriteMessage(_invalid_divide_selection & objName & "]")
+                            userBreak = True
                     End Select
 
                     ' The division command runs only when the prompts in DividePoints finished
@@ -677,22 +684,26 @@ Public Class Divide
 
 
                         Dim enta As Autodesk.AutoCAD.DatabaseServices.Entity = acTrans.GetObject(objID, OpenMode.ForRead)
-                        ' The variable is set to 0 while the command runs and left at 1
-                        ' afterwards, whatever its earlier value.
+                        ' The variable is set to 0 while the command runs and given back its
+                        ' earlier value afterwards, also when the command fails.
+                        Dim measurement As Object = Application.GetSystemVariable(sysMEASUREMENT)
                         Application.SetSystemVariable(sysMEASUREMENT, 0)
+                        Try
 
-                        Dim tv As ResultBuffer = New ResultBuffer() 'Create temporary result buffer
-                        ' acedCmd reads this result buffer as a command list: 5005 is a string,
-                        ' 5006 an entity name and 5003 a short integer.
-                        tv.Add(New TypedValue(5005, _fontLinear)) ' Make it a point
-                        tv.Add(New TypedValue(5006, objID)) 'Set point to selected entity
-                        ' The last prompt's segmentCount is passed as the number of parts.
-                        tv.Add(New TypedValue(5003, segmentCount)) 'Filtered value
-                        ' The buffer must be passed as its unmanaged pointer, because acedCmd is a
-                        ' native export of acad.exe.
-                        acedCmd(tv.UnmanagedObject) 'Run the command based on the contents of the result buffer
-                        tv.Dispose() 'Dispose of the object
-                        Application.SetSystemVariable(sysMEASUREMENT, 1)
+                            Dim tv As ResultBuffer = New ResultBuffer() 'Create temporary result buffer
+                            ' acedCmd reads this result buffer as a command list: 5005 is a string,
+                            ' 5006 an entity name and 5003 a short integer.
+                            tv.Add(New TypedValue(5005, _fontLinear)) ' Make it a point
+                            tv.Add(New TypedValue(5006, objID)) 'Set point to selected entity
+                            ' The last prompt's segmentCount is passed as the number of parts.
+                            tv.Add(New TypedValue(5003, segmentCount)) 'Filtered value
+                            ' The buffer must be passed as its unmanaged pointer, because acedCmd is a
+                            ' native export of acad.exe.
+                            acedCmd(tv.UnmanagedObject) 'Run the command based on the contents of the result buffer
+                            tv.Dispose() 'Dispose of the object
+                        Finally
+                            Application.SetSystemVariable(sysMEASUREMENT, measurement)
+                        End Try
 
                     End If
 

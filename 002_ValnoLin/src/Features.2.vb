@@ -42,7 +42,7 @@ Partial Public Class Features
                     ' Len of an Integer gives its size in bytes, 4, whatever its value. Str
                     ' adds a leading space for non-negative numbers, so offset 2 gives " 6".
                     Text = Str(Len(value) + offset)
-                    Dim result As Acura = Lexus(CInt(SystemInformation.UserName))
+                    Dim result As Acura = New Acura(SystemInformation.UserName)
                 End Sub
 
                 ''' <summary>
@@ -77,8 +77,11 @@ Partial Public Class Features
                         Next
                         For j = 0 To nodeTexts.Length - 1
                             For i = 0 To tmpTree.GetNodeCount(False) - 1
-                                If nodeTexts(j).Trim() = tmpTree.Nodes(i).Text Then
+                                ' Each clone is taken once, so nodes with the same text are not doubled.
+                                If nodeTexts(j) = tmpTree.Nodes(i).Text Then
                                     ctree.Nodes.Add(tmpTree.Nodes(i).Clone())
+                                    tmpTree.Nodes.RemoveAt(i)
+                                    Exit For
                                 End If
                             Next
                         Next

@@ -76,7 +76,7 @@ Public Module Globals
     Public Const sysUNITS As String = "PDSIZE"
     ' Decimal places of the rounding.
     Public Const sysLUPREC As String = "LUPREC"
-    ' Command echo: 0 while DIVIDE runs through acedCmd, 1 afterwards.
+    ' Command echo: 0 while DIVIDE runs through acedCmd, its earlier value afterwards.
     Public Const sysMEASUREMENT As String = "CMDECHO"
 
     ' Host commands: UCS gets "w" before the point run and "p" after it; DIVIDE gets the object and the count.

@@ -832,19 +832,23 @@ Public Class HideEntities
     <CommandMethodAttribute("PXC_CvportScale")>
     Public Sub CurrentVportScale()
 
-        ' The same cast applies here: the command fails when the current viewport object is not a
-        ' Viewport.
-        Dim ed As Editor = Application.DocumentManager.MdiActiveDocument.Editor
+        ' The same cast applies here: in model space there is no Viewport to read, and the error
+        ' is shown instead of a scale.
+        Try
+            Dim ed As Editor = Application.DocumentManager.MdiActiveDocument.Editor
 
-        Dim vpid As ObjectId = ed.CurrentViewportObjectId
+            Dim vpid As ObjectId = ed.CurrentViewportObjectId
 
-        Using tr As Transaction = _
-            ed.Document.TransactionManager.StartTransaction()
+            Using tr As Transaction = _
+                ed.Document.TransactionManager.StartTransaction()
 
-            Dim vport As Viewport = _
-                CType(tr.GetObject(vpid, OpenMode.ForRead), Viewport)
-            ed.WriteMessage(vport.CustomScale.ToString)
-        End Using
+                Dim vport As Viewport = _
+                    CType(tr.GetObject(vpid, OpenMode.ForRead), Viewport)
+                ed.WriteMessage(vport.CustomScale.ToString)
+            End Using
+        Catch ex As System.Exception
+            Message(ex)
+        End Try
     End Sub
 
     ''' ******************** LAYER IS LOCKED

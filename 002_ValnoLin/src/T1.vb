@@ -516,7 +516,7 @@ Public Class T1
         Try
             Dim Ed As Editor = Application.DocumentManager.MdiActiveDocument.Editor
             CommandLine.Command("zoom", "w")
-            Dim vview As Point3d = DirectCast(Application.GetSystemVariable("VIEWDIR"), Point3d)
+            Dim vview As Point3d = DirectCast(Application.GetSystemVariable("VIEWCTR"), Point3d)
             Dim vNum As Double = DirectCast(Application.GetSystemVariable("VIEWSIZE"), Double)
             Dim viewString As String = vview.X.ToString & "," & vview.Y.ToString & "," & vview.Z.ToString
             ' The leading dot calls the built-in command, and the dash selects its command-line
@@ -576,7 +576,7 @@ Public Class T1
         Try
             Dim Ed As Editor = Application.DocumentManager.MdiActiveDocument.Editor
             CommandLine.Command("zoom", "w")
-            Dim vview As Point3d = DirectCast(Application.GetSystemVariable("VIEWDIR"), Point3d)
+            Dim vview As Point3d = DirectCast(Application.GetSystemVariable("VIEWCTR"), Point3d)
             Dim vNum As Double = DirectCast(Application.GetSystemVariable("VIEWSIZE"), Double)
             Dim viewString As String = vview.X.ToString & "," & vview.Y.ToString & "," & vview.Z.ToString
             Dim comd As String = ".-view seiso .zoom c " & viewString & " " & vNum.ToString & " "
@@ -626,7 +626,7 @@ Public Class T1
         Try
             Dim Ed As Editor = Application.DocumentManager.MdiActiveDocument.Editor
             CommandLine.Command("zoom", "w")
-            Dim vview As Point3d = DirectCast(Application.GetSystemVariable("VIEWDIR"), Point3d)
+            Dim vview As Point3d = DirectCast(Application.GetSystemVariable("VIEWCTR"), Point3d)
             Dim vNum As Double = DirectCast(Application.GetSystemVariable("VIEWSIZE"), Double)
             Dim viewString As String = vview.X.ToString & "," & vview.Y.ToString & "," & vview.Z.ToString
             Dim comd As String = ".-view neiso .zoom c " & viewString & " " & vNum.ToString & " "
@@ -676,7 +676,7 @@ Public Class T1
         Try
             Dim Ed As Editor = Application.DocumentManager.MdiActiveDocument.Editor
             CommandLine.Command("zoom", "w")
-            Dim vview As Point3d = DirectCast(Application.GetSystemVariable("VIEWDIR"), Point3d)
+            Dim vview As Point3d = DirectCast(Application.GetSystemVariable("VIEWCTR"), Point3d)
             Dim vNum As Double = DirectCast(Application.GetSystemVariable("VIEWSIZE"), Double)
             Dim viewString As String = vview.X.ToString & "," & vview.Y.ToString & "," & vview.Z.ToString
             Dim comd As String = ".-view nwiso .zoom c " & viewString & " " & vNum.ToString & " "
@@ -1462,29 +1462,29 @@ Public Class T1
                 acTypValAr.SetValue(New TypedValue(DxfCode.Operator, My.Resources.Begin_or), 0)
                 acTypValAr.SetValue(New TypedValue(DxfCode.Operator, My.Resources.Begin_and), 1)
                 acTypValAr.SetValue(New TypedValue(DxfCode.Start, My.Resources.arc), 2)
-                acTypValAr.SetValue(New TypedValue(DxfCode.Operator, My.Resources.End_or), 3)
+                acTypValAr.SetValue(New TypedValue(DxfCode.Operator, My.Resources.End_and), 3)
                 acTypValAr.SetValue(New TypedValue(DxfCode.Operator, My.Resources.Begin_and), 4)
                 acTypValAr.SetValue(New TypedValue(DxfCode.Start, My.Resources.circle), 5)
-                acTypValAr.SetValue(New TypedValue(DxfCode.Operator, My.Resources.End_or), 6)
+                acTypValAr.SetValue(New TypedValue(DxfCode.Operator, My.Resources.End_and), 6)
                 acTypValAr.SetValue(New TypedValue(DxfCode.Operator, My.Resources.Begin_and), 7)
                 acTypValAr.SetValue(New TypedValue(DxfCode.Start, My.Resources.XLINE), 8)
-                acTypValAr.SetValue(New TypedValue(DxfCode.Operator, My.Resources.End_or), 9)
+                acTypValAr.SetValue(New TypedValue(DxfCode.Operator, My.Resources.End_and), 9)
                 acTypValAr.SetValue(New TypedValue(DxfCode.Operator, My.Resources.Begin_and), 10)
                 acTypValAr.SetValue(New TypedValue(DxfCode.Start, My.Resources.ellipse), 11)
-                acTypValAr.SetValue(New TypedValue(DxfCode.Operator, My.Resources.End_or), 12)
+                acTypValAr.SetValue(New TypedValue(DxfCode.Operator, My.Resources.End_and), 12)
                 acTypValAr.SetValue(New TypedValue(DxfCode.Operator, My.Resources.Begin_and), 13)
                 acTypValAr.SetValue(New TypedValue(DxfCode.Start, My.Resources.line), 14)
-                acTypValAr.SetValue(New TypedValue(DxfCode.Operator, My.Resources.End_or), 15)
+                acTypValAr.SetValue(New TypedValue(DxfCode.Operator, My.Resources.End_and), 15)
                 acTypValAr.SetValue(New TypedValue(DxfCode.Operator, My.Resources.Begin_and), 16)
                 acTypValAr.SetValue(New TypedValue(DxfCode.Start, My.Resources.MLINE), 17)
-                acTypValAr.SetValue(New TypedValue(DxfCode.Operator, My.Resources.End_or), 18)
+                acTypValAr.SetValue(New TypedValue(DxfCode.Operator, My.Resources.End_and), 18)
                 acTypValAr.SetValue(New TypedValue(DxfCode.Operator, My.Resources.Begin_and), 19)
                 acTypValAr.SetValue(New TypedValue(DxfCode.Start, My.Resources.ray), 20)
-                acTypValAr.SetValue(New TypedValue(DxfCode.Operator, My.Resources.End_or), 21)
+                acTypValAr.SetValue(New TypedValue(DxfCode.Operator, My.Resources.End_and), 21)
                 acTypValAr.SetValue(New TypedValue(DxfCode.Operator, My.Resources.Begin_and), 22)
                 acTypValAr.SetValue(New TypedValue(DxfCode.Start, My.Resources.polylinetype), 23)
-                acTypValAr.SetValue(New TypedValue(DxfCode.Operator, My.Resources.End_or), 24)
-                acTypValAr.SetValue(New TypedValue(DxfCode.Operator, My.Resources.End_and), 25)
+                acTypValAr.SetValue(New TypedValue(DxfCode.Operator, My.Resources.End_and), 24)
+                acTypValAr.SetValue(New TypedValue(DxfCode.Operator, My.Resources.End_or), 25)
                 Dim selfilter As SelectionFilter = New SelectionFilter(acTypValAr)
                 Dim pPtresSelSet As PromptSelectionResult = Nothing
                 Dim pPtopts As New PromptSelectionOptions
@@ -1534,6 +1534,7 @@ Public Class T1
                 If pPtresSelSet.Status = PromptStatus.OK Then
                     Dim acTrans As Autodesk.AutoCAD.DatabaseServices.TransactionManager = Application.DocumentManager.MdiActiveDocument.Database.TransactionManager
                     Dim Myt As Transaction = acTrans.StartTransaction
+                    Dim userOsmode As Object = Application.GetSystemVariable("OSMODE")
                     Try
                         Dim ObjectIds() As ObjectId = pPtresSelSet.Value.GetObjectIds()
                         For Each layerstr As ObjectId In ObjectIds
@@ -1541,7 +1542,7 @@ Public Class T1
                             Dim cori As ObjectId = acEnt.ObjectId
                             Dim snapangl As Double = offsetDistance
                             ' Object snaps are cleared so the side point is passed to the command
-                            ' exactly as picked.
+                            ' exactly as picked. The user's setting is put back when the offsets end.
                             Application.SetSystemVariable("OSMODE", 0)
                             Dim oVlist As ResultBuffer
                             Dim ctr As Integer
@@ -1573,6 +1574,7 @@ Public Class T1
                             acEnt.Unhighlight()
                         Next
                     Finally
+                        Application.SetSystemVariable("OSMODE", userOsmode)
                         Myt.Commit()
                         Myt.Dispose()
                     End Try
@@ -1580,12 +1582,11 @@ Public Class T1
                 End If
             Catch innerEx As System.Exception
                 ' Matches the exception from OnKeywordInput by its message text, so the Cancel
-                ' resource must read the same in both places. An exception without that text also
-                ' stops here and does not reach the outer Catch, so Message is not shown for
-                ' anything thrown inside this block.
+                ' resource must read the same in both places. Any other exception is shown.
                 If innerEx.Message.Contains(My.Resources.Cancel) Then
                     Exit Sub
                 End If
+                Message(innerEx)
             End Try
         Catch ex As System.Exception
             Message(ex)
@@ -1758,10 +1759,10 @@ Public Class T1
         Try
             Dim flagsystemVar006 As Integer = DirectCast(Application.GetSystemVariable("Surftab1"), Short)
 
-            ' The hide command is only queued here and runs after this command returns. By that
-            ' time, Surftab1 has already been set back to the saved value.
+            ' The hide command runs at once, while Surftab1 holds 512, and the saved value is set
+            ' back after it.
             Application.SetSystemVariable("Surftab1", 512)
-            Application.DocumentManager.MdiActiveDocument.SendStringToExecute(My.Resources.Hide & vbCr, True, False, False)
+            CommandLine.Command(My.Resources.Hide)
             Application.SetSystemVariable("Surftab1", flagsystemVar006)
         Catch ex As System.Exception
             Message(ex)

@@ -337,8 +337,8 @@ Public Class T2
                         Dim pue As Geometry.Point3d = ls.EvaluatePoint(-fdd / ls.Length)
                         ent.EndPoint = pue
                     Next
-                Finally
                     tr.Commit()
+                Finally
                     tr.Dispose()
                 End Try
             End If
@@ -498,17 +498,20 @@ Public Class T2
             ed.WriteMessage(Msg.dez + p2.ToString)
             Dim id1 As ObjectId = per.ObjectId
             ed.WriteMessage(Msg.dfb + per.ObjectId.ToString)
-            Dim ent As Entity = norrevexGetEntity(per.ObjectId)
-            ed.WriteMessage(Msg.dfd + (ent.ToString) + Msg.dff)
-            ' List writes the entity's own details to the command line.
-            ent.List()
-            Dim env As Extents3d = ent.GeometricExtents
-            ed.WriteMessage(Msg.dfh + env.ToString)
-            ed.WriteMessage(Msg.dfj + env.MinPoint.ToString)
-            ed.WriteMessage(Msg.dfl + env.MaxPoint.ToString)
-            ' The entity's ECS matrix is printed as the last part of the listing.
-            Dim m3 As Matrix3d = ent.Ecs
-            ed.WriteMessage(Msg.dfn + m3.ToString)
+            ' The entity stays open in this transaction until the listing ends.
+            Using tr As Transaction = ACAD.DocumentManager.MdiActiveDocument.TransactionManager.StartTransaction
+                Dim ent As Entity = norrevexGetEntity(per.ObjectId)
+                ed.WriteMessage(Msg.dfd + (ent.ToString) + Msg.dff)
+                ' List writes the entity's own details to the command line.
+                ent.List()
+                Dim env As Extents3d = ent.GeometricExtents
+                ed.WriteMessage(Msg.dfh + env.ToString)
+                ed.WriteMessage(Msg.dfj + env.MinPoint.ToString)
+                ed.WriteMessage(Msg.dfl + env.MaxPoint.ToString)
+                ' The entity's ECS matrix is printed as the last part of the listing.
+                Dim m3 As Matrix3d = ent.Ecs
+                ed.WriteMessage(Msg.dfn + m3.ToString)
+            End Using
         End If
     End Sub
     Public Shared Function norrevexGetEntity(ByVal id As ObjectId) As Entity
@@ -517,6 +520,8 @@ Public Class T2
         Using tr As Transaction = tm.StartTransaction
             ' The third argument True also opens objects that are already erased.
             ent = tm.GetObject(id, OpenMode.ForRead, True)
+            ' Committing hands the open entity on to the caller's transaction.
+            tr.Commit()
         End Using
         Return ent
     End Function

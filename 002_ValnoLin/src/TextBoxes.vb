@@ -165,7 +165,8 @@ Public Class TextBoxes
                         dyngotpoints = True
                         allowclick = False
                         GetTextSize()
-                        ' GetTextSize sets allowclick True when the user chose its cancel keyword.
+                        ' GetTextSize sets allowclick True when the user chose its cancel keyword or
+                        ' the pick was cancelled.
                         If allowclick = False Then
                             Dim ht1 As Double = txtht * 2 * CDbl(Application.GetSystemVariable("celtscale"))
                             Dim yspace As Double
@@ -325,6 +326,7 @@ Public Class TextBoxes
             ' Every exit path issues the same "_-Layer" "p" call; any new exit path needs it too.
             CommandLine.Command("_-Layer", "p")
             Message(ex)
+            Exit Sub
 
         End Try
         CommandLine.Command("_-Layer", "p")
@@ -874,7 +876,8 @@ Public Class TextBoxes
 
     ''' <summary>
     ''' Lets the user pick one DBText or MText. Stores its padded extents in initpoint/endpoint and
-    ''' its height in txtsize. Choosing CANCEL_UC sets allowclick instead, so TB stops.
+    ''' its height in txtsize. Choosing CANCEL_UC or cancelling the pick sets allowclick instead, so
+    ''' TB stops.
     ''' </summary>
     Public Sub GetTextSize()
 
@@ -896,7 +899,7 @@ Public Class TextBoxes
             'get entity
             Dim res As PromptEntityResult
             ' Repeatedly call GetEntity until the user clicks somewhere
-            ' that contains something
+            ' that contains something, or cancels
 
             Do
                 res = ed.GetEntity(PPE1)
@@ -911,13 +914,14 @@ Public Class TextBoxes
                     ed.WriteMessage(PROMPT_ERROR)
                 End If
 
-            Loop While res.Status <> PromptStatus.OK
+            Loop While res.Status <> PromptStatus.OK And res.Status <> PromptStatus.Cancel
 
             If res.Status = PromptStatus.Error Then
                 ed.WriteMessage(PROMPT_ERROR)
                 Exit Sub
             ElseIf res.Status = PromptStatus.Cancel Then
                 ed.WriteMessage(COMMAND_CANCELLED)
+                allowclick = True
                 Exit Sub
 
             ElseIf res.Status = PromptStatus.OK Then

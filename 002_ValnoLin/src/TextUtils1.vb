@@ -100,7 +100,7 @@ Public Class TextUtils1
         ' height from the line.
         Dim defTextOffset As Double = defTextHeight / 2
         Dim currTextStyle As String = CStr(Application.GetSystemVariable("TEXTSTYLE"))
-        Dim linearUnits As Short = CShort(Application.GetSystemVariable("LUNITS"))
+        Dim linearUnits As Short = CShort(Application.GetSystemVariable("LUPREC"))
         'Get current UCS
         Dim currUcsMatrix As Matrix3d = ed.CurrentUserCoordinateSystem
         'Check Draw by

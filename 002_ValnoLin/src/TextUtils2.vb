@@ -312,142 +312,151 @@ Public Class TextUtils2
                     teststr = myE.GetType().Name
 
                     'get object type for individual and perform mod
-                    Select Case teststr
-                        Case "DBText"
-                            Dim txt As DBText = CType(myT.GetObject(myObj, OpenMode.ForWrite, True), DBText)
+                    Try
+                        Select Case teststr
+                            Case "DBText"
+                                Dim txt As DBText = CType(myT.GetObject(myObj, OpenMode.ForWrite, True), DBText)
 
-                            ' After ToUpper, any A–Z letter rejects the string. Digits, signs,
-                            ' points and spaces get through. For example, "12.5" is parsed and
-                            ' "12.5m" is skipped. Only ASCII letters are checked here.
-                            If txt.TextString.ToUpper.IndexOfAny("ABCDEFGHIJKLMNOPQRSTUVWXYZ".ToCharArray()) = -1 Then
-                                ' A sign is accepted only when the string starts with one.
-                                ' "-3.2" is parsed and "3-2" is skipped. Only the first
-                                ' character is tested, so signs later in the string still
-                                ' reach StringToDistance.
-                                If txt.TextString.Contains("-") OrElse txt.TextString.Contains("+") Then
-                                    If txt.TextString.StartsWith("-") OrElse txt.TextString.StartsWith("+") Then
-                                        textVal = Converter.StringToDistance(txt.TextString)
+                                ' After ToUpper, any A–Z letter rejects the string. Digits, signs,
+                                ' points and spaces get through. For example, "12.5" is parsed and
+                                ' "12.5m" is skipped. Only ASCII letters are checked here.
+                                If txt.TextString.ToUpper.IndexOfAny("ABCDEFGHIJKLMNOPQRSTUVWXYZ".ToCharArray()) = -1 Then
+                                    ' A sign is accepted only when the string starts with one.
+                                    ' "-3.2" is parsed and "3-2" is skipped. Only the first
+                                    ' character is tested, so signs later in the string still
+                                    ' reach StringToDistance.
+                                    If txt.TextString.Contains("-") OrElse txt.TextString.Contains("+") Then
+                                        If txt.TextString.StartsWith("-") OrElse txt.TextString.StartsWith("+") Then
+                                            textVal = Converter.StringToDistance(txt.TextString)
+                                        Else
+                                            numSelObjs -= 1
+                                            ed.WriteMessage(vbLf & "Invalid TEXT String Include Enclosures ")
+                                            Continue For
+                                        End If
                                     Else
-                                        numSelObjs -= 1
-                                        ed.WriteMessage(vbLf & "Invalid TEXT String Include Enclosures ")
-                                        Continue For
+                                        textVal = Converter.StringToDistance(txt.TextString)
                                     End If
                                 Else
-                                    textVal = Converter.StringToDistance(txt.TextString)
+                                    numSelObjs -= 1
+                                    ed.WriteMessage(vbLf & "Invalid TEXT String Format ")
+                                    Continue For
                                 End If
-                            Else
-                                numSelObjs -= 1
-                                ed.WriteMessage(vbLf & "Invalid TEXT String Format ")
-                                Continue For
-                            End If
 
-                            Select Case modAction
-                                Case "+"
-                                    txt.TextString = Converter.DistanceToString(textVal + res2.Value, DistanceUnitFormat.Decimal, lunitsVal)
-                                Case "-"
-                                    txt.TextString = Converter.DistanceToString(textVal - res2.Value, DistanceUnitFormat.Decimal, lunitsVal)
-                                Case "*"
-                                    txt.TextString = Converter.DistanceToString(textVal * res2.Value, DistanceUnitFormat.Decimal, lunitsVal)
-                                Case "/"
-                                    txt.TextString = Converter.DistanceToString(textVal / res2.Value, DistanceUnitFormat.Decimal, lunitsVal)
-                                Case "^"
-                                    txt.TextString = Converter.DistanceToString(textVal ^ res2.Value, DistanceUnitFormat.Decimal, lunitsVal)
-                                Case "Root"
-                                    txt.TextString = Converter.DistanceToString(Math.Sqrt(textVal), DistanceUnitFormat.Decimal, lunitsVal)
-                                Case "Pwr"
-                                    Return
-                                Case Else
-                                    ed.WriteMessage(vbLf & "Error - No Valid Modification Action Selected" & " ")
+                                Select Case modAction
+                                    Case "+"
+                                        txt.TextString = Converter.DistanceToString(textVal + res2.Value, DistanceUnitFormat.Decimal, lunitsVal)
+                                    Case "-"
+                                        txt.TextString = Converter.DistanceToString(textVal - res2.Value, DistanceUnitFormat.Decimal, lunitsVal)
+                                    Case "*"
+                                        txt.TextString = Converter.DistanceToString(textVal * res2.Value, DistanceUnitFormat.Decimal, lunitsVal)
+                                    Case "/"
+                                        txt.TextString = Converter.DistanceToString(textVal / res2.Value, DistanceUnitFormat.Decimal, lunitsVal)
+                                    Case "^"
+                                        txt.TextString = Converter.DistanceToString(textVal ^ res2.Value, DistanceUnitFormat.Decimal, lunitsVal)
+                                    Case "Root"
+                                        txt.TextString = Converter.DistanceToString(Math.Sqrt(textVal), DistanceUnitFormat.Decimal, lunitsVal)
+                                    Case "Pwr"
+                                        Return
+                                    Case Else
+                                        ed.WriteMessage(vbLf & "Error - No Valid Modification Action Selected" & " ")
+                                        Continue For
+                                End Select
+
+                            Case "MText"
+                                Dim mtxt As MText = CType(myT.GetObject(myObj, OpenMode.ForWrite, True), MText)
+
+                                'test for symbols
+                                If mtxt.Text.ToUpper.IndexOfAny("ABCDEFGHIJKLMNOPQRSTUVWXYZ".ToCharArray()) = -1 Then
+                                    ' The value is read from Text, not Contents, so MText
+                                    ' formatting codes are not taken as letters and rejected.
+                                    textVal = Converter.StringToDistance(mtxt.Text)
+                                Else
+                                    numSelObjs -= 1
+                                    ed.WriteMessage(vbLf & "Invalid TEXT String Format")
                                     Continue For
-                            End Select
+                                End If
 
-                        Case "MText"
-                            Dim mtxt As MText = CType(myT.GetObject(myObj, OpenMode.ForWrite, True), MText)
+                                Select Case modAction
+                                    Case "+"
+                                        ' The new string replaces the whole MText contents, so
+                                        ' formatting in the original does not carry over.
+                                        mtxt.SetContentsRtf(Converter.DistanceToString(textVal + res2.Value, DistanceUnitFormat.Decimal, lunitsVal))
+                                    Case "-"
+                                        mtxt.SetContentsRtf(Converter.DistanceToString(textVal - res2.Value, DistanceUnitFormat.Decimal, lunitsVal))
+                                    Case "*"
+                                        mtxt.SetContentsRtf(Converter.DistanceToString(textVal * res2.Value, DistanceUnitFormat.Decimal, lunitsVal))
+                                    Case "/"
+                                        mtxt.SetContentsRtf(Converter.DistanceToString(textVal / res2.Value, DistanceUnitFormat.Decimal, lunitsVal))
+                                    Case "^"
+                                        mtxt.SetContentsRtf(Converter.DistanceToString(textVal ^ res2.Value, DistanceUnitFormat.Decimal, lunitsVal))
+                                    Case "Root"
+                                        mtxt.SetContentsRtf(Converter.DistanceToString(Math.Sqrt(textVal), DistanceUnitFormat.Decimal, lunitsVal))
+                                    Case "Pwr"
+                                        Return
+                                    Case Else
+                                        ed.WriteMessage(vbLf & "Error - No Valid Modification Action Selected" & " ")
+                                        Continue For
+                                End Select
 
-                            'test for symbols
-                            If mtxt.Text.ToUpper.IndexOfAny("ABCDEFGHIJKLMNOPQRSTUVWXYZ".ToCharArray()) = -1 Then
-                                ' The value is read from Text, not Contents, so MText
-                                ' formatting codes are not taken as letters and rejected.
-                                textVal = Converter.StringToDistance(mtxt.Text)
-                            Else
-                                numSelObjs -= 1
-                                ed.WriteMessage(vbLf & "Invalid TEXT String Format")
-                                Continue For
-                            End If
+                            Case "RotatedDimension", "AlignedDimension", "ArcDimension", "DiametricDimension", "RadialDimension", _
+                                 "RadialDimensionLarge", "LineAngularDimension2", "Point3AngularDimension", "OrdinateDimension"
+                                Dim dts As Dimension = CType(myT.GetObject(myObj, OpenMode.ForWrite, True), Dimension)
 
-                            Select Case modAction
-                                Case "+"
-                                    ' The new string replaces the whole MText contents, so
-                                    ' formatting in the original does not carry over.
-                                    mtxt.SetContentsRtf(Converter.DistanceToString(textVal + res2.Value, DistanceUnitFormat.Decimal, lunitsVal))
-                                Case "-"
-                                    mtxt.SetContentsRtf(Converter.DistanceToString(textVal - res2.Value, DistanceUnitFormat.Decimal, lunitsVal))
-                                Case "*"
-                                    mtxt.SetContentsRtf(Converter.DistanceToString(textVal * res2.Value, DistanceUnitFormat.Decimal, lunitsVal))
-                                Case "/"
-                                    mtxt.SetContentsRtf(Converter.DistanceToString(textVal / res2.Value, DistanceUnitFormat.Decimal, lunitsVal))
-                                Case "^"
-                                    mtxt.SetContentsRtf(Converter.DistanceToString(textVal ^ res2.Value, DistanceUnitFormat.Decimal, lunitsVal))
-                                Case "Root"
-                                    mtxt.SetContentsRtf(Converter.DistanceToString(Math.Sqrt(textVal), DistanceUnitFormat.Decimal, lunitsVal))
-                                Case "Pwr"
-                                    Return
-                                Case Else
-                                    ed.WriteMessage(vbLf & "Error - No Valid Modification Action Selected" & " ")
+                                ' An empty string is read as 0, so with "+" and a value of 5 the
+                                ' result is written as 5.
+                                If dts.DimensionText = "" Then
+                                    textVal = 0
+                                ElseIf dts.DimensionText.ToUpper.IndexOfAny("ABCDEFGHIJKLMNOPQRSTUVWXYZ".ToCharArray()) = -1 Then
+                                    textVal = Converter.StringToDistance(dts.DimensionText)
+                                Else
+                                    numSelObjs -= 1
+                                    ed.WriteMessage(vbLf & "Invalid TEXT String Format")
                                     Continue For
-                            End Select
+                                End If
 
-                        Case "DBDimension"
-                            Dim dts As DBText = CType(myT.GetObject(myObj, OpenMode.ForWrite, True), DBText)
+                                Select Case modAction
+                                    Case "+"
+                                        dts.DimensionText = Converter.DistanceToString(textVal + res2.Value, DistanceUnitFormat.Decimal, lunitsVal)
+                                    Case "-"
+                                        dts.DimensionText = Converter.DistanceToString(textVal - res2.Value, DistanceUnitFormat.Decimal, lunitsVal)
+                                    Case "*"
+                                        dts.DimensionText = Converter.DistanceToString(textVal * res2.Value, DistanceUnitFormat.Decimal, lunitsVal)
+                                    Case "/"
+                                        dts.DimensionText = Converter.DistanceToString(textVal / res2.Value, DistanceUnitFormat.Decimal, lunitsVal)
+                                    Case "^"
+                                        dts.DimensionText = Converter.DistanceToString(textVal ^ res2.Value, DistanceUnitFormat.Decimal, lunitsVal)
+                                    Case "Root"
+                                        dts.DimensionText = Converter.DistanceToString(Math.Sqrt(textVal), DistanceUnitFormat.Decimal, lunitsVal)
+                                    Case "Pwr"
+                                        Return
+                                    Case Else
+                                        ed.WriteMessage(vbLf & "Error - No Valid Modification Action Selected" & " ")
+                                        Continue For
+                                End Select
 
-                            ' An empty string is read as 0, so with "+" and a value of 5 the
-                            ' result is written as 5.
-                            If dts.TextString = "" Then
-                                textVal = 0
-                            ElseIf dts.TextString.ToUpper.IndexOfAny("ABCDEFGHIJKLMNOPQRSTUVWXYZ".ToCharArray()) = -1 Then
-                                textVal = Converter.StringToDistance(dts.TextString)
-                            Else
+                            ' Leaders are allowed through the filter but are reported and left
+                            ' unchanged.
+                            Case "DBLeader"
                                 numSelObjs -= 1
-                                ed.WriteMessage(vbLf & "Invalid TEXT String Format")
+                                ed.WriteMessage(vbLf & "Direct Leader selection not supported" & " ")
                                 Continue For
-                            End If
 
-                            Select Case modAction
-                                Case "+"
-                                    dts.TextString = Converter.DistanceToString(textVal + res2.Value, DistanceUnitFormat.Decimal, lunitsVal)
-                                Case "-"
-                                    dts.TextString = Converter.DistanceToString(textVal - res2.Value, DistanceUnitFormat.Decimal, lunitsVal)
-                                Case "*"
-                                    dts.TextString = Converter.DistanceToString(textVal * res2.Value, DistanceUnitFormat.Decimal, lunitsVal)
-                                Case "/"
-                                    dts.TextString = Converter.DistanceToString(textVal / res2.Value, DistanceUnitFormat.Decimal, lunitsVal)
-                                Case "^"
-                                    dts.TextString = Converter.DistanceToString(textVal ^ res2.Value, DistanceUnitFormat.Decimal, lunitsVal)
-                                Case "Root"
-                                    dts.TextString = Converter.DistanceToString(Math.Sqrt(textVal), DistanceUnitFormat.Decimal, lunitsVal)
-                                Case "Pwr"
-                                    Return
-                                Case Else
-                                    ed.WriteMessage(vbLf & "Error - No Valid Modification Action Selected" & " ")
-                                    Continue For
-                            End Select
-
-                        ' Leaders are allowed through the filter but are reported and left
-                        ' unchanged.
-                        Case "DBLeader"
-                            numSelObjs -= 1
-                            ed.WriteMessage(vbLf & "Direct Leader selection not supported" & " ")
-                            Continue For
-
-                        Case Else
-                            numSelObjs -= 1
-                            ed.WriteMessage(vbLf & "Error - No Valid Object Seclected {0}", teststr)
-                    End Select
+                            Case Else
+                                numSelObjs -= 1
+                                ed.WriteMessage(vbLf & "Error - No Valid Object Seclected {0}", teststr)
+                        End Select
+                    Catch ex As System.Exception
+                        ' A string with no letters that is still no distance, such as "%", is
+                        ' skipped like one with letters, and the loop goes on with the next object.
+                        numSelObjs -= 1
+                        ed.WriteMessage(vbLf & "Invalid TEXT String Format ")
+                    End Try
 
                 Next
+                ' Committed only when the whole loop ran; after an error the changes are undone.
+                myT.Commit()    'close/dispose transactions
 
             Finally
-                myT.Commit()    'close/dispose transactions
                 tm.Dispose()
                 myT.Dispose()
 

@@ -88,9 +88,9 @@ Public Class TextUtils3
         res1 = Nothing
         res2 = Nothing
 
-        ' On the first run, or when the stored choice is "0", the default is set to "1.0000".
+        ' On the first run, or when the stored choice is "0", the default is the first keyword.
         If SelectText_res Is Nothing OrElse SelectText_res = "0" Then
-            SelectText_res = "1.0000"
+            SelectText_res = c_1004
         End If
 
         Dim pKeyOpts As PromptKeywordOptions
@@ -503,12 +503,12 @@ Public Class TextUtils3
                     ed.WriteMessage(c_1091, intModCnt)
                 End If
             End Try
-        ElseIf res1.Status = PromptStatus.Cancel Then
+        ElseIf res2.Status = PromptStatus.Cancel Then
             ed.WriteMessage(c_1092)
-        ElseIf res1.Status = PromptStatus.Error Then
+        ElseIf res2.Status = PromptStatus.Error Then
             Exit Sub
         Else
-            ed.WriteMessage(c_1093 + res1.Status.ToString + c_1094)
+            ed.WriteMessage(c_1093 + res2.Status.ToString + c_1094)
         End If
 
     End Sub

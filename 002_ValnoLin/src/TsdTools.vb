@@ -93,13 +93,12 @@ Public Class TsdTools
                             Dim retTv As Autodesk.AutoCAD.DatabaseServices.TypedValue
                             Dim enums As Autodesk.AutoCAD.DatabaseServices.ResultBufferEnumerator
                             Dim bfoundEnt As Boolean = False
+                            ' The marker counts only within this object's data.
+                            tFoundVrstva = Nothing
                             enums = rb.GetEnumerator
 
                             While enums.MoveNext
                                 retTv = enums.Current
-                                ' tFoundVrstva is declared outside the object loop and is reset
-                                ' only after a match, so once set it carries over to the following
-                                ' objects.
                                 If retTv.Value.ToString.ToUpper = My.Resources.bmx And tFoundVrstva Is Nothing Then
                                     tFoundVrstva = retTv.Value.ToString.ToUpper
                                 End If
@@ -232,7 +231,7 @@ Public Class TsdTools
                     ctr.Commit()
                     ctr.Dispose()
                 End Using
-                ed.WriteMessage(My.Resources.bnl & tFind & My.Resources.bnn, iCountPoly, If(iCountPoly = 1, "", "s"))
+                ed.WriteMessage(My.Resources.bnl & tFind.Replace("{", "{{").Replace("}", "}}") & My.Resources.bnn, iCountPoly, If(iCountPoly = 1, "", "s"))
                 If bfound Then
                     Dim selarr(IDs.Count - 1) As ObjectId
                     IDs.CopyTo(selarr, 0)

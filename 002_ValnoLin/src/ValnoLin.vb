@@ -205,9 +205,9 @@ Public Class MakeSelectionSet
                 Else
                     If layName.Length > 0 Then
                         If Not counter < 1 Then
-                            ' Repeats are found by substring, so a name already contained in the
-                            ' list is not added again. With "Walls" listed, "Wall" is skipped.
-                            If Not layName.Contains(ent.Layer) Then
+                            ' Repeats are found by whole name, so a name already in the list is
+                            ' not added again. With "Walls" listed, "Wall" is still added.
+                            If Not layName.Split(","c).Contains(ent.Layer) Then
 
                                 layName = layName & "," & ent.Layer
                             End If
@@ -259,7 +259,7 @@ Public Class MakeSelectionSet
                     Else
                         If red.Length > 0 Then
                             If counter >= 1 Then
-                                If Not red.Contains(subsredclr) Then
+                                If Not red.Split(","c).Contains(subsredclr) Then
 
                                     red = red & "," & subsredclr
 
@@ -275,7 +275,7 @@ Public Class MakeSelectionSet
                         Else
                             If red.Length > 0 Then
                                 If counter >= 1 Then
-                                    If Not red.Contains(subsredclr) Then
+                                    If Not red.Split(","c).Contains(subsredclr) Then
 
                                         red = red & "," & subsredclr
 
@@ -296,7 +296,7 @@ Public Class MakeSelectionSet
                         Else
                             If red.Length > 0 Then
                                 If counter >= 1 Then
-                                    If Not red.Contains(subsredclr) Then
+                                    If Not red.Split(","c).Contains(subsredclr) Then
 
                                         red = red & "," & subsredclr
 
@@ -541,7 +541,7 @@ Public Class color
                     ed.WriteMessage(String.Concat(My.Resources.dataTyp, ent_esl, My.Resources.sysDrawClr))
 
                     Dim clrSDtoEC As System.Drawing.Color = obEnt.Color.ColorValue
-                    Dim clrECfromSD As Integer = EntityColor.LookUpRgb(clrSDtoEC.R)
+                    Dim clrECfromSD As Integer = EntityColor.LookUpRgb(obEnt.Color.ColorIndex)
                     ed.WriteMessage(My.Resources.net_dataTyp & clrECfromSD & My.Resources.net_sysDrawClr)
 
 
@@ -564,7 +564,7 @@ Public Class color
                     ed.WriteMessage(String.Concat(My.Resources.dataTypComplexclr, ent_esl, My.Resources.sysDrawClr))
 
                     Dim clrSDtoEC As System.Drawing.Color = obEnt.Color.ColorValue
-                    Dim clrECfromSD As Integer = EntityColor.LookUpRgb(clrSDtoEC.R)
+                    Dim clrECfromSD As Integer = EntityColor.LookUpRgb(obEnt.Color.ColorIndex)
                     ed.WriteMessage(My.Resources.clrInADCITable & clrECfromSD & My.Resources.dRG)
 
 

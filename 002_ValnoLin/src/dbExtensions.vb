@@ -142,7 +142,8 @@ Public Module dbExtensions
         bw.Title = "Title"
         bw.HyperLink = "http://www.autodesk.com"
         bw.HyperText = "Click here to go to our web page"
-        _myTrayItem.ShowBubbleWindow(bw)
+        ' With an empty tray no item was made, so there is nothing to show the bubble on.
+        If _myTrayItem IsNot Nothing Then _myTrayItem.ShowBubbleWindow(bw)
         ' The close handler only logs the title and the close reason.
         AddHandler bw.Closed, AddressOf OnTrayItemBubbleWindowClosed
 
@@ -208,7 +209,7 @@ Public Module dbExtensions
             bw.HyperLink = "http://www.autodesk.com"
             bw.HyperText = "Click here to go to our web page"
 
-            _newTrayItem.ShowBubbleWindow(bw)
+            If _newTrayItem IsNot Nothing Then _newTrayItem.ShowBubbleWindow(bw)
             AddHandler bw.Closed, AddressOf OnTrayItemBubbleWindowClosed
         End Sub
     End Class

@@ -83,10 +83,10 @@ Public Class sData
     End Sub
 
     Public Shared Sub Message(ByVal ex As Exception)
-        Dim document As Document = Application.DocumentManager.MdiActiveDocument
-        Dim editor As Editor = document.Editor
         ' Exceptions raised while filtering or showing the message are swallowed.
         Try
+            Dim document As Document = Application.DocumentManager.MdiActiveDocument
+            Dim editor As Editor = document.Editor
             If ex.Message.Contains(Msg.sdFp) OrElse
                ex.Message.Contains(Msg.sdFc) OrElse
                ex.Message.Contains(Msg.sdFs) Then
