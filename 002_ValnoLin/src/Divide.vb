@@ -147,6 +147,9 @@ Public Class Divide
     Public Sub DividePoints()
 
         Try
+            ' The run counts as interrupted until DivGetSpaceQty accepts a count or distance, so
+            ' every other exit below, an error included, leaves nothing to draw or divide.
+            userBreak = True
 
             Dim ed As Editor = _
                     Application.DocumentManager.MdiActiveDocument.Editor
@@ -171,14 +174,12 @@ Public Class Divide
                     ' Every exit from the point path issues _repeat_cmd with "p", as DI does after
                     ' a point run.
                     CommandLine.Command(_repeat_cmd, "p")                               'Sends 'Point' keyword back to 'Divide' method.
-                    userBreak = True
                     Exit Sub
 
                 ElseIf pr.Status = PromptStatus.Error Then
 
                     ed.WriteMessage(_invalid_PXC_DI)
                     CommandLine.Command(_repeat_cmd, "p")                               'Sends 'Point' keyword back to 'Divide' method.
-                    userBreak = True
                     Exit Sub
 
                 End If
@@ -204,14 +205,12 @@ Public Class Divide
 
                     ed.WriteMessage(_cancel_PXC_DI)
                     CommandLine.Command(_repeat_cmd, "p")                               'Sends 'Point' keyword back to 'Divide' method.
-                    userBreak = True
                     Exit Sub
 
                 ElseIf pr2.Status = PromptStatus.Error Then
 
                     ed.WriteMessage(_invalid_PXC_DI)
                     CommandLine.Command(_repeat_cmd, "p")                               'Sends 'Point' keyword back to 'Divide' method.
-                    userBreak = True
                     Exit Sub
 
                 End If
@@ -367,7 +366,6 @@ Public Class Divide
                 Exit Sub
             Else
                 ed.WriteMessage(_result_string & pk.Status.ToString())
-                userBreak = True
             End If
 
         Catch ex As System.Exception

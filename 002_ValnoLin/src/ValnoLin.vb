@@ -540,7 +540,6 @@ Public Class color
                     Dim ent_esl As System.Drawing.Color = System.Drawing.Color.FromArgb(clr.A, obEnt.Color.ColorValue.R, obEnt.Color.ColorValue.G, obEnt.Color.ColorValue.B)
                     ed.WriteMessage(String.Concat(My.Resources.dataTyp, ent_esl, My.Resources.sysDrawClr))
 
-                    Dim clrSDtoEC As System.Drawing.Color = obEnt.Color.ColorValue
                     Dim clrECfromSD As Integer = EntityColor.LookUpRgb(obEnt.Color.ColorIndex)
                     ed.WriteMessage(My.Resources.net_dataTyp & clrECfromSD & My.Resources.net_sysDrawClr)
 
@@ -563,7 +562,6 @@ Public Class color
                     Dim ent_esl As System.Drawing.Color = System.Drawing.Color.FromArgb(clr.A, obEnt.Color.ColorValue.R, obEnt.Color.ColorValue.G, obEnt.Color.ColorValue.B)
                     ed.WriteMessage(String.Concat(My.Resources.dataTypComplexclr, ent_esl, My.Resources.sysDrawClr))
 
-                    Dim clrSDtoEC As System.Drawing.Color = obEnt.Color.ColorValue
                     Dim clrECfromSD As Integer = EntityColor.LookUpRgb(obEnt.Color.ColorIndex)
                     ed.WriteMessage(My.Resources.clrInADCITable & clrECfromSD & My.Resources.dRG)
 
