@@ -20,23 +20,19 @@ Public Class NetUpdate
 	Public Shared Sub netUpdate()
 		Dim acDoc As Document = Autodesk.AutoCAD.ApplicationServices.Application.DocumentManager.MdiActiveDocument
 		Dim ed As Editor = acDoc.Editor
-		Dim db As Database = acDoc.Database
-		Dim IsNetWork As Boolean = False
-		Dim objReader As XmlTextReader
-		objReader = New XmlTextReader(xmlUrl)
+		Dim objReader As New XmlTextReader(xmlUrl)
 		' Stops the reader from resolving external resources such as a DTD or external entities
 		' named in the downloaded file.
 		objReader.XmlResolver = Nothing
 
 		Dim verNew As System.Version = Nothing
 		Dim updateUrl As String = ""
-		Dim updateFoldel As String = ""
+		Dim updateText As String = ""
 		ed.WriteMessage(d.dq, d.ds)
 		Try
 			' This only reports whether some network interface is up, so an unreachable server
 			' still fails later and lands in the Catch.
-			IsNetWork = NetworkInterface.GetIsNetworkAvailable ' 判断网络连接
-			If IsNetWork = False Then
+			If Not NetworkInterface.GetIsNetworkAvailable Then ' 判断网络连接
 				MessageBox.Show(d.du, d.dw, MessageBoxButtons.OK, MessageBoxIcon.Error)
 				Return
 			End If
@@ -60,18 +56,14 @@ Public Class NetUpdate
 								Case d.ec
 									updateUrl = objReader.Value
 								Case d.ee
-									updateFoldel = objReader.Value
+									updateText = objReader.Value
 							End Select
 						End If
 					End If
 				End While
 			End If
 			Dim valnolinVersionInfo As FileVersionInfo = Nothing
-			Dim filename As String = Nothing
-
-			filename = GetPathReg(d.eg, d.ei)
-
-			filename = filename & d.ek
+			Dim filename As String = GetPathReg(d.eg, d.ei) & d.ek
 			If File.Exists(filename) Then
 				valnolinVersionInfo = FileVersionInfo.GetVersionInfo(filename)
 			End If
@@ -80,7 +72,7 @@ Public Class NetUpdate
 			' which a plain string comparison would get wrong.
 			If verNow < verNew Then  '需要更新
 				Dim caption As String = d.em
-				Dim MsgUpdate As String = updateFoldel & d.eo & verNew.ToString() & "]"
+				Dim MsgUpdate As String = updateText & d.eo & verNew.ToString() & "]"
 				If DialogResult.Yes = MessageBox.Show(MsgUpdate, caption, MessageBoxButtons.YesNo, MessageBoxIcon.Question) Then
 					Dim target As Uri = Nothing
 					' Only absolute http or https addresses are handed to the shell, so other
@@ -109,13 +101,11 @@ Public Class NetUpdate
 	''' Returns Nothing when the key does not exist under HKEY_LOCAL_MACHINE.
 	''' </summary>
 	Public Shared Function GetPathReg(ByVal valnolinKey As String, ByVal Name As String) As String
-		Dim strPath As String = Nothing
 		Using key As RegistryKey = Registry.LocalMachine.OpenSubKey(valnolinKey)
 			If Not (key Is Nothing) Then
-				strPath = key.GetValue(Name).ToString
-				Return strPath
+				Return key.GetValue(Name).ToString
 			Else
-				Return strPath
+				Return Nothing
 			End If
 		End Using
 	End Function
