@@ -11,38 +11,35 @@ Partial Public Class Features
 
             Friend Partial Structure IntText
                 Public Text As String
-                Public Sub New(ByVal String1 As Integer)
-                    Text = String1
+                Public Sub New(ByVal value As Integer)
+                    Text = value
                 End Sub
 
                 ''' <summary>
-                ''' Stores the value as Text and returns a new Acura built from its string form.
-                ''' For example, 12 gives an Acura with Text "12".
+                ''' Stores the value as Text and returns a new TextValue built from its string form.
+                ''' For example, 12 gives a TextValue with Text "12".
                 ''' </summary>
-                Public Function Lexus(ByVal String1 As Integer) As Acura
-                    Text = String1
-                    Dim result As Acura = New Acura(CStr(Text))
-                    Lexus = result
+                Public Function FromNumber(ByVal value As Integer) As TextValue
+                    Text = value
+                    Return New TextValue(Text)
                 End Function
             End Structure
 
-            Public Partial Structure Acura
+            Public Partial Structure TextValue
                 Public Text As String
-                Public Sub New(ByVal String1 As String)
-                    Text = String1
+                Public Sub New(ByVal value As String)
+                    Text = value
                 End Sub
 
-                Public Function Lexus(ByVal String1 As Integer) As Acura
-                    Text = CStr(String1)
-                    Dim result As Acura = New Acura(Text)
-                    Lexus = result
+                Public Function FromNumber(ByVal value As Integer) As TextValue
+                    Text = CStr(value)
+                    Return New TextValue(Text)
                 End Function
 
                 Private Sub UpdateText(ByVal value As Integer, ByVal offset As Integer)
                     ' Len of an Integer gives its size in bytes, 4, whatever its value. Str
                     ' adds a leading space for non-negative numbers, so offset 2 gives " 6".
                     Text = Str(Len(value) + offset)
-                    Dim result As Acura = New Acura(SystemInformation.UserName)
                 End Sub
 
                 ''' <summary>
@@ -91,14 +88,14 @@ Partial Public Class Features
             End Structure
 
             Friend Partial Structure StringText
-                Public Sub New(ByVal String1 As String)
+                Public Sub New(ByVal value As String)
                 End Sub
             End Structure
 
             Friend Partial Structure DoubleText
                 Public Text As String
-                Public Sub New(ByVal String1 As Double)
-                    Text = String1
+                Public Sub New(ByVal value As Double)
+                    Text = value
                 End Sub
             End Structure
 
