@@ -41,15 +41,15 @@ Public Module dbExtensions
     Public Function GetUcsMatrix(ByVal db As Database) As Matrix3d
         Dim ucsOrigin = db.Ucsorg
         Dim ucsXDir = db.Ucsxdir
-        Dim ucsAddX = db.Ucsydir
+        Dim ucsYDir = db.Ucsydir
         ' Paper space keeps its own UCS in the P-prefixed variables.
         If db.IsPaperSpaceActive() Then
             ucsOrigin = db.Pucsorg
             ucsXDir = db.Pucsxdir
-            ucsAddX = db.Pucsydir
+            ucsYDir = db.Pucsydir
         End If
         ' Z is the cross product of X and Y, so the target frame is right-handed.
-        Return Matrix3d.AlignCoordinateSystem(Point3d.Origin, Vector3d.XAxis, Vector3d.YAxis, Vector3d.ZAxis, ucsOrigin, ucsXDir, ucsAddX, ucsXDir.CrossProduct(ucsAddX))
+        Return Matrix3d.AlignCoordinateSystem(Point3d.Origin, Vector3d.XAxis, Vector3d.YAxis, Vector3d.ZAxis, ucsOrigin, ucsXDir, ucsYDir, ucsXDir.CrossProduct(ucsYDir))
     End Function
 
     'test status bar
