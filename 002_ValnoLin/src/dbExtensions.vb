@@ -68,7 +68,7 @@ Public Module dbExtensions
         newPane.ToolTipText = "Test Pane"
         newPane.Visible = True
         newPane.MinimumWidth = 40
-        newPane.Style = CType(8, PaneStyles)
+        newPane.Style = PaneStyles.Command
         AddHandler newPane.MouseDown, AddressOf pane_MouseDown
         sb.Panes.Add(newPane)
 
