@@ -24,7 +24,6 @@ Public Class TsdTools
 
             Dim doc As Document = Application.DocumentManager.MdiActiveDocument
             Dim ed As Editor = doc.Editor
-            Dim db As Database = doc.Database
 
             Dim IDs As ObjectIdCollection
             Dim tvs As Autodesk.AutoCAD.EditorInput.PromptSelectionResult
@@ -156,7 +155,6 @@ Public Class TsdTools
 
             Dim doc As Document = Application.DocumentManager.MdiActiveDocument
             Dim ed As Editor = doc.Editor
-            Dim db As Database = doc.Database
 
             Dim IDs As ObjectIdCollection
             Dim tvs As Autodesk.AutoCAD.EditorInput.PromptSelectionResult
