@@ -10,7 +10,6 @@ Imports Autodesk.AutoCAD.EditorInput
 ''' XData, and that restore or clean them from that XData.
 ''' </summary>
 Public Class HideEntities
-    Private Const BlankedName As String = "BLANKED"
     ''' <summary>
     ''' Shared, so the default keyword offered by Restore is kept between runs for the whole
     ''' session.
@@ -180,7 +179,6 @@ Public Class HideEntities
 
             Dim acDoc As Document = Application.DocumentManager.MdiActiveDocument
             Dim ed As Editor = acDoc.Editor
-            Dim acCurDb As Database = acDoc.Database
 
 
             ' Check if layer exist
@@ -509,7 +507,6 @@ Public Class HideEntities
 
                 ' objects selected, so perform command
                 Dim Count As Integer = 0
-                Dim SSize As Integer = acSSPrompt.Value.Count
 
                 Count = 0
 
@@ -607,8 +604,6 @@ Public Class HideEntities
     Public Shared Sub resetLayer(ByVal handleName As String, ByVal layerName As String, ByVal targetDatabase As Database)
 
         Try
-            Dim acDoc As Document = Application.DocumentManager.MdiActiveDocument
-            Dim ed As Editor = acDoc.Editor
             Dim objid As ObjectId = ObjectIdFromHandle(HostApplicationServices.WorkingDatabase, handleName)
 
             Using ts As Transaction = targetDatabase.TransactionManager.StartTransaction
@@ -729,7 +724,6 @@ Public Class HideEntities
         Dim acCurDb = HostApplicationServices.WorkingDatabase
         Dim doc As Document = Application.DocumentManager.MdiActiveDocument
         Dim ed As Editor = doc.Editor
-        Dim vpid As ObjectId = ed.CurrentViewportObjectId
 
         Try
             ' Read as a string and upper-cased; only a value equal to bkr causes bkt to be set to
@@ -856,8 +850,6 @@ Public Class HideEntities
         ' Unlocks the matching layer and commits, returning True only if it was locked, so the
         ' caller owns locking it again. An unknown name returns False.
         Dim acCurDb = HostApplicationServices.WorkingDatabase
-        Dim doc As Document = Application.DocumentManager.MdiActiveDocument
-        Dim ed As Editor = doc.Editor
         Dim lock As Boolean = False
 
         Using ts As Transaction = acCurDb.TransactionManager.StartTransaction
@@ -888,8 +880,6 @@ Public Class HideEntities
     ''' ****************** LAYER IS OFF
     Public Shared Sub layerIsOff()
         Dim acCurDb = HostApplicationServices.WorkingDatabase
-        Dim doc As Document = Application.DocumentManager.MdiActiveDocument
-        Dim ed As Editor = doc.Editor
 
         Try
             Using ts As Transaction = acCurDb.TransactionManager.StartTransaction
@@ -941,7 +931,6 @@ Public Class HideEntities
     Private Shared Sub regApp(ByVal val As String)
         Dim acDoc As Document = _
             Application.DocumentManager.MdiActiveDocument
-        Dim ed As Editor = acDoc.Editor
         Dim acCurDb As Database = acDoc.Database
         Dim trx As Transaction
 
