@@ -95,7 +95,7 @@ Public Class HideEntities
                             New TypedValue(DxfCode.ExtendedDataRegAppName, bfb), _
                             New TypedValue(DxfCode.ExtendedDataAsciiString, _
                             obj.Handle.ToString), _
-                                New TypedValue(DxfCode.ExtendedDataAsciiString, obj.Layer.ToString))
+                                New TypedValue(DxfCode.ExtendedDataAsciiString, obj.Layer))
 
                         ' Move object to the hidden layer
                         obj.Layer = bfd
@@ -728,7 +728,7 @@ Public Class HideEntities
         Try
             ' Read as a string and upper-cased; only a value equal to bkr causes bkt to be set to
             ' "0".
-            Dim titveres As String = CStr(CType(Application.GetSystemVariable(bkp), String))
+            Dim titveres As String = CType(Application.GetSystemVariable(bkp), String)
             If titveres.ToUpper = bkr Then
                 Application.SetSystemVariable(bkt, "0")
             End If
@@ -749,7 +749,7 @@ Public Class HideEntities
                         If layerRed.IsOff Then layerRed.IsOff = False
                         If layerRed.IsFrozen = False Then layerRed.IsFrozen = True
 
-                        Dim titveres1 As Short = CShort(CType(Application.GetSystemVariable(bkx), Short))
+                        Dim titveres1 As Short = CType(Application.GetSystemVariable(bkx), Short)
 
                         ' VportLayerFrozens casts the current viewport object to Viewport, which
                         ' throws when it is something else; it is reached only when bkx reads 0.
@@ -915,7 +915,7 @@ Public Class HideEntities
 
                     If layerRed.Name.ToUpper = bll Then
                         If layerRed.IsFrozen Then layerRed.IsFrozen = False
-                        Dim titveres As Short = CShort(CType(Application.GetSystemVariable(bln), Short))
+                        Dim titveres As Short = CType(Application.GetSystemVariable(bln), Short)
                         If titveres = 0 Then ed.WriteMessage(blp)
                     End If
                 Next
