@@ -54,8 +54,7 @@ Public Class HideEntities
 
             If prSelRes.Status = PromptStatus.OK Then
 
-                Dim Count As Integer = 0
-                Count = prSelRes.Value.Count
+                Dim Count As Integer = prSelRes.Value.Count
 
                 Dim SSObjs() As ObjectId = prSelRes.Value.GetObjectIds
 
@@ -508,8 +507,6 @@ Public Class HideEntities
                 ' objects selected, so perform command
                 Dim Count As Integer = 0
 
-                Count = 0
-
                 Dim tr As Transaction = _
                     acDoc.TransactionManager.StartTransaction()
 
@@ -646,9 +643,7 @@ Public Class HideEntities
         ' thawed here; only a newly created layer starts frozen.
         Using ts As Transaction = targetDatabase.TransactionManager.StartTransaction
 
-            Dim ltId As ObjectId = targetDatabase.LayerTableId
-
-            Dim lt As LayerTable = CType(ts.GetObject(ltId, OpenMode.ForRead), LayerTable)
+            Dim lt As LayerTable = CType(ts.GetObject(targetDatabase.LayerTableId, OpenMode.ForRead), LayerTable)
             If lt.Has(layerName) = True Then
                 ' Returning before Commit only discards a transaction that changed nothing.
                 Return lt(layerName)
@@ -674,9 +669,7 @@ Public Class HideEntities
 
         Using ts As Transaction = targetDatabase.TransactionManager.StartTransaction
 
-            Dim ltId As ObjectId = targetDatabase.LayerTableId
-
-            Dim lt As LayerTable = CType(ts.GetObject(ltId, OpenMode.ForRead), LayerTable)
+            Dim lt As LayerTable = CType(ts.GetObject(targetDatabase.LayerTableId, OpenMode.ForRead), LayerTable)
             If lt.Has(layerName) = True Then
                 Return lt(layerName)
             End If
@@ -705,15 +698,12 @@ Public Class HideEntities
         ' Nothing.
         Using ts As Transaction = targetDatabase.TransactionManager.StartTransaction
 
-            Dim ltId As ObjectId = targetDatabase.LayerTableId
-
-            Dim lt As LayerTable = CType(ts.GetObject(ltId, OpenMode.ForRead), LayerTable)
+            Dim lt As LayerTable = CType(ts.GetObject(targetDatabase.LayerTableId, OpenMode.ForRead), LayerTable)
             If lt.Has(layerName) = True Then
                 Return layerName
             End If
 
-            layerName = Nothing
-            Return layerName
+            Return Nothing
 
         End Using
     End Function
@@ -932,9 +922,7 @@ Public Class HideEntities
         Dim acDoc As Document = _
             Application.DocumentManager.MdiActiveDocument
         Dim acCurDb As Database = acDoc.Database
-        Dim trx As Transaction
-
-        trx = acDoc.TransactionManager.StartTransaction()
+        Dim trx As Transaction = acDoc.TransactionManager.StartTransaction()
 
         Using trx
 
@@ -947,8 +935,7 @@ Public Class HideEntities
             If acRegAppTbl.Has(val) = False Then
 
                 acRegAppTbl.UpgradeOpen()
-                Dim acRegAppTblRec As RegAppTableRecord
-                acRegAppTblRec = New RegAppTableRecord
+                Dim acRegAppTblRec As New RegAppTableRecord
 
                 acRegAppTblRec.Name = val
                 acRegAppTbl.Add(acRegAppTblRec)
