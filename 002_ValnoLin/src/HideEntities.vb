@@ -282,12 +282,12 @@ Public Class HideEntities
                                 If acPrevValue IsNot Nothing And acPrevLayer IsNot Nothing And acHandle IsNot Nothing Then
 
                                     ' check if there is layer name
-                                    Dim LayerExist2 As String = checkLayerExist(acPrevLayer, HostApplicationServices.WorkingDatabase)
+                                    Dim PrevLayerExist As String = checkLayerExist(acPrevLayer, HostApplicationServices.WorkingDatabase)
 
                                     ' The original layer may have been deleted or renamed since
                                     ' hiding; the object then stays where it is with its XData
                                     ' kept, and is counted in XdataError.
-                                    If LayerExist2 IsNot Nothing Then
+                                    If PrevLayerExist IsNot Nothing Then
                                         ' resetLayer opens the entity again by handle in its own
                                         ' transaction, moves it back and clears this application's
                                         ' XData. It catches and shows its own errors, so a failure
@@ -363,7 +363,7 @@ Public Class HideEntities
             ' check layer
             layerStatsCheck()
 
-            Dim acSSPrompt1 As PromptSelectionResult = Nothing
+            Dim prSelRes As PromptSelectionResult = Nothing
             Dim NoYellow As Integer = 0
             Dim XdataError As Integer = 0
             Dim Count As Integer = 0
@@ -373,32 +373,32 @@ Public Class HideEntities
             ' same handling.
             CommandLine.Command(bhv, bhx, bhz, "")
 
-            acSSPrompt1 = ed.GetSelection(acSSPrompt, acSelFtr)
+            prSelRes = ed.GetSelection(acSSPrompt, acSelFtr)
 
-            If acSSPrompt1.Status = PromptStatus.Error Then
+            If prSelRes.Status = PromptStatus.Error Then
                 ed.WriteMessage(bib)
 
                 ' check layer
                 layerStatsCheck()
                 Return
-            ElseIf acSSPrompt1.Status = PromptStatus.Cancel Then
+            ElseIf prSelRes.Status = PromptStatus.Cancel Then
                 ' check layer
                 layerStatsCheck()
                 Return
-            ElseIf acSSPrompt1.Status = PromptStatus.OK Then
+            ElseIf prSelRes.Status = PromptStatus.OK Then
 
                 ' objects selected, so perform command
                 Count = 0
                 NoYellow = 0
                 XdataError = 0
-                Count = acSSPrompt1.Value.Count
+                Count = prSelRes.Value.Count
 
                 Dim tr As Transaction = _
                         acDoc.TransactionManager.StartTransaction()
 
                 Using tr
                     Dim ent As Entity
-                    For Each id As ObjectId In acSSPrompt1.Value.GetObjectIds
+                    For Each id As ObjectId In prSelRes.Value.GetObjectIds
                         ' Open the entity for write.
                         ent = tr.GetObject(id, OpenMode.ForWrite)
 
@@ -442,9 +442,9 @@ Public Class HideEntities
                                 If acPrevValue IsNot Nothing And acPrevLayer IsNot Nothing And acHandle IsNot Nothing Then
 
                                     ' check if there is layer name
-                                    Dim LayerExist2 As String = checkLayerExist(acPrevLayer, HostApplicationServices.WorkingDatabase)
+                                    Dim PrevLayerExist As String = checkLayerExist(acPrevLayer, HostApplicationServices.WorkingDatabase)
 
-                                    If LayerExist2 IsNot Nothing Then
+                                    If PrevLayerExist IsNot Nothing Then
                                         resetLayer(acHandle, acPrevLayer, HostApplicationServices.WorkingDatabase)
                                     Else
                                         ed.WriteMessage(bin + acPrevLayer + bip)
@@ -718,8 +718,8 @@ Public Class HideEntities
         Try
             ' Read as a string and upper-cased; only a value equal to bkr causes bkt to be set to
             ' "0".
-            Dim titveres As String = CType(Application.GetSystemVariable(bkp), String)
-            If titveres.ToUpper = bkr Then
+            Dim sysVarText As String = CType(Application.GetSystemVariable(bkp), String)
+            If sysVarText.ToUpper = bkr Then
                 Application.SetSystemVariable(bkt, "0")
             End If
 
@@ -739,11 +739,11 @@ Public Class HideEntities
                         If layerRed.IsOff Then layerRed.IsOff = False
                         If layerRed.IsFrozen = False Then layerRed.IsFrozen = True
 
-                        Dim titveres1 As Short = CType(Application.GetSystemVariable(bkx), Short)
+                        Dim sysVarValue As Short = CType(Application.GetSystemVariable(bkx), Short)
 
                         ' VportLayerFrozens casts the current viewport object to Viewport, which
                         ' throws when it is something else; it is reached only when bkx reads 0.
-                        If titveres1 = 0 Then
+                        If sysVarValue = 0 Then
                             If VportLayerFrozens(bkz) Then
                                 CommandLine.Command(blb, bld, blf, "c", "")
                                 ed.WriteMessage(blh)
@@ -776,12 +776,12 @@ Public Class HideEntities
 
         Dim vpid As ObjectId = ed.CurrentViewportObjectId
 
-        Using tr2 As Transaction = _
+        Using tr As Transaction = _
                   ed.Document.TransactionManager.StartTransaction()
 
             ' Throws InvalidCastException when the current viewport object is not a Viewport; the
             ' exception reaches the caller's Catch.
-            Dim vport As Viewport = CType(tr2.GetObject(vpid, OpenMode.ForWrite), Viewport)
+            Dim vport As Viewport = CType(tr.GetObject(vpid, OpenMode.ForWrite), Viewport)
 
             Using ts As Transaction = acCurDb.TransactionManager.StartTransaction
 
@@ -805,8 +805,8 @@ Public Class HideEntities
                 ts.Commit()
                 ts.Dispose()
             End Using
-            tr2.Commit()
-            tr2.Dispose()
+            tr.Commit()
+            tr.Dispose()
 
         End Using
         Return Frozen
@@ -905,8 +905,8 @@ Public Class HideEntities
 
                     If layerRed.Name.ToUpper = bll Then
                         If layerRed.IsFrozen Then layerRed.IsFrozen = False
-                        Dim titveres As Short = CType(Application.GetSystemVariable(bln), Short)
-                        If titveres = 0 Then ed.WriteMessage(blp)
+                        Dim sysVarValue As Short = CType(Application.GetSystemVariable(bln), Short)
+                        If sysVarValue = 0 Then ed.WriteMessage(blp)
                     End If
                 Next
                 ts.Commit()
