@@ -69,13 +69,13 @@ Public Class HideEntities
                     ' position: the original layer must be the second value after the item they
                     ' match, and the stored handle is skipped in favour of the entity's own
                     ' handle, so keep the three values in this order.
-                    For Each sels As ObjectId In SSObjs
+                    For Each id As ObjectId In SSObjs
 
                         ' Open the entity for read
-                        Dim obj As Entity = CType(TM.GetObject(sels, OpenMode.ForRead, True), Entity)
+                        Dim obj As Entity = CType(TM.GetObject(id, OpenMode.ForRead, True), Entity)
 
                         ' lock entities detection
-                        Dim VLock As Boolean = layerIsLocked(obj.Layer)
+                        Dim KeepLock As Boolean = layerIsLocked(obj.Layer)
                         ' layerIsLocked also unlocks the layer and returns True only when it was
                         ' locked. Layer is captured before obj.Layer is reassigned, so the re-lock
                         ' below targets the original layer, not bfd.
@@ -107,7 +107,7 @@ Public Class HideEntities
                         acRBEntity.Dispose()
 
                         ' lock back
-                        If VLock = True Then
+                        If KeepLock = True Then
                             ' Runs only for layers that layerIsLocked unlocked, so a layer that
                             ' was already unlocked stays unlocked.
                             CommandLine.Command(bff, bfh, Layer, "")
@@ -364,7 +364,7 @@ Public Class HideEntities
             layerStatsCheck()
 
             Dim prSelRes As PromptSelectionResult = Nothing
-            Dim NoYellow As Integer = 0
+            Dim BlankedError As Integer = 0
             Dim XdataError As Integer = 0
             Dim Count As Integer = 0
 
@@ -389,7 +389,7 @@ Public Class HideEntities
 
                 ' objects selected, so perform command
                 Count = 0
-                NoYellow = 0
+                BlankedError = 0
                 XdataError = 0
                 Count = prSelRes.Value.Count
 
@@ -406,9 +406,9 @@ Public Class HideEntities
                         Dim acXdataEnt As ResultBuffer = ent.GetXDataForApplication(bid)
                         If acXdataEnt Is Nothing Then
                             Count = Count - 1
-                            ' NoYellow counts selected objects without this application's XData;
+                            ' BlankedError counts selected objects without this application's XData;
                             ' they are left where they are.
-                            NoYellow = NoYellow + 1
+                            BlankedError = BlankedError + 1
                             ed.WriteMessage(bif)
 
                         Else
@@ -468,7 +468,7 @@ Public Class HideEntities
                     tr.Commit()
                     tr.Dispose()
 
-                    If NoYellow > 0 Then ed.WriteMessage(bir, NoYellow, If(NoYellow = 1, "", "s"))
+                    If BlankedError > 0 Then ed.WriteMessage(bir, BlankedError, If(BlankedError = 1, "", "s"))
                     If XdataError > 0 Then ed.WriteMessage(bit, XdataError, If(XdataError = 1, "", "s"))
                     If Count > 0 Then ed.WriteMessage(biv, Count, If(Count = 1, "", "s"))
                 End Using
@@ -622,10 +622,10 @@ Public Class HideEntities
     'ObjectId From a Handle
     Public Shared Function ObjectIdFromHandle(ByVal db As Database, ByVal strHandle As String) As ObjectId
         ' Convert the Handle (a string) to an ObjectId
-        Dim lngHandle As Integer = Integer.Parse(strHandle, System.Globalization.NumberStyles.AllowHexSpecifier)
+        Dim handleValue As Integer = Integer.Parse(strHandle, System.Globalization.NumberStyles.AllowHexSpecifier)
         ' Handles are hexadecimal strings, so "2A3F" parses to 10815. A string of more than eight
         ' hex digits throws OverflowException, which resetLayer's Catch shows.
-        Dim oHandle As New Handle(lngHandle)
+        Dim oHandle As New Handle(handleValue)
         Return db.GetObjectId(False, oHandle, 0)
     End Function
 
@@ -729,15 +729,15 @@ Public Class HideEntities
 
 
                 For Each layerId As ObjectId In lt
-                    Dim layerRed = CType(ts.GetObject(layerId, OpenMode.ForWrite), LayerTableRecord)
+                    Dim layerRec = CType(ts.GetObject(layerId, OpenMode.ForWrite), LayerTableRecord)
 
                     ' The ToUpper comparison can only match when bkv is itself upper case; the
                     ' same holds for every ToUpper comparison in this class.
-                    If layerRed.Name.ToUpper = bkv Then
+                    If layerRec.Name.ToUpper = bkv Then
 
-                        If layerRed.IsLocked Then layerRed.IsLocked = False
-                        If layerRed.IsOff Then layerRed.IsOff = False
-                        If layerRed.IsFrozen = False Then layerRed.IsFrozen = True
+                        If layerRec.IsLocked Then layerRec.IsLocked = False
+                        If layerRec.IsOff Then layerRec.IsOff = False
+                        If layerRec.IsFrozen = False Then layerRec.IsFrozen = True
 
                         Dim sysVarValue As Short = CType(Application.GetSystemVariable(bkx), Short)
 
@@ -793,10 +793,10 @@ Public Class HideEntities
 
                     If Frozen = True Then
                         For Each layerId As ObjectId In lt
-                            Dim layerRed = CType(ts.GetObject(layerId, OpenMode.ForWrite), LayerTableRecord)
+                            Dim layerRec = CType(ts.GetObject(layerId, OpenMode.ForWrite), LayerTableRecord)
 
-                            If layerRed.Name.ToUpper = layerName Then
-                                Dim Ablank As Boolean = layerRed.IsFrozen
+                            If layerRec.Name.ToUpper = layerName Then
+                                Dim Ablank As Boolean = layerRec.IsFrozen
                             End If
                         Next
                     End If
@@ -846,12 +846,12 @@ Public Class HideEntities
             Dim lt As LayerTable = CType(ts.GetObject(acCurDb.LayerTableId, OpenMode.ForWrite), LayerTable)
             ' select the Layer in the list of layers
             For Each layerId As ObjectId In lt
-                Dim layerRed = CType(ts.GetObject(layerId, OpenMode.ForWrite), LayerTableRecord)
+                Dim layerRec = CType(ts.GetObject(layerId, OpenMode.ForWrite), LayerTableRecord)
 
                 ' Layer names are matched case-insensitively here.
-                If String.Equals(layerRed.Name, layerName, StringComparison.OrdinalIgnoreCase) Then
-                    If layerRed.IsLocked Then
-                        layerRed.IsLocked = False
+                If String.Equals(layerRec.Name, layerName, StringComparison.OrdinalIgnoreCase) Then
+                    If layerRec.IsLocked Then
+                        layerRec.IsLocked = False
                         lock = True
                     Else
                         lock = False
@@ -876,10 +876,10 @@ Public Class HideEntities
                 Dim lt As LayerTable = CType(ts.GetObject(acCurDb.LayerTableId, OpenMode.ForWrite), LayerTable)
                 ' select the Layer in the list of layers
                 For Each layerId As ObjectId In lt
-                    Dim layerRed = CType(ts.GetObject(layerId, OpenMode.ForWrite), LayerTableRecord)
+                    Dim layerRec = CType(ts.GetObject(layerId, OpenMode.ForWrite), LayerTableRecord)
 
-                    If layerRed.Name.ToUpper = blj Then
-                        If layerRed.IsOff Then layerRed.IsOff = False
+                    If layerRec.Name.ToUpper = blj Then
+                        If layerRec.IsOff Then layerRec.IsOff = False
                     End If
                 Next
                 ts.Commit()
@@ -901,10 +901,10 @@ Public Class HideEntities
                 Dim lt As LayerTable = CType(ts.GetObject(acCurDb.LayerTableId, OpenMode.ForWrite), LayerTable)
                 ' select the Layer in the list of layers
                 For Each layerId As ObjectId In lt
-                    Dim layerRed = CType(ts.GetObject(layerId, OpenMode.ForWrite), LayerTableRecord)
+                    Dim layerRec = CType(ts.GetObject(layerId, OpenMode.ForWrite), LayerTableRecord)
 
-                    If layerRed.Name.ToUpper = bll Then
-                        If layerRed.IsFrozen Then layerRed.IsFrozen = False
+                    If layerRec.Name.ToUpper = bll Then
+                        If layerRec.IsFrozen Then layerRec.IsFrozen = False
                         Dim sysVarValue As Short = CType(Application.GetSystemVariable(bln), Short)
                         If sysVarValue = 0 Then ed.WriteMessage(blp)
                     End If
@@ -918,7 +918,7 @@ Public Class HideEntities
     End Sub
 
     ''' **************** REGAPP
-    Private Shared Sub regApp(ByVal val As String)
+    Private Shared Sub regApp(ByVal appName As String)
         Dim acDoc As Document = _
             Application.DocumentManager.MdiActiveDocument
         Dim acCurDb As Database = acDoc.Database
@@ -932,12 +932,12 @@ Public Class HideEntities
             ' if not, add it
             acRegAppTbl = trx.GetObject(acCurDb.RegAppTableId, OpenMode.ForRead, False)
 
-            If acRegAppTbl.Has(val) = False Then
+            If acRegAppTbl.Has(appName) = False Then
 
                 acRegAppTbl.UpgradeOpen()
                 Dim acRegAppTblRec As New RegAppTableRecord
 
-                acRegAppTblRec.Name = val
+                acRegAppTblRec.Name = appName
                 acRegAppTbl.Add(acRegAppTblRec)
                 trx.AddNewlyCreatedDBObject(acRegAppTblRec, True)
             End If
