@@ -58,8 +58,8 @@ Public Class T1
             Ed.WriteMessage(vbLf & My.Resources.UA)
             ' The user's USERR1 and OSMODE values are kept here and written back on every exit
             ' below, including both cancel paths. Any new exit path must restore both.
-            Dim flagsystemVar861 As Double = DirectCast(Application.GetSystemVariable("USERR1"), Double)
-            Dim flagsystemVar864 As Integer = DirectCast(Application.GetSystemVariable("OSMODE"), Short)
+            Dim savedUserR1 As Double = DirectCast(Application.GetSystemVariable("USERR1"), Double)
+            Dim savedOsmode As Integer = DirectCast(Application.GetSystemVariable("OSMODE"), Short)
             Application.SetSystemVariable("OSMODE", 512)
             Application.SetSystemVariable("USERR1", 0)
 
@@ -71,8 +71,8 @@ Public Class T1
             Dim PtResult As PromptPointResult = Ed.GetPoint(PtOptions)
             If PtResult.Status <> PromptStatus.OK Then
                 Ed.WriteMessage(vbLf + My.Resources.Cancel)
-                Application.SetSystemVariable("USERR1", flagsystemVar861)
-                Application.SetSystemVariable("OSMODE", flagsystemVar864)
+                Application.SetSystemVariable("USERR1", savedUserR1)
+                Application.SetSystemVariable("OSMODE", savedOsmode)
                 CommandLine.Command("pedit ", "p")
                 Return
             End If
@@ -84,8 +84,8 @@ Public Class T1
             Dim PtSecond As Point3d = PtResult.Value
             If PtResult.Status <> PromptStatus.OK Then
                 Ed.WriteMessage(vbLf + My.Resources.Cancel)
-                Application.SetSystemVariable("USERR1", flagsystemVar861)
-                Application.SetSystemVariable("OSMODE", flagsystemVar864)
+                Application.SetSystemVariable("USERR1", savedUserR1)
+                Application.SetSystemVariable("OSMODE", savedOsmode)
                 CommandLine.Command("pedit", "p")
                 Return
             End If
@@ -97,8 +97,8 @@ Public Class T1
             CommandLine.Command("zoom", "z", PlvPt, PtSecond)
             ' The origin moves last, after both zooms have already used the two picked points.
             CommandLine.Command("ucs", "o", PlvPt)
-            Application.SetSystemVariable("USERR1", flagsystemVar861)
-            Application.SetSystemVariable("OSMODE", flagsystemVar864)
+            Application.SetSystemVariable("USERR1", savedUserR1)
+            Application.SetSystemVariable("OSMODE", savedOsmode)
         Catch ex As System.Exception
             Message(ex)
         End Try
@@ -111,14 +111,14 @@ Public Class T1
             Ed.WriteMessage(vbLf & My.Resources.OriginSet)
             ' The user's USERR2 value is kept here and written back on both the cancel path and
             ' the completed path.
-            Dim FlagsystemVar As Double = DirectCast(Application.GetSystemVariable("USERR2"), Double)
+            Dim savedUserR2 As Double = DirectCast(Application.GetSystemVariable("USERR2"), Double)
             Application.SetSystemVariable("USERR2", 512)
             Dim PtOptions As PromptPointOptions = New PromptPointOptions(" ")
             PtOptions.Message = My.Resources.specifyorigintopoint
             Dim PtResult As PromptPointResult = Ed.GetPoint(PtOptions)
             If PtResult.Status <> PromptStatus.OK Then
                 Ed.WriteMessage(vbLf + My.Resources.Cancel)
-                Application.SetSystemVariable("USERR2", FlagsystemVar)
+                Application.SetSystemVariable("USERR2", savedUserR2)
 
                 Return
             End If
@@ -127,7 +127,7 @@ Public Class T1
                 CommandLine.TransformToUcs = False
             End If
             CommandLine.Command("ucs", "o", PlvPt)
-            Application.SetSystemVariable("USERR2", FlagsystemVar)
+            Application.SetSystemVariable("USERR2", savedUserR2)
 
         Catch ex As System.Exception
             Message(ex)
@@ -151,8 +151,8 @@ Public Class T1
             Dim Ed As Editor = Application.DocumentManager.MdiActiveDocument.Editor
             Ed.WriteMessage(vbLf & My.Resources.ZMessage)
             ' USERR1 and USERR2 are saved here and restored in the same pair on every exit below.
-            Dim flagsystemVar822 As Double = DirectCast(Application.GetSystemVariable("USERR1"), Double)
-            Dim FlagsystemVar As Double = DirectCast(Application.GetSystemVariable("USERR2"), Double)
+            Dim savedUserR1 As Double = DirectCast(Application.GetSystemVariable("USERR1"), Double)
+            Dim savedUserR2 As Double = DirectCast(Application.GetSystemVariable("USERR2"), Double)
             Application.SetSystemVariable("USERR2", 512)
             Application.SetSystemVariable("USERR1", 0)
             Dim PtOptions As PromptPointOptions = New PromptPointOptions(" ")
@@ -161,8 +161,8 @@ Public Class T1
             Dim PtResult As PromptPointResult = Ed.GetPoint(PtOptions)
             If PtResult.Status <> PromptStatus.OK Then
                 Ed.WriteMessage(vbLf + My.Resources.Cancel)
-                Application.SetSystemVariable("USERR1", flagsystemVar822)
-                Application.SetSystemVariable("USERR2", FlagsystemVar)
+                Application.SetSystemVariable("USERR1", savedUserR1)
+                Application.SetSystemVariable("USERR2", savedUserR2)
                 Return
             End If
             Dim PlvPt As Point3d = PtResult.Value
@@ -173,8 +173,8 @@ Public Class T1
             Dim PtSecond As Point3d = PtResult.Value
             If PtResult.Status <> PromptStatus.OK Then
                 Ed.WriteMessage(vbLf + My.Resources.Cancel)
-                Application.SetSystemVariable("USERR1", flagsystemVar822)
-                Application.SetSystemVariable("USERR2", FlagsystemVar)
+                Application.SetSystemVariable("USERR1", savedUserR1)
+                Application.SetSystemVariable("USERR2", savedUserR2)
                 Return
             End If
             If DirectCast(Application.GetSystemVariable("UCSFOLLOW"), Short) = 0 Then
@@ -182,8 +182,8 @@ Public Class T1
             End If
             CommandLine.Command(My.Resources.ucs, My.Resources.X, PlvPt, PtSecond)
 
-            Application.SetSystemVariable("USERR1", flagsystemVar822)
-            Application.SetSystemVariable("USERR2", FlagsystemVar)
+            Application.SetSystemVariable("USERR1", savedUserR1)
+            Application.SetSystemVariable("USERR2", savedUserR2)
         Catch ex As System.Exception
             Message(ex)
         End Try
@@ -196,8 +196,8 @@ Public Class T1
             Ed.WriteMessage(vbLf & My.Resources.ThreePtOrigin)
             ' USERR1 and USERR2 are saved here and restored in the same pair on each of the three
             ' cancel paths and at the end.
-            Dim flagsystemVar80Ucs As Double = DirectCast(Application.GetSystemVariable("USERR1"), Double)
-            Dim FlagsystemVar As Double = DirectCast(Application.GetSystemVariable("USERR2"), Double)
+            Dim savedUserR1 As Double = DirectCast(Application.GetSystemVariable("USERR1"), Double)
+            Dim savedUserR2 As Double = DirectCast(Application.GetSystemVariable("USERR2"), Double)
             Application.SetSystemVariable("USERR2", 512)
             Application.SetSystemVariable("USERR1", 0)
 
@@ -207,8 +207,8 @@ Public Class T1
             Dim PtResult As PromptPointResult = Ed.GetPoint(PtOptions)
             If PtResult.Status <> PromptStatus.OK Then
                 Ed.WriteMessage(vbLf + My.Resources.Cancel)
-                Application.SetSystemVariable("USERR1", flagsystemVar80Ucs)
-                Application.SetSystemVariable("USERR2", FlagsystemVar)
+                Application.SetSystemVariable("USERR1", savedUserR1)
+                Application.SetSystemVariable("USERR2", savedUserR2)
                 Return
             End If
             Dim PlvPt As Point3d = PtResult.Value
@@ -219,8 +219,8 @@ Public Class T1
             PtResult = Ed.GetPoint(PtOptions)
             If PtResult.Status <> PromptStatus.OK Then
                 Ed.WriteMessage(vbLf + My.Resources.Cancel)
-                Application.SetSystemVariable("USERR1", flagsystemVar80Ucs)
-                Application.SetSystemVariable("USERR2", FlagsystemVar)
+                Application.SetSystemVariable("USERR1", savedUserR1)
+                Application.SetSystemVariable("USERR2", savedUserR2)
                 Return
             End If
             Dim Plvpt2 As Point3d = PtResult.Value
@@ -231,8 +231,8 @@ Public Class T1
 
             If PtResult.Status <> PromptStatus.OK Then
                 Ed.WriteMessage(vbLf + My.Resources.Cancel)
-                Application.SetSystemVariable("USERR1", flagsystemVar80Ucs)
-                Application.SetSystemVariable("USERR2", FlagsystemVar)
+                Application.SetSystemVariable("USERR1", savedUserR1)
+                Application.SetSystemVariable("USERR2", savedUserR2)
                 Return
             End If
             Dim PlvPt3 As Point3d = PtResult.Value
@@ -243,8 +243,8 @@ Public Class T1
             ' positive Y half of the new XY plane, in that order.
             CommandLine.Command("ucs", "3", PlvPt, Plvpt2, PlvPt3)
 
-            Application.SetSystemVariable("USERR1", flagsystemVar80Ucs)
-            Application.SetSystemVariable("USERR2", FlagsystemVar)
+            Application.SetSystemVariable("USERR1", savedUserR1)
+            Application.SetSystemVariable("USERR2", savedUserR2)
 
         Catch ex As System.Exception
             Message(ex)
@@ -1056,13 +1056,13 @@ Public Class T1
 
             ' EXPERT is forced to 0 only for the command that follows, then set back to the value
             ' read here.
-            Dim flagsystvar282 As Integer = DirectCast(Application.GetSystemVariable("EXPERT"), Short)
+            Dim savedExpert As Integer = DirectCast(Application.GetSystemVariable("EXPERT"), Short)
             Application.SetSystemVariable("EXPERT", 0)
             ' The multiline is drawn from Plendpoint back through Plpoint0, which lies behind the
             ' first pick. The empty string ends the command.
             CommandLine.Command(My.Resources.mlinecom, Plendpoint, Plpoint0, "")
 
-            Application.SetSystemVariable("EXPERT", flagsystvar282)
+            Application.SetSystemVariable("EXPERT", savedExpert)
 
         Catch ex As System.Exception
             Message(ex)
@@ -1100,14 +1100,14 @@ Public Class T1
                 CommandLine.TransformToUcs = False
             End If
             ' Same save-and-restore of EXPERT as in PXC_LM, wrapping all three commands below.
-            Dim flagsystvar283 As Integer = DirectCast(Application.GetSystemVariable("EXPERT"), Short)
+            Dim savedExpert As Integer = DirectCast(Application.GetSystemVariable("EXPERT"), Short)
             Application.SetSystemVariable("EXPERT", 0)
 
 
             CommandLine.Command(My.Resources.mlinecom, Plendpoint, Plpoint0, "")
             CommandLine.Command("line", "", "", Plstartpoint, Plstartpoint)
             CommandLine.Command("line", "", "", Plstartpoint, My.Resources.close)
-            Application.SetSystemVariable("EXPERT", flagsystvar283)
+            Application.SetSystemVariable("EXPERT", savedExpert)
         Catch ex As System.Exception
             Message(ex)
         End Try
@@ -1117,7 +1117,7 @@ Public Class T1
     Public Sub D()
         Try
             Dim Ed As Editor = Application.DocumentManager.MdiActiveDocument.Editor
-            Dim flagsystemVar015 As Integer = DirectCast(Application.GetSystemVariable("DISTMODE"), Short)
+            Dim savedDistmode As Integer = DirectCast(Application.GetSystemVariable("DISTMODE"), Short)
             Application.SetSystemVariable("DISTMODE", 512)
 
             Dim PtOptions As PromptPointOptions = New PromptPointOptions(" ")
@@ -1164,7 +1164,7 @@ Public Class T1
 
             ' DISTMODE returns to the value read at the start on both the completed and the
             ' cancelled paths.
-            Application.SetSystemVariable("DISTMODE", flagsystemVar015)
+            Application.SetSystemVariable("DISTMODE", savedDistmode)
         Catch ex As System.Exception
             Message(ex)
         End Try
@@ -1364,7 +1364,7 @@ Public Class T1
                         Dim acEnt As Entity = Myt.GetObject(SelResult.ObjectId, OpenMode.ForRead)
                         Dim cori As ObjectId = acEnt.ObjectId
                         Dim snapangl As Double = offsetDistance
-                        Dim osmode1 As Short = DirectCast(Application.GetSystemVariable("OSMODE"), Short)
+                        Dim savedOsmode As Short = DirectCast(Application.GetSystemVariable("OSMODE"), Short)
                         ' Running object snaps are cleared while points are fed to the command, so
                         ' Pl1 and Pl2 are used exactly as computed and are not pulled onto nearby
                         ' geometry. OSMODE goes back to the value read on the line above.
@@ -1393,7 +1393,7 @@ Public Class T1
                         oVlist.Dispose()
 
                         Application.SetSystemVariable("CMDECHO", 1)
-                        Application.SetSystemVariable("OSMODE", osmode1)
+                        Application.SetSystemVariable("OSMODE", savedOsmode)
                     Finally
                         ' Commit sits in Finally so the transaction always ends, even when the
                         ' command call throws. The entity is only opened for read.
@@ -1757,13 +1757,13 @@ Public Class T1
     <CommandMethodAttribute("PXC_S", CommandFlags.Transparent)> _
     Public Sub S()
         Try
-            Dim flagsystemVar006 As Integer = DirectCast(Application.GetSystemVariable("Surftab1"), Short)
+            Dim savedSurftab1 As Integer = DirectCast(Application.GetSystemVariable("Surftab1"), Short)
 
             ' The hide command runs at once, while Surftab1 holds 512, and the saved value is set
             ' back after it.
             Application.SetSystemVariable("Surftab1", 512)
             CommandLine.Command(My.Resources.Hide)
-            Application.SetSystemVariable("Surftab1", flagsystemVar006)
+            Application.SetSystemVariable("Surftab1", savedSurftab1)
         Catch ex As System.Exception
             Message(ex)
         End Try
