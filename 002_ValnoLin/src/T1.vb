@@ -1135,25 +1135,25 @@ Public Class T1
                 PtResult = Ed.GetPoint(PtOptions)
                 If PtResult.Status = PromptStatus.OK Then
                     Dim Plpoint2 As Point3d = PtResult.Value
-                    Dim distancenew As Integer = DirectCast(Application.GetSystemVariable("DIMLUNIT"), Short)
+                    Dim dimLunit As Integer = DirectCast(Application.GetSystemVariable("DIMLUNIT"), Short)
                     ' The deltas are signed, second pick minus first, so they show direction as
                     ' well as size.
-                    Dim vdxd As Double = Plpoint2.X - Plpoint1.X
-                    Dim vdyd As Double = Plpoint2.Y - Plpoint1.Y
-                    Dim vdzd As Double = Plpoint2.Z - Plpoint1.Z
-                    Dim vdang As Double = CustF.Rad2Deg(CustF.Angle(Plpoint1, Plpoint2))
+                    Dim deltaX As Double = Plpoint2.X - Plpoint1.X
+                    Dim deltaY As Double = Plpoint2.Y - Plpoint1.Y
+                    Dim deltaZ As Double = Plpoint2.Z - Plpoint1.Z
+                    Dim xyAngle As Double = CustF.Rad2Deg(CustF.Angle(Plpoint1, Plpoint2))
                     ' A negative angle is shifted into the 0 to 360 range. For example, -45
                     ' becomes 315.
-                    If vdang < 0 Then vdang = 360.0 + vdang
+                    If xyAngle < 0 Then xyAngle = 360.0 + xyAngle
                     ' All five values use the same formatter, decimal style with the DIMLUNIT
                     ' value as the last argument. That value is read again on every run.
-                    Dim sdis As String = Converter.DistanceToString(Plpoint1.DistanceTo(Plpoint2), DistanceUnitFormat.Decimal, distancenew)
+                    Dim sdis As String = Converter.DistanceToString(Plpoint1.DistanceTo(Plpoint2), DistanceUnitFormat.Decimal, dimLunit)
                     Ed.WriteMessage(vbLf + My.Resources.inclinedtheta, _
                         sdis, _
-                        Converter.DistanceToString(vdang, DistanceUnitFormat.Decimal, distancenew), _
-                        Converter.DistanceToString(vdxd, DistanceUnitFormat.Decimal, distancenew), _
-                        Converter.DistanceToString(vdyd, DistanceUnitFormat.Decimal, distancenew), _
-                        Converter.DistanceToString(vdzd, DistanceUnitFormat.Decimal, distancenew))
+                        Converter.DistanceToString(xyAngle, DistanceUnitFormat.Decimal, dimLunit), _
+                        Converter.DistanceToString(deltaX, DistanceUnitFormat.Decimal, dimLunit), _
+                        Converter.DistanceToString(deltaY, DistanceUnitFormat.Decimal, dimLunit), _
+                        Converter.DistanceToString(deltaZ, DistanceUnitFormat.Decimal, dimLunit))
                 End If
             End If
             ' PtResult holds the status of the last prompt made, so a cancel at either pick writes
@@ -1184,7 +1184,7 @@ Public Class T1
                 Dim istart As Point3d = PtResult.Value
                 Dim icount As Integer = 0
                 Dim ddis As Double = 0.0
-                Dim ddis1 As Double = 0.0
+                Dim totalDistance As Double = 0.0
                 ' Each pass measures from the previous pick, so istart moves forward one point per
                 ' pass. The loop ends only through the Return statements below.
                 While True
@@ -1209,22 +1209,22 @@ Public Class T1
                     Dim panother As Point3d = PtResult.Value
                     ' Read on each pass, so a change to DIMLUNIT takes effect from the next
                     ' message.
-                    Dim distancenew As Integer = DirectCast(Application.GetSystemVariable("DIMLUNIT"), Short)
+                    Dim dimLunit As Integer = DirectCast(Application.GetSystemVariable("DIMLUNIT"), Short)
                     ' The first segment prints its length only; later segments print the segment
                     ' length and the running total. Picks at (0,0,0), (3,4,0) and (3,10,0) print
                     ' 5, then 6 with a total of 11.
                     If icount = 0 Then
                         ddis = istart.DistanceTo(panother)
-                        Ed.WriteMessage(vbLf + My.Resources.partialDistance, Converter.DistanceToString(ddis, DistanceUnitFormat.Decimal, distancenew))
+                        Ed.WriteMessage(vbLf + My.Resources.partialDistance, Converter.DistanceToString(ddis, DistanceUnitFormat.Decimal, dimLunit))
 
                     Else
                         ddis = istart.DistanceTo(panother)
-                        ' ddis1 does not yet include this segment, so ddis is added to it for the
+                        ' totalDistance does not yet include this segment, so ddis is added to it for the
                         ' total shown.
-                        Ed.WriteMessage(vbLf + My.Resources.Distance_Acumulated, Converter.DistanceToString(ddis, DistanceUnitFormat.Decimal, distancenew), Converter.DistanceToString(ddis1 + ddis, DistanceUnitFormat.Decimal, distancenew))
+                        Ed.WriteMessage(vbLf + My.Resources.Distance_Acumulated, Converter.DistanceToString(ddis, DistanceUnitFormat.Decimal, dimLunit), Converter.DistanceToString(totalDistance + ddis, DistanceUnitFormat.Decimal, dimLunit))
                     End If
                     istart = panother
-                    ddis1 = ddis1 + ddis
+                    totalDistance = totalDistance + ddis
                     icount = icount + 1
 
                 End While
