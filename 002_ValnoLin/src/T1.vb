@@ -1362,8 +1362,7 @@ Public Class T1
                     Dim Myt As Transaction = acTrans.StartTransaction
                     Try
                         Dim acEnt As Entity = Myt.GetObject(SelResult.ObjectId, OpenMode.ForRead)
-                        Dim cori As ObjectId = acEnt.ObjectId
-                        Dim snapangl As Double = offsetDistance
+                        Dim entId As ObjectId = acEnt.ObjectId
                         Dim savedOsmode As Short = DirectCast(Application.GetSystemVariable("OSMODE"), Short)
                         ' Running object snaps are cleared while points are fed to the command, so
                         ' Pl1 and Pl2 are used exactly as computed and are not pulled onto nearby
@@ -1376,13 +1375,13 @@ Public Class T1
                         ' either side of Pl0 on one line, so the two results fall on opposite
                         ' sides of the picked object. With coOffset 100, each side gets 50.
                         oVlist.Add(New TypedValue(LispDataType.Text, My.Resources.chf))
-                        oVlist.Add(New TypedValue(LispDataType.Real, CDbl(coOffset / 2.0)))
-                        oVlist.Add(New TypedValue(LispDataType.ObjectId, cori))
+                        oVlist.Add(New TypedValue(LispDataType.Real, coOffset / 2.0))
+                        oVlist.Add(New TypedValue(LispDataType.ObjectId, entId))
                         oVlist.Add(New TypedValue(LispDataType.Point3d, Pl1))
                         oVlist.Add(New TypedValue(LispDataType.Text, ""))
                         oVlist.Add(New TypedValue(LispDataType.Text, My.Resources.chf))
-                        oVlist.Add(New TypedValue(LispDataType.Real, CDbl(coOffset / 2.0)))
-                        oVlist.Add(New TypedValue(LispDataType.ObjectId, cori))
+                        oVlist.Add(New TypedValue(LispDataType.Real, coOffset / 2.0))
+                        oVlist.Add(New TypedValue(LispDataType.ObjectId, entId))
                         oVlist.Add(New TypedValue(LispDataType.Point3d, Pl2))
                         oVlist.Add(New TypedValue(LispDataType.Text, ""))
                         ' Runs the command synchronously through the host, reading the buffer in
@@ -1537,10 +1536,10 @@ Public Class T1
                     Dim userOsmode As Object = Application.GetSystemVariable("OSMODE")
                     Try
                         Dim ObjectIds() As ObjectId = pPtresSelSet.Value.GetObjectIds()
-                        For Each layerstr As ObjectId In ObjectIds
-                            Dim acEnt As Entity = Myt.GetObject(layerstr, OpenMode.ForRead)
-                            Dim cori As ObjectId = acEnt.ObjectId
-                            Dim snapangl As Double = offsetDistance
+                        For Each objId As ObjectId In ObjectIds
+                            Dim acEnt As Entity = Myt.GetObject(objId, OpenMode.ForRead)
+                            Dim entId As ObjectId = acEnt.ObjectId
+                            Dim currentDistance As Double = offsetDistance
                             ' Object snaps are cleared so the side point is passed to the command
                             ' exactly as picked. The user's setting is put back when the offsets end.
                             Application.SetSystemVariable("OSMODE", 0)
@@ -1552,12 +1551,12 @@ Public Class T1
                             For ctr = 0 To offsetCount - 1
                                 oVlist = New ResultBuffer
                                 oVlist.Add(New TypedValue(LispDataType.Text, My.Resources.chf))
-                                oVlist.Add(New TypedValue(LispDataType.Real, snapangl))
-                                oVlist.Add(New TypedValue(LispDataType.ObjectId, cori))
+                                oVlist.Add(New TypedValue(LispDataType.Real, currentDistance))
+                                oVlist.Add(New TypedValue(LispDataType.ObjectId, entId))
                                 oVlist.Add(New TypedValue(LispDataType.Point3d, pPtResult.Value))
                                 oVlist.Add(New TypedValue(LispDataType.Text, ""))
                                 acedCmd(oVlist.UnmanagedObject)
-                                snapangl += offsetDistance
+                                currentDistance += offsetDistance
                                 oVlist.Dispose()
                                 ' These key checks only write the Cancel text; the loop carries on
                                 ' to offsetCount either way.
@@ -1615,9 +1614,8 @@ Public Class T1
                 Dim Myt As Transaction = acTrans.StartTransaction
                 Try
                     Dim ObjectIds() As ObjectId = e.Value.GetObjectIds()
-                    For Each layerstr As ObjectId In ObjectIds
-                        Dim acEnt As Entity = Myt.GetObject(layerstr, OpenMode.ForRead)
-                        Dim cori As ObjectId = acEnt.ObjectId
+                    For Each objId As ObjectId In ObjectIds
+                        Dim acEnt As Entity = Myt.GetObject(objId, OpenMode.ForRead)
                         acEnt.Highlight()
                     Next
                 Finally
@@ -1639,9 +1637,8 @@ Public Class T1
                 Dim Myt As Transaction = acTrans.StartTransaction
                 Try
                     Dim ObjectIds() As ObjectId = e.Value.GetObjectIds()
-                    For Each layerstr As ObjectId In ObjectIds
-                        Dim acEnt As Entity = Myt.GetObject(layerstr, OpenMode.ForRead)
-                        Dim cori As ObjectId = acEnt.ObjectId
+                    For Each objId As ObjectId In ObjectIds
+                        Dim acEnt As Entity = Myt.GetObject(objId, OpenMode.ForRead)
                         acEnt.Unhighlight()
                     Next
                 Finally
