@@ -1771,26 +1771,25 @@ Public Class T1
         Try
             Dim doc As Document = Application.DocumentManager.MdiActiveDocument
             Dim Ed As Editor = doc.Editor
-            Dim db As Database = doc.Database
-            Dim ErrorInMark As Integer
-            Dim PtOptions As PromptSelectionOptions = New PromptSelectionOptions
-            PtOptions.AllowDuplicates = False
-            PtOptions.MessageForAdding = My.Resources.selectentcount
-            Dim PtResult As PromptSelectionResult = Ed.GetSelection(PtOptions)
-            If PtResult.Status = PromptStatus.Cancel Then
+            Dim selectedCount As Integer
+            Dim SelOptions As PromptSelectionOptions = New PromptSelectionOptions
+            SelOptions.AllowDuplicates = False
+            SelOptions.MessageForAdding = My.Resources.selectentcount
+            Dim SelResult As PromptSelectionResult = Ed.GetSelection(SelOptions)
+            If SelResult.Status = PromptStatus.Cancel Then
                 Ed.WriteMessage(vbLf + My.Resources.Cancel)
                 Exit Sub
             End If
 
-            If PtResult.Status = PromptStatus.Error Then
+            If SelResult.Status = PromptStatus.Error Then
                 Exit Sub
             End If
-            If PtResult.Status = PromptStatus.OK Then
-                If Not PtResult Is Nothing Then
-                    ErrorInMark = PtResult.Value.Count
+            If SelResult.Status = PromptStatus.OK Then
+                If Not SelResult Is Nothing Then
+                    selectedCount = SelResult.Value.Count
                     ' Plural suffix: a count of 1 adds nothing, and any other count adds "s". An
                     ' OK selection is never empty, so the count is at least 1.
-                    Ed.WriteMessage(vbLf & My.Resources.Selected, ErrorInMark, If(ErrorInMark = 1, "", "s"))
+                    Ed.WriteMessage(vbLf & My.Resources.Selected, selectedCount, If(selectedCount = 1, "", "s"))
                 End If
             End If
         Catch ex As System.Exception
