@@ -254,7 +254,6 @@ Public Class T1
     <CommandMethodAttribute("PXC_UE")> _
     Public Sub UE()
         Try
-            Dim Ed As Editor = Application.DocumentManager.MdiActiveDocument.Editor
             CommandLine.Command(My.Resources.UCS, "e")
 
         Catch ex As System.Exception
@@ -265,7 +264,6 @@ Public Class T1
     <CommandMethodAttribute("PXC_UF")> _
     Public Sub UF()
         Try
-            Dim Ed As Editor = Application.DocumentManager.MdiActiveDocument.Editor
             CommandLine.Command(My.Resources.UCS, "f")
 
         Catch ex As System.Exception
@@ -287,7 +285,6 @@ Public Class T1
     <CommandMethodAttribute("PXC_UX")> _
     Public Sub UX()
         Try
-            Dim Ed As Editor = Application.DocumentManager.MdiActiveDocument.Editor
             CommandLine.Command(My.Resources.UCS, "x")
 
         Catch ex As System.Exception
@@ -298,7 +295,6 @@ Public Class T1
     <CommandMethodAttribute("PXC_UY")> _
     Public Sub UY()
         Try
-            Dim Ed As Editor = Application.DocumentManager.MdiActiveDocument.Editor
 
             CommandLine.Command(My.Resources.UCS, "y")
 
@@ -310,7 +306,6 @@ Public Class T1
     <CommandMethodAttribute("PXC_UZ")> _
     Public Sub UZ()
         Try
-            Dim Ed As Editor = Application.DocumentManager.MdiActiveDocument.Editor
             CommandLine.Command(My.Resources.UCS, "z")
 
         Catch ex As System.Exception
@@ -321,7 +316,6 @@ Public Class T1
     <CommandMethodAttribute("PXC_UP")> _
     Public Sub UP()
         Try
-            Dim Ed As Editor = Application.DocumentManager.MdiActiveDocument.Editor
             CommandLine.Command(My.Resources.UCS, "p")
 
         Catch ex As System.Exception
@@ -332,7 +326,6 @@ Public Class T1
     <CommandMethodAttribute("PXC_UR")> _
     Public Sub UR()
         Try
-            Dim Ed As Editor = Application.DocumentManager.MdiActiveDocument.Editor
             CommandLine.Command(My.Resources.UCS, "r")
 
         Catch ex As System.Exception
@@ -343,7 +336,6 @@ Public Class T1
     <CommandMethodAttribute("PXC_US")> _
     Public Sub US()
         Try
-            Dim Ed As Editor = Application.DocumentManager.MdiActiveDocument.Editor
             CommandLine.Command(My.Resources.UCS, "s")
 
         Catch ex As System.Exception
@@ -354,7 +346,6 @@ Public Class T1
     <CommandMethodAttribute("PXC_UL")> _
     Public Sub Ulist()
         Try
-            Dim Ed As Editor = Application.DocumentManager.MdiActiveDocument.Editor
             ' The trailing empty string acts as Enter to end the listing prompt.
             CommandLine.Command(My.Resources.list, My.Resources.UCS, My.Resources.only, "*", "")
         Catch ex As System.Exception
@@ -365,7 +356,6 @@ Public Class T1
     <CommandMethodAttribute("PXC_CP")> _
     Public Sub CP()
         Try
-            Dim Ed As Editor = Application.DocumentManager.MdiActiveDocument.Editor
             CommandLine.Command(My.Resources.color, "c")
         Catch ex As System.Exception
             Message(ex)
@@ -375,7 +365,6 @@ Public Class T1
     <CommandMethodAttribute("PXC_WP")> _
     Public Sub WP()
         Try
-            Dim Ed As Editor = Application.DocumentManager.MdiActiveDocument.Editor
             CommandLine.Command(My.Resources.Table, "W")
         Catch ex As System.Exception
             Message(ex)
@@ -388,7 +377,6 @@ Public Class T1
     <CommandMethodAttribute("PXC_ZA", CommandFlags.Transparent)> _
     Public Sub ZA()
         Try
-            Dim Ed As Editor = Application.DocumentManager.MdiActiveDocument.Editor
             CommandLine.Command(My.Resources.Z, "a")
         Catch ex As System.Exception
             Message(ex)
@@ -399,7 +387,6 @@ Public Class T1
     <CommandMethodAttribute("PXC_ZC", CommandFlags.Transparent)> _
     Public Sub ZC()
         Try
-            Dim Ed As Editor = Application.DocumentManager.MdiActiveDocument.Editor
             CommandLine.Command(My.Resources.Z, "c")
         Catch ex As System.Exception
             Message(ex)
@@ -409,7 +396,6 @@ Public Class T1
     <CommandMethodAttribute("PXC_ZE", CommandFlags.Transparent)> _
     Public Sub ZE()
         Try
-            Dim Ed As Editor = Application.DocumentManager.MdiActiveDocument.Editor
             CommandLine.Command(My.Resources.Z, "e")
         Catch ex As System.Exception
             Message(ex)
@@ -419,7 +405,6 @@ Public Class T1
     <CommandMethodAttribute("PXC_ZP", CommandFlags.Transparent)> _
     Public Sub ZP()
         Try
-            Dim Ed As Editor = Application.DocumentManager.MdiActiveDocument.Editor
             CommandLine.Command(My.Resources.Z, "p")
         Catch ex As System.Exception
             Message(ex)
@@ -429,7 +414,6 @@ Public Class T1
     <CommandMethodAttribute("PXC_ZO", CommandFlags.Transparent)> _
     Public Sub ZO()
         Try
-            Dim Ed As Editor = Application.DocumentManager.MdiActiveDocument.Editor
             CommandLine.Command(My.Resources.Z, "o")
         Catch ex As System.Exception
             Message(ex)
@@ -439,7 +423,6 @@ Public Class T1
     <CommandMethodAttribute("PXC_ZW", CommandFlags.Transparent)> _
     Public Sub ZW()
         Try
-            Dim Ed As Editor = Application.DocumentManager.MdiActiveDocument.Editor
             CommandLine.Command(My.Resources.Z, "w")
         Catch ex As System.Exception
             Message(ex)
@@ -449,7 +432,6 @@ Public Class T1
     <CommandMethodAttribute("PXC_UCF", CommandFlags.Transparent)> _
     Public Sub UCF()
         Try
-            Dim Ed As Editor = Application.DocumentManager.MdiActiveDocument.Editor
             CommandLine.Command("zoom", "w")
             CommandLine.Command(My.Resources.ucs, "x", My.Resources.ninety)
         Catch ex As System.Exception
@@ -460,7 +442,6 @@ Public Class T1
     <CommandMethodAttribute("PXC_UCB", CommandFlags.Transparent)> _
     Public Sub UCB()
         Try
-            Dim Ed As Editor = Application.DocumentManager.MdiActiveDocument.Editor
             CommandLine.Command("zoom", "w")
             CommandLine.Command(My.Resources.ucs, "z", My.Resources.oneEighty, My.Resources.two7Zero, "x", My.Resources.oneEighty)
         Catch ex As System.Exception
@@ -471,7 +452,6 @@ Public Class T1
     <CommandMethodAttribute("PXC_UCL", CommandFlags.Transparent)> _
     Public Sub UCL()
         Try
-            Dim Ed As Editor = Application.DocumentManager.MdiActiveDocument.Editor
             CommandLine.Command("zoom", "w")
             CommandLine.Command(My.Resources.ucs, "z", My.Resources.ninety, My.Resources.E, "x", My.Resources.ninety)
         Catch ex As System.Exception
@@ -482,7 +462,6 @@ Public Class T1
     <CommandMethodAttribute("PXC_UCR", CommandFlags.Transparent)> _
     Public Sub UCR()
         Try
-            Dim Ed As Editor = Application.DocumentManager.MdiActiveDocument.Editor
             CommandLine.Command("zoom", "w")
             CommandLine.Command(My.Resources.ucs, "z", My.Resources.two7Zero, My.Resources.E, "x", My.Resources.two7Zero)
         Catch ex As System.Exception
@@ -493,7 +472,6 @@ Public Class T1
     <CommandMethodAttribute("PXC_UCT", CommandFlags.Transparent)> _
     Public Sub UCT()
         Try
-            Dim Ed As Editor = Application.DocumentManager.MdiActiveDocument.Editor
             CommandLine.Command(My.Resources.ucs, "r", My.Resources.ninety)
         Catch ex As System.Exception
             Message(ex)
@@ -504,7 +482,6 @@ Public Class T1
     Public Sub UCBB()
         Try
             CommandLine.Command("zoom", "w")
-            Dim Ed As Editor = Application.DocumentManager.MdiActiveDocument.Editor
             CommandLine.Command(My.Resources.ucs, "x", My.Resources.oneEighty)
         Catch ex As System.Exception
             Message(ex)
@@ -514,7 +491,6 @@ Public Class T1
     <CommandMethodAttribute("PXC_I1")> _
     Public Sub I1()
         Try
-            Dim Ed As Editor = Application.DocumentManager.MdiActiveDocument.Editor
             CommandLine.Command("zoom", "w")
             Dim vview As Point3d = DirectCast(Application.GetSystemVariable("VIEWCTR"), Point3d)
             Dim vNum As Double = DirectCast(Application.GetSystemVariable("VIEWSIZE"), Double)
@@ -535,7 +511,6 @@ Public Class T1
     <CommandMethodAttribute("PXC_I1a")> _
     Public Sub I1a()
         Try
-            Dim Ed As Editor = Application.DocumentManager.MdiActiveDocument.Editor
             CommandLine.Command("zoom", "w")
             ' REGENMODE is set to 1 before the view change and is left at 1 when the command ends.
             Application.SetSystemVariable("REGENMODE", 1)
@@ -557,7 +532,6 @@ Public Class T1
     <CommandMethodAttribute("PXC_I1b")> _
     Public Sub I1b()
         Try
-            Dim Ed As Editor = Application.DocumentManager.MdiActiveDocument.Editor
             CommandLine.Command("zoom", "w")
             Application.SetSystemVariable("REGENMODE", 1)
             Dim vview As Point3d = DirectCast(Application.GetSystemVariable("VIEWCTR"), Point3d)
@@ -574,7 +548,6 @@ Public Class T1
     <CommandMethodAttribute("PXC_I2")> _
     Public Sub I2()
         Try
-            Dim Ed As Editor = Application.DocumentManager.MdiActiveDocument.Editor
             CommandLine.Command("zoom", "w")
             Dim vview As Point3d = DirectCast(Application.GetSystemVariable("VIEWCTR"), Point3d)
             Dim vNum As Double = DirectCast(Application.GetSystemVariable("VIEWSIZE"), Double)
@@ -590,7 +563,6 @@ Public Class T1
     <CommandMethodAttribute("PXC_I2a")> _
     Public Sub I2a()
         Try
-            Dim Ed As Editor = Application.DocumentManager.MdiActiveDocument.Editor
             CommandLine.Command("zoom", "w")
             Application.SetSystemVariable("REGENMODE", 1)
             Dim vview As Point3d = DirectCast(Application.GetSystemVariable("VIEWCTR"), Point3d)
@@ -607,7 +579,6 @@ Public Class T1
     <CommandMethodAttribute("PXC_I2b")> _
     Public Sub I2b()
         Try
-            Dim Ed As Editor = Application.DocumentManager.MdiActiveDocument.Editor
             CommandLine.Command("zoom", "w")
             Application.SetSystemVariable("REGENMODE", 1)
             Dim vview As Point3d = DirectCast(Application.GetSystemVariable("VIEWCTR"), Point3d)
@@ -624,7 +595,6 @@ Public Class T1
     <CommandMethodAttribute("PXC_I3")> _
     Public Sub I3()
         Try
-            Dim Ed As Editor = Application.DocumentManager.MdiActiveDocument.Editor
             CommandLine.Command("zoom", "w")
             Dim vview As Point3d = DirectCast(Application.GetSystemVariable("VIEWCTR"), Point3d)
             Dim vNum As Double = DirectCast(Application.GetSystemVariable("VIEWSIZE"), Double)
@@ -640,7 +610,6 @@ Public Class T1
     <CommandMethodAttribute("PXC_I3a")> _
     Public Sub I3a()
         Try
-            Dim Ed As Editor = Application.DocumentManager.MdiActiveDocument.Editor
             Application.SetSystemVariable("REGENMODE", 1)
             CommandLine.Command("zoom", "w")
             Dim vview As Point3d = DirectCast(Application.GetSystemVariable("VIEWCTR"), Point3d)
@@ -657,7 +626,6 @@ Public Class T1
     <CommandMethodAttribute("PXC_I3b")> _
     Public Sub I3b()
         Try
-            Dim Ed As Editor = Application.DocumentManager.MdiActiveDocument.Editor
             Application.SetSystemVariable("REGENMODE", 1)
             CommandLine.Command("zoom", "w")
             Dim vview As Point3d = DirectCast(Application.GetSystemVariable("VIEWCTR"), Point3d)
@@ -674,7 +642,6 @@ Public Class T1
     <CommandMethodAttribute("PXC_I4")> _
     Public Sub I4()
         Try
-            Dim Ed As Editor = Application.DocumentManager.MdiActiveDocument.Editor
             CommandLine.Command("zoom", "w")
             Dim vview As Point3d = DirectCast(Application.GetSystemVariable("VIEWCTR"), Point3d)
             Dim vNum As Double = DirectCast(Application.GetSystemVariable("VIEWSIZE"), Double)
@@ -690,7 +657,6 @@ Public Class T1
     <CommandMethodAttribute("PXC_I4a")> _
     Public Sub I4a()
         Try
-            Dim Ed As Editor = Application.DocumentManager.MdiActiveDocument.Editor
             Application.SetSystemVariable("REGENMODE", 1)
             CommandLine.Command("zoom", "w")
             Dim vview As Point3d = DirectCast(Application.GetSystemVariable("VIEWCTR"), Point3d)
@@ -707,7 +673,6 @@ Public Class T1
     <CommandMethodAttribute("PXC_I4b")> _
     Public Sub I4b()
         Try
-            Dim Ed As Editor = Application.DocumentManager.MdiActiveDocument.Editor
             Application.SetSystemVariable("REGENMODE", 1)
             CommandLine.Command("zoom", "w")
             Dim vview As Point3d = DirectCast(Application.GetSystemVariable("VIEWCTR"), Point3d)
@@ -724,7 +689,6 @@ Public Class T1
     <CommandMethodAttribute("PXC_VF")> _
     Public Sub VF()
         Try
-            Dim Ed As Editor = Application.DocumentManager.MdiActiveDocument.Editor
             CommandLine.Command(My.Resources.view, My.Resources.f, "")
         Catch ex As System.Exception
             Message(ex)
@@ -743,7 +707,6 @@ Public Class T1
     <CommandMethodAttribute("PXC_VL")> _
     Public Sub VL()
         Try
-            Dim Ed As Editor = Application.DocumentManager.MdiActiveDocument.Editor
             CommandLine.Command(My.Resources.view, My.Resources.l, "")
         Catch ex As System.Exception
             Message(ex)
@@ -753,7 +716,6 @@ Public Class T1
     <CommandMethodAttribute("PXC_VR")> _
     Public Sub VR()
         Try
-            Dim Ed As Editor = Application.DocumentManager.MdiActiveDocument.Editor
             CommandLine.Command(My.Resources.view, My.Resources.r, "")
         Catch ex As System.Exception
             Message(ex)
@@ -763,7 +725,6 @@ Public Class T1
     <CommandMethodAttribute("PXC_VT")> _
     Public Sub VT()
         Try
-            Dim Ed As Editor = Application.DocumentManager.MdiActiveDocument.Editor
             CommandLine.Command(My.Resources.view, My.Resources.T, "")
         Catch ex As System.Exception
             Message(ex)
@@ -773,7 +734,6 @@ Public Class T1
     <CommandMethodAttribute("PXC_VBB")> _
     Public Sub VBB()
         Try
-            Dim Ed As Editor = Application.DocumentManager.MdiActiveDocument.Editor
             CommandLine.Command(My.Resources.view, My.Resources.B, "")
         Catch ex As System.Exception
             Message(ex)
@@ -1007,7 +967,6 @@ Public Class T1
     <CommandMethodAttribute("PXC_LSV")> _
     Public Sub VList()
         Try
-            Dim Ed As Editor = Application.DocumentManager.MdiActiveDocument.Editor
             CommandLine.Command(My.Resources.list, My.Resources.view, "*", "")
 
         Catch ex As System.Exception
