@@ -492,12 +492,12 @@ Public Class T1
     Public Sub I1()
         Try
             CommandLine.Command("zoom", "w")
-            Dim vview As Point3d = DirectCast(Application.GetSystemVariable("VIEWCTR"), Point3d)
-            Dim vNum As Double = DirectCast(Application.GetSystemVariable("VIEWSIZE"), Double)
-            Dim viewString As String = vview.X.ToString & "," & vview.Y.ToString & "," & vview.Z.ToString
+            Dim viewCenter As Point3d = DirectCast(Application.GetSystemVariable("VIEWCTR"), Point3d)
+            Dim viewSize As Double = DirectCast(Application.GetSystemVariable("VIEWSIZE"), Double)
+            Dim viewString As String = viewCenter.X.ToString & "," & viewCenter.Y.ToString & "," & viewCenter.Z.ToString
             ' The leading dot calls the built-in command, and the dash selects its command-line
             ' form, so no dialog opens.
-            Dim comd As String = ".-view swiso .zoom c " & viewString & " " & vNum.ToString & " "
+            Dim comd As String = ".-view swiso .zoom c " & viewString & " " & viewSize.ToString & " "
             ' SendStringToExecute queues the text, which runs only after this command ends. The
             ' .ucs p call below therefore runs before the view change and zoom. The spaces in comd
             ' act as Enter between inputs.
@@ -514,14 +514,14 @@ Public Class T1
             CommandLine.Command("zoom", "w")
             ' REGENMODE is set to 1 before the view change and is left at 1 when the command ends.
             Application.SetSystemVariable("REGENMODE", 1)
-            Dim vview As Point3d = DirectCast(Application.GetSystemVariable("VIEWCTR"), Point3d)
-            Dim vNum As Double = DirectCast(Application.GetSystemVariable("VIEWSIZE"), Double)
+            Dim viewCenter As Point3d = DirectCast(Application.GetSystemVariable("VIEWCTR"), Point3d)
+            Dim viewSize As Double = DirectCast(Application.GetSystemVariable("VIEWSIZE"), Double)
             ' Center and height are read now, before the queued view change runs, and the queued
             ' zoom puts them back. With VIEWCTR at (120.5, 80, 0) and VIEWSIZE 50, comd becomes
             ' "_VPOINT -0.91,-1.08,1.00 .zoom c 120.5,80,0 50 ".
-            Dim viewString As String = vview.X.ToString & "," & vview.Y.ToString & "," & vview.Z.ToString
+            Dim viewString As String = viewCenter.X.ToString & "," & viewCenter.Y.ToString & "," & viewCenter.Z.ToString
 
-            Dim comd As String = "_VPOINT -0.91,-1.08,1.00 .zoom c " & viewString & " " & vNum.ToString & " "
+            Dim comd As String = "_VPOINT -0.91,-1.08,1.00 .zoom c " & viewString & " " & viewSize.ToString & " "
             Application.DocumentManager.MdiActiveDocument.SendStringToExecute(comd, True, False, False)
             CommandLine.Command(".ucs", "p")
         Catch ex As System.Exception
@@ -534,10 +534,10 @@ Public Class T1
         Try
             CommandLine.Command("zoom", "w")
             Application.SetSystemVariable("REGENMODE", 1)
-            Dim vview As Point3d = DirectCast(Application.GetSystemVariable("VIEWCTR"), Point3d)
-            Dim vNum As Double = DirectCast(Application.GetSystemVariable("VIEWSIZE"), Double)
-            Dim viewString As String = vview.X.ToString & "," & vview.Y.ToString & "," & vview.Z.ToString
-            Dim comd As String = "_VPOINT -0.81,-1.16,1.00 .zoom c " & viewString & " " & vNum.ToString & " "
+            Dim viewCenter As Point3d = DirectCast(Application.GetSystemVariable("VIEWCTR"), Point3d)
+            Dim viewSize As Double = DirectCast(Application.GetSystemVariable("VIEWSIZE"), Double)
+            Dim viewString As String = viewCenter.X.ToString & "," & viewCenter.Y.ToString & "," & viewCenter.Z.ToString
+            Dim comd As String = "_VPOINT -0.81,-1.16,1.00 .zoom c " & viewString & " " & viewSize.ToString & " "
             Application.DocumentManager.MdiActiveDocument.SendStringToExecute(comd, True, False, False)
             CommandLine.Command(".ucs", "p")
         Catch ex As System.Exception
@@ -549,10 +549,10 @@ Public Class T1
     Public Sub I2()
         Try
             CommandLine.Command("zoom", "w")
-            Dim vview As Point3d = DirectCast(Application.GetSystemVariable("VIEWCTR"), Point3d)
-            Dim vNum As Double = DirectCast(Application.GetSystemVariable("VIEWSIZE"), Double)
-            Dim viewString As String = vview.X.ToString & "," & vview.Y.ToString & "," & vview.Z.ToString
-            Dim comd As String = ".-view seiso .zoom c " & viewString & " " & vNum.ToString & " "
+            Dim viewCenter As Point3d = DirectCast(Application.GetSystemVariable("VIEWCTR"), Point3d)
+            Dim viewSize As Double = DirectCast(Application.GetSystemVariable("VIEWSIZE"), Double)
+            Dim viewString As String = viewCenter.X.ToString & "," & viewCenter.Y.ToString & "," & viewCenter.Z.ToString
+            Dim comd As String = ".-view seiso .zoom c " & viewString & " " & viewSize.ToString & " "
             Application.DocumentManager.MdiActiveDocument.SendStringToExecute(comd, True, False, False)
             CommandLine.Command(".ucs", "p")
         Catch ex As System.Exception
@@ -565,10 +565,10 @@ Public Class T1
         Try
             CommandLine.Command("zoom", "w")
             Application.SetSystemVariable("REGENMODE", 1)
-            Dim vview As Point3d = DirectCast(Application.GetSystemVariable("VIEWCTR"), Point3d)
-            Dim vNum As Double = DirectCast(Application.GetSystemVariable("VIEWSIZE"), Double)
-            Dim viewString As String = vview.X.ToString & "," & vview.Y.ToString & "," & vview.Z.ToString
-            Dim comd As String = "_VPOINT 1.08,-0.91,1.00 .zoom c " & viewString & " " & vNum.ToString & " "
+            Dim viewCenter As Point3d = DirectCast(Application.GetSystemVariable("VIEWCTR"), Point3d)
+            Dim viewSize As Double = DirectCast(Application.GetSystemVariable("VIEWSIZE"), Double)
+            Dim viewString As String = viewCenter.X.ToString & "," & viewCenter.Y.ToString & "," & viewCenter.Z.ToString
+            Dim comd As String = "_VPOINT 1.08,-0.91,1.00 .zoom c " & viewString & " " & viewSize.ToString & " "
             Application.DocumentManager.MdiActiveDocument.SendStringToExecute(comd, True, False, False)
             CommandLine.Command(".ucs", "p")
         Catch ex As System.Exception
@@ -581,10 +581,10 @@ Public Class T1
         Try
             CommandLine.Command("zoom", "w")
             Application.SetSystemVariable("REGENMODE", 1)
-            Dim vview As Point3d = DirectCast(Application.GetSystemVariable("VIEWCTR"), Point3d)
-            Dim vNum As Double = DirectCast(Application.GetSystemVariable("VIEWSIZE"), Double)
-            Dim viewString As String = vview.X.ToString & "," & vview.Y.ToString & "," & vview.Z.ToString
-            Dim comd As String = "_VPOINT 1.16,-0.81,1.00 .zoom c " & viewString & " " & vNum.ToString & " "
+            Dim viewCenter As Point3d = DirectCast(Application.GetSystemVariable("VIEWCTR"), Point3d)
+            Dim viewSize As Double = DirectCast(Application.GetSystemVariable("VIEWSIZE"), Double)
+            Dim viewString As String = viewCenter.X.ToString & "," & viewCenter.Y.ToString & "," & viewCenter.Z.ToString
+            Dim comd As String = "_VPOINT 1.16,-0.81,1.00 .zoom c " & viewString & " " & viewSize.ToString & " "
             Application.DocumentManager.MdiActiveDocument.SendStringToExecute(comd, True, False, False)
             CommandLine.Command(".ucs", "p")
         Catch ex As System.Exception
@@ -596,10 +596,10 @@ Public Class T1
     Public Sub I3()
         Try
             CommandLine.Command("zoom", "w")
-            Dim vview As Point3d = DirectCast(Application.GetSystemVariable("VIEWCTR"), Point3d)
-            Dim vNum As Double = DirectCast(Application.GetSystemVariable("VIEWSIZE"), Double)
-            Dim viewString As String = vview.X.ToString & "," & vview.Y.ToString & "," & vview.Z.ToString
-            Dim comd As String = ".-view neiso .zoom c " & viewString & " " & vNum.ToString & " "
+            Dim viewCenter As Point3d = DirectCast(Application.GetSystemVariable("VIEWCTR"), Point3d)
+            Dim viewSize As Double = DirectCast(Application.GetSystemVariable("VIEWSIZE"), Double)
+            Dim viewString As String = viewCenter.X.ToString & "," & viewCenter.Y.ToString & "," & viewCenter.Z.ToString
+            Dim comd As String = ".-view neiso .zoom c " & viewString & " " & viewSize.ToString & " "
             Application.DocumentManager.MdiActiveDocument.SendStringToExecute(comd, True, False, False)
             CommandLine.Command(".ucs", "p")
         Catch ex As System.Exception
@@ -612,10 +612,10 @@ Public Class T1
         Try
             Application.SetSystemVariable("REGENMODE", 1)
             CommandLine.Command("zoom", "w")
-            Dim vview As Point3d = DirectCast(Application.GetSystemVariable("VIEWCTR"), Point3d)
-            Dim vNum As Double = DirectCast(Application.GetSystemVariable("VIEWSIZE"), Double)
-            Dim viewString As String = vview.X.ToString & "," & vview.Y.ToString & "," & vview.Z.ToString
-            Dim comd As String = "_VPOINT 0.91,1.08,1.00 .zoom c " & viewString & " " & vNum.ToString & " "
+            Dim viewCenter As Point3d = DirectCast(Application.GetSystemVariable("VIEWCTR"), Point3d)
+            Dim viewSize As Double = DirectCast(Application.GetSystemVariable("VIEWSIZE"), Double)
+            Dim viewString As String = viewCenter.X.ToString & "," & viewCenter.Y.ToString & "," & viewCenter.Z.ToString
+            Dim comd As String = "_VPOINT 0.91,1.08,1.00 .zoom c " & viewString & " " & viewSize.ToString & " "
             Application.DocumentManager.MdiActiveDocument.SendStringToExecute(comd, True, False, False)
             CommandLine.Command(".ucs", "p")
         Catch ex As System.Exception
@@ -628,10 +628,10 @@ Public Class T1
         Try
             Application.SetSystemVariable("REGENMODE", 1)
             CommandLine.Command("zoom", "w")
-            Dim vview As Point3d = DirectCast(Application.GetSystemVariable("VIEWCTR"), Point3d)
-            Dim vNum As Double = DirectCast(Application.GetSystemVariable("VIEWSIZE"), Double)
-            Dim viewString As String = vview.X.ToString & "," & vview.Y.ToString & "," & vview.Z.ToString
-            Dim comd As String = "_VPOINT 0.81,1.16,1.00 .zoom c " & viewString & " " & vNum.ToString & " "
+            Dim viewCenter As Point3d = DirectCast(Application.GetSystemVariable("VIEWCTR"), Point3d)
+            Dim viewSize As Double = DirectCast(Application.GetSystemVariable("VIEWSIZE"), Double)
+            Dim viewString As String = viewCenter.X.ToString & "," & viewCenter.Y.ToString & "," & viewCenter.Z.ToString
+            Dim comd As String = "_VPOINT 0.81,1.16,1.00 .zoom c " & viewString & " " & viewSize.ToString & " "
             Application.DocumentManager.MdiActiveDocument.SendStringToExecute(comd, True, False, False)
             CommandLine.Command(".ucs", "p")
         Catch ex As System.Exception
@@ -643,10 +643,10 @@ Public Class T1
     Public Sub I4()
         Try
             CommandLine.Command("zoom", "w")
-            Dim vview As Point3d = DirectCast(Application.GetSystemVariable("VIEWCTR"), Point3d)
-            Dim vNum As Double = DirectCast(Application.GetSystemVariable("VIEWSIZE"), Double)
-            Dim viewString As String = vview.X.ToString & "," & vview.Y.ToString & "," & vview.Z.ToString
-            Dim comd As String = ".-view nwiso .zoom c " & viewString & " " & vNum.ToString & " "
+            Dim viewCenter As Point3d = DirectCast(Application.GetSystemVariable("VIEWCTR"), Point3d)
+            Dim viewSize As Double = DirectCast(Application.GetSystemVariable("VIEWSIZE"), Double)
+            Dim viewString As String = viewCenter.X.ToString & "," & viewCenter.Y.ToString & "," & viewCenter.Z.ToString
+            Dim comd As String = ".-view nwiso .zoom c " & viewString & " " & viewSize.ToString & " "
             Application.DocumentManager.MdiActiveDocument.SendStringToExecute(comd, True, False, False)
             CommandLine.Command(".ucs", "p")
         Catch ex As System.Exception
@@ -659,10 +659,10 @@ Public Class T1
         Try
             Application.SetSystemVariable("REGENMODE", 1)
             CommandLine.Command("zoom", "w")
-            Dim vview As Point3d = DirectCast(Application.GetSystemVariable("VIEWCTR"), Point3d)
-            Dim vNum As Double = DirectCast(Application.GetSystemVariable("VIEWSIZE"), Double)
-            Dim viewString As String = vview.X.ToString & "," & vview.Y.ToString & "," & vview.Z.ToString
-            Dim comd As String = "_VPOINT -1.08,0.91,1.00 .zoom c " & viewString & " " & vNum.ToString & " "
+            Dim viewCenter As Point3d = DirectCast(Application.GetSystemVariable("VIEWCTR"), Point3d)
+            Dim viewSize As Double = DirectCast(Application.GetSystemVariable("VIEWSIZE"), Double)
+            Dim viewString As String = viewCenter.X.ToString & "," & viewCenter.Y.ToString & "," & viewCenter.Z.ToString
+            Dim comd As String = "_VPOINT -1.08,0.91,1.00 .zoom c " & viewString & " " & viewSize.ToString & " "
             Application.DocumentManager.MdiActiveDocument.SendStringToExecute(comd, True, False, False)
             CommandLine.Command(".ucs", "p")
         Catch ex As System.Exception
@@ -675,10 +675,10 @@ Public Class T1
         Try
             Application.SetSystemVariable("REGENMODE", 1)
             CommandLine.Command("zoom", "w")
-            Dim vview As Point3d = DirectCast(Application.GetSystemVariable("VIEWCTR"), Point3d)
-            Dim vNum As Double = DirectCast(Application.GetSystemVariable("VIEWSIZE"), Double)
-            Dim viewString As String = vview.X.ToString & "," & vview.Y.ToString & "," & vview.Z.ToString
-            Dim comd As String = "_VPOINT -1.16,0.81,1.00 .zoom c " & viewString & " " & vNum.ToString & " "
+            Dim viewCenter As Point3d = DirectCast(Application.GetSystemVariable("VIEWCTR"), Point3d)
+            Dim viewSize As Double = DirectCast(Application.GetSystemVariable("VIEWSIZE"), Double)
+            Dim viewString As String = viewCenter.X.ToString & "," & viewCenter.Y.ToString & "," & viewCenter.Z.ToString
+            Dim comd As String = "_VPOINT -1.16,0.81,1.00 .zoom c " & viewString & " " & viewSize.ToString & " "
             Application.DocumentManager.MdiActiveDocument.SendStringToExecute(comd, True, False, False)
             CommandLine.Command(".ucs", "p")
         Catch ex As System.Exception
