@@ -1922,12 +1922,12 @@ Public Class T1
     End Sub
 
     ''' <summary>
-    ''' var_1 is used as a format string and must hold a {0} placeholder for var_2.
+    ''' messageFormat is used as a format string and must hold a {0} placeholder for value.
     ''' </summary>
-    Private Shared Sub MessageForVar(ByVal var_1 As String, ByVal var_2 As Object)
+    Private Shared Sub MessageForVar(ByVal messageFormat As String, ByVal value As Object)
         Dim doc As Document = Application.DocumentManager.MdiActiveDocument
         Dim Ed As Editor = doc.Editor
-        Ed.WriteMessage(String.Format(var_1, var_2))
+        Ed.WriteMessage(String.Format(messageFormat, value))
     End Sub
 
     ''' <summary>
