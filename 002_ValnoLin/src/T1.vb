@@ -1828,10 +1828,8 @@ Public Class T1
 
     <CommandMethodAttribute("PXC_ORB")> _
     Public Sub RIBBON()
-        Dim Ed As Editor
-        Ed = Application.DocumentManager.MdiActiveDocument.Editor
-        Dim acVs As String
-        acVs = StartApp.acadVersion()
+        Dim Ed As Editor = Application.DocumentManager.MdiActiveDocument.Editor
+        Dim acVs As String = StartApp.acadVersion()
         Try
             ' The version text must match exactly; any other string goes on to the ribbon check.
             If acVs = "2007" Then
@@ -1857,10 +1855,8 @@ Public Class T1
 
     <CommandMethodAttribute("PXC_CRB")> _
     Public Sub RIBBONCLOSE()
-        Dim Ed As Editor
-        Ed = Application.DocumentManager.MdiActiveDocument.Editor
-        Dim acVs As String
-        acVs = StartApp.acadVersion()
+        Dim Ed As Editor = Application.DocumentManager.MdiActiveDocument.Editor
+        Dim acVs As String = StartApp.acadVersion()
 
         Try
             If acVs = "2007" Then
@@ -1886,8 +1882,7 @@ Public Class T1
 
     <CommandMethodAttribute("PXC_GetInteger")> _
     Public Sub integerTest()
-        Dim ed As Editor
-        ed = Application.DocumentManager.MdiActiveDocument.Editor
+        Dim ed As Editor = Application.DocumentManager.MdiActiveDocument.Editor
         Dim IOptions As New PromptIntegerOptions(My.Resources.Get_an_integer)
         IOptions.AllowNegative = False
         IOptions.AllowNone = False
