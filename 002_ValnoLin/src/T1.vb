@@ -1799,7 +1799,7 @@ Public Class T1
     <CommandMethodAttribute("PXC_QS")> _
     Public Sub QUICKSAVE()
         Try
-            Application.DocumentManager.MdiActiveDocument.SendStringToExecute(My.Resources.qsave & vbCr.ToString, True, False, False)
+            Application.DocumentManager.MdiActiveDocument.SendStringToExecute(My.Resources.qsave & vbCr, True, False, False)
         Catch ex As System.Exception
             Message(ex)
 
