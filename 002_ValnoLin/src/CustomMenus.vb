@@ -925,11 +925,9 @@ Public Class CustomMenus
 
         Try
             ' Define result buffer for command 
-            Dim result As ResultBuffer
-            result = New ResultBuffer()
-            result = New ResultBuffer()
-            result.Add(New TypedValue(5005, "_CUIUNLOAD"))
-            result.Add(New TypedValue(5005, strMenuName))
+            Dim result As New ResultBuffer()
+            result.Add(New TypedValue(LispDataType.Text, "_CUIUNLOAD"))
+            result.Add(New TypedValue(LispDataType.Text, strMenuName))
             ' acedCmd runs the command at once and takes the native pointer of the result buffer. 5005
             ' is the string result type, so each entry goes in as a text token. CUIUNLOAD runs before
             ' MENU loads the same base name again.
@@ -937,8 +935,8 @@ Public Class CustomMenus
             result.Dispose()
 
             result = New ResultBuffer()
-            result.Add(New TypedValue(5005, "_menu"))
-            result.Add(New TypedValue(5005, strMenuName))
+            result.Add(New TypedValue(LispDataType.Text, "_menu"))
+            result.Add(New TypedValue(LispDataType.Text, strMenuName))
             acedCmd(result.UnmanagedObject)
             result.Dispose()
         Finally
