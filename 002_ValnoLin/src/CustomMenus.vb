@@ -837,7 +837,7 @@ Public Class CustomMenus
         ' its latest layout.
         savews()
 
-        Dim cuiFileBaseName As String = Nothing
+        Dim currentWorkspaceName As String = Nothing
         Dim cuiFileName As String = Nothing
         Dim enterpriseCUI As CustomizationSection = Nothing
 
@@ -846,7 +846,7 @@ Public Class CustomMenus
 
         ' WSCURRENT is read before the unload and reload and set again at the end, so the user
         ' stays in the same workspace.
-        cuiFileBaseName = Autodesk.AutoCAD.ApplicationServices.Application.GetSystemVariable("WSCURRENT")
+        currentWorkspaceName = Autodesk.AutoCAD.ApplicationServices.Application.GetSystemVariable("WSCURRENT")
         cuiFileName = Autodesk.AutoCAD.ApplicationServices.Application.GetSystemVariable("MENUNAME")
 
         Dim cuiextens As String = Nothing
@@ -944,7 +944,7 @@ Public Class CustomMenus
             Autodesk.AutoCAD.ApplicationServices.Application.SetSystemVariable("FILEDIA", fileDia)
         End Try
 
-        Autodesk.AutoCAD.ApplicationServices.Application.SetSystemVariable("WSCURRENT", cuiFileBaseName)
+        Autodesk.AutoCAD.ApplicationServices.Application.SetSystemVariable("WSCURRENT", currentWorkspaceName)
 
     End Sub
 
