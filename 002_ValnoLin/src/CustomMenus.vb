@@ -793,19 +793,18 @@ Public Class CustomMenus
             Dim cui As New CustomizationSection(menuName)
 
             Dim ed As Editor = Autodesk.AutoCAD.ApplicationServices.Application.DocumentManager.MdiActiveDocument.Editor
-            Dim workspaceName As String = currentWorkspaceName
 
             ' Saving happens only when the current workspace is listed in the main menu file;
             ' otherwise only a message is written.
-            If -1 <> cui.Workspaces.IndexOfWorkspaceName(workspaceName) Then
-                Dim a(2) As Object
+            If -1 <> cui.Workspaces.IndexOfWorkspaceName(currentWorkspaceName) Then
+                Dim commandArgs(2) As Object
                 ' The leading dot runs the built-in command even if it has been undefined, and the
                 ' hyphen form takes its answers from the command line. The name was found in the
                 ' menu file, so "y" answers the prompt to replace it.
-                a(0) = ".-wssave"
-                a(1) = currentWorkspaceName
-                a(2) = "y"
-                CommandLine.Command(a)
+                commandArgs(0) = ".-wssave"
+                commandArgs(1) = currentWorkspaceName
+                commandArgs(2) = "y"
+                CommandLine.Command(commandArgs)
             Else
                 ed.WriteMessage("No workspace exists with this name")
             End If
