@@ -716,7 +716,6 @@ Public Class CustomMenus
 
         Try
 
-            Dim currentWorkspaceName As String = Autodesk.AutoCAD.ApplicationServices.Application.GetSystemVariable("WSCURRENT")
             Dim menuName As String = Autodesk.AutoCAD.ApplicationServices.Application.GetSystemVariable("MENUNAME")
 
 
@@ -740,14 +739,14 @@ Public Class CustomMenus
             Dim result As PromptResult = ed.GetString(vbLf & "Enter name of workspace to remove <exit>: ")
 
 
-            Dim newWorkspaceName As String
+            Dim workspaceName As String
             If PromptStatus.OK = result.Status AndAlso result.StringResult <> "" Then
-                newWorkspaceName = result.StringResult
+                workspaceName = result.StringResult
 
                 ' The workspace is deleted only when the name exists. The file is then saved and
                 ' the menu reloaded through saveCui.
-                If -1 <> cui.Workspaces.IndexOfWorkspaceName(newWorkspaceName) Then
-                    cui.deleteWorkspace(newWorkspaceName)
+                If -1 <> cui.Workspaces.IndexOfWorkspaceName(workspaceName) Then
+                    cui.deleteWorkspace(workspaceName)
                     cui.Save()
                     saveCui()
                 Else
