@@ -227,20 +227,20 @@ Public Class CustomMenus
                 i += 1
             Loop
 
-            Dim tStringMenu As Integer = 0
+            Dim tagMatchIndex As Integer = 0
             Dim j As Integer = 0
             ' The menu goes right after the first entry whose tag contains MenuTagString, so a
             ' match at index 2 gives position 3. Index 0 doubles as not-found, so a match there,
             ' like no match, puts the menu at Count + 1, the end of the bar.
-            Do While j < acadMenuBar.Count AndAlso tStringMenu = 0
-                If acadMenuBar.Item(j).TagString.Contains(KeyLevel.MenuTagString) Then tStringMenu = j
+            Do While j < acadMenuBar.Count AndAlso tagMatchIndex = 0
+                If acadMenuBar.Item(j).TagString.Contains(KeyLevel.MenuTagString) Then tagMatchIndex = j
                 j += 1
             Loop
-            Dim menupos1 As Integer = 0
-            If tStringMenu > 0 Then
-                menupos1 = tStringMenu + 1
+            Dim menuPosition As Integer = 0
+            If tagMatchIndex > 0 Then
+                menuPosition = tagMatchIndex + 1
             Else
-                menupos1 = acadMenuBar.Count + 1
+                menuPosition = acadMenuBar.Count + 1
             End If
 
             If oMenu Is Nothing Then
@@ -248,23 +248,23 @@ Public Class CustomMenus
                     oMenu = oMenus.Add(strBarName)
                 Catch
                     ' If Add throws, the first menu group is searched for a popup whose name
-                    ' contains strBarName. Only an exact name match is put on the bar at menupos1,
+                    ' contains strBarName. Only an exact name match is put on the bar at menuPosition,
                     ' and that ends the method. Otherwise oMenu is still Nothing, and the first
                     ' AddSubMenu below throws into the outer handler, which shows the error
                     ' through Message.
                     Dim acadMenuGroups As AcadMenuGroups = acadApp.Application.MenuGroups
                     Dim acadMenuGroup As AcadMenuGroup = Nothing
-                    Dim sMenuGroupName As String = Nothing
-                    Dim acadMenuGroupMatch As String = acadMenuGroups.Item(0).Name
-                    acadMenuGroup = acadMenuGroups.Item(acadMenuGroupMatch)
+                    Dim sMenuName As String = Nothing
+                    Dim acadMenuGroupName As String = acadMenuGroups.Item(0).Name
+                    acadMenuGroup = acadMenuGroups.Item(acadMenuGroupName)
 
                     Dim k As Integer = 0
-                    Do While k < acadMenuGroup.Menus.Count AndAlso sMenuGroupName Is Nothing
-                        If acadMenuGroup.Menus.Item(k).Name.Contains(strBarName) Then sMenuGroupName = acadMenuGroup.Menus.Item(k).Name
+                    Do While k < acadMenuGroup.Menus.Count AndAlso sMenuName Is Nothing
+                        If acadMenuGroup.Menus.Item(k).Name.Contains(strBarName) Then sMenuName = acadMenuGroup.Menus.Item(k).Name
                         k += 1
                     Loop
-                    If sMenuGroupName = strBarName Then
-                        acadMenuGroup.Menus.InsertMenuInMenuBar(strBarName, menupos1)
+                    If sMenuName = strBarName Then
+                        acadMenuGroup.Menus.InsertMenuInMenuBar(strBarName, menuPosition)
                         Exit Sub
                     End If
                 End Try
@@ -579,7 +579,7 @@ Public Class CustomMenus
                 AboutSubMenu.Item(AboutSubMenu.Count - 1).HelpString = KeyLevel.AboutHelp1
 
                 ' The menu is placed on the bar only after every item exists.
-                oMenu.InsertInMenuBar(menupos1)
+                oMenu.InsertInMenuBar(menuPosition)
             Else
                 ' Reached when the menu is already on the bar, so a repeated call only prints a
                 ' prompt.
