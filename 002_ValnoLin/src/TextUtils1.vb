@@ -100,7 +100,7 @@ Public Class TextUtils1
         ' height from the line.
         Dim defTextOffset As Double = defTextHeight / 2
         Dim currTextStyle As String = CStr(Application.GetSystemVariable("TEXTSTYLE"))
-        Dim linearUnits As Short = CShort(Application.GetSystemVariable("LUPREC"))
+        Dim linearPrecision As Short = CShort(Application.GetSystemVariable("LUPREC"))
         'Get current UCS
         Dim currUcsMatrix As Matrix3d = ed.CurrentUserCoordinateSystem
         'Check Draw by
@@ -157,7 +157,7 @@ Public Class TextUtils1
                     Dim offsetPoint As Point3d = CustF.PolarPoint(midPoint, angle + CustF.Deg2Rad(90), defTextOffset + defTextHeight / 2)
                     ' The distance is measured between the picked points, which are both in UCS,
                     ' so it matches what the user sees.
-                    Dim dimText As String = Converter.DistanceToString(pickPoint.DistanceTo(cntrPoint), DistanceUnitFormat.Decimal, linearUnits)
+                    Dim dimText As String = Converter.DistanceToString(pickPoint.DistanceTo(cntrPoint), DistanceUnitFormat.Decimal, linearPrecision)
                     Dim blockTbl As BlockTable = tr.GetObject(db.BlockTableId, OpenMode.ForRead)
                     ' Text always goes into model space, even when a layout is current.
                     Dim blockTableRec As BlockTableRecord = tr.GetObject(blockTbl(BlockTableRecord.ModelSpace), OpenMode.ForWrite)
@@ -228,7 +228,7 @@ Public Class TextUtils1
                         Dim length As Double = startPoint.DistanceTo(endPoint)
                         Dim angle As Double = CustF.Angle(pickPoint, cntrPoint)
                         Dim offsetPoint As Point3d = CustF.PolarPoint(midPoint, angle + CustF.Deg2Rad(90), defTextOffset + defTextHeight / 2)
-                        Dim dimText As String = Converter.DistanceToString(pickPoint.DistanceTo(cntrPoint), DistanceUnitFormat.Decimal, linearUnits)
+                        Dim dimText As String = Converter.DistanceToString(pickPoint.DistanceTo(cntrPoint), DistanceUnitFormat.Decimal, linearPrecision)
                         'Get Curret Space
                         Dim blockTbl As BlockTable = tr.GetObject(db.BlockTableId, OpenMode.ForRead)
                         Dim blockTableRec As BlockTableRecord = tr.GetObject(blockTbl(BlockTableRecord.ModelSpace), OpenMode.ForWrite)
