@@ -108,7 +108,7 @@ Public Class TextUtils1
             Dim optPickPoint As New PromptPointOptions("")
             Dim resPickPoint As PromptPointResult
             Dim pickPoint As Point3d
-            Dim cntrPoint As Point3d
+            Dim secondPoint As Point3d
             'Set first point
             optPickPoint.Message = TextCommands.cMsgPromptStPoint
             optPickPoint.AllowNone = False
@@ -136,28 +136,28 @@ Public Class TextUtils1
             ElseIf resPickPoint.Status = PromptStatus.Error Then
                 Exit Sub
             End If
-            ' cntrPoint holds the second picked point, not a midpoint.
-            cntrPoint = resPickPoint.Value
+            ' secondPoint holds the second picked point, which ends the measured segment.
+            secondPoint = resPickPoint.Value
             'Start transaction
             If resPickPoint.Status = PromptStatus.OK Then
                 Dim tm As DatabaseServices.TransactionManager = db.TransactionManager
                 Dim tr As Transaction = tm.StartTransaction
                 Try
-                    Dim baseLine As New LineSegment3d(pickPoint, cntrPoint)
+                    Dim baseLine As New LineSegment3d(pickPoint, secondPoint)
                     Dim midPoint As Point3d = baseLine.MidPoint
                     Dim startPoint As Point3d = baseLine.StartPoint
                     Dim endPoint As Point3d = baseLine.EndPoint
                     Dim length As Double = startPoint.DistanceTo(endPoint)
                     ' The same angle drives the offset direction and the text rotation, which
                     ' keeps the text parallel to the line.
-                    Dim angle As Double = CustF.Angle(pickPoint, cntrPoint)
+                    Dim angle As Double = CustF.Angle(pickPoint, secondPoint)
                     ' The offset distance is defTextOffset + defTextHeight / 2, which equals one
                     ' text height. With height 250, the text centre is 250 units from the segment
                     ' midpoint.
                     Dim offsetPoint As Point3d = CustF.PolarPoint(midPoint, angle + CustF.Deg2Rad(90), defTextOffset + defTextHeight / 2)
                     ' The distance is measured between the picked points, which are both in UCS,
                     ' so it matches what the user sees.
-                    Dim dimText As String = Converter.DistanceToString(pickPoint.DistanceTo(cntrPoint), DistanceUnitFormat.Decimal, linearPrecision)
+                    Dim dimText As String = Converter.DistanceToString(pickPoint.DistanceTo(secondPoint), DistanceUnitFormat.Decimal, linearPrecision)
                     Dim blockTbl As BlockTable = tr.GetObject(db.BlockTableId, OpenMode.ForRead)
                     ' Text always goes into model space, even when a layout is current.
                     Dim blockTableRec As BlockTableRecord = tr.GetObject(blockTbl(BlockTableRecord.ModelSpace), OpenMode.ForWrite)
@@ -220,15 +220,15 @@ Public Class TextUtils1
                         ' Line endpoints are stored in WCS. They are converted to UCS so the same
                         ' UCS-to-WCS transform as the pick path applies.
                         Dim pickPoint As Point3d = CustF.Wcs2Ucs(dimensionLine.StartPoint)
-                        Dim cntrPoint As Point3d = CustF.Wcs2Ucs(dimensionLine.EndPoint)
-                        Dim baseLine As New LineSegment3d(pickPoint, cntrPoint)
+                        Dim secondPoint As Point3d = CustF.Wcs2Ucs(dimensionLine.EndPoint)
+                        Dim baseLine As New LineSegment3d(pickPoint, secondPoint)
                         Dim midPoint As Point3d = baseLine.MidPoint
                         Dim startPoint As Point3d = baseLine.StartPoint
                         Dim endPoint As Point3d = baseLine.EndPoint
                         Dim length As Double = startPoint.DistanceTo(endPoint)
-                        Dim angle As Double = CustF.Angle(pickPoint, cntrPoint)
+                        Dim angle As Double = CustF.Angle(pickPoint, secondPoint)
                         Dim offsetPoint As Point3d = CustF.PolarPoint(midPoint, angle + CustF.Deg2Rad(90), defTextOffset + defTextHeight / 2)
-                        Dim dimText As String = Converter.DistanceToString(pickPoint.DistanceTo(cntrPoint), DistanceUnitFormat.Decimal, linearPrecision)
+                        Dim dimText As String = Converter.DistanceToString(pickPoint.DistanceTo(secondPoint), DistanceUnitFormat.Decimal, linearPrecision)
                         'Get Curret Space
                         Dim blockTbl As BlockTable = tr.GetObject(db.BlockTableId, OpenMode.ForRead)
                         Dim blockTableRec As BlockTableRecord = tr.GetObject(blockTbl(BlockTableRecord.ModelSpace), OpenMode.ForWrite)
@@ -431,7 +431,7 @@ Public Class TextUtils1
                 Dim optPickPoint As New PromptPointOptions("")
                 Dim resPickPoint As PromptPointResult
                 Dim pickPoint As Point3d
-                Dim cntrPoint As Point3d
+                Dim secondPoint As Point3d
                 'Set first point
                 optPickPoint.Message = TextCommands.cMsgPromptStPoint
                 optPickPoint.AllowNone = False
@@ -455,18 +455,18 @@ Public Class TextUtils1
                 ElseIf resPickPoint.Status = PromptStatus.Error Then
                     Exit Sub
                 End If
-                cntrPoint = resPickPoint.Value
+                secondPoint = resPickPoint.Value
                 'selection status
                 If resPickPoint.Status = PromptStatus.OK Then
                     Dim tm As DatabaseServices.TransactionManager = db.TransactionManager
                     Dim tr As Transaction = tm.StartTransaction
                     Try
-                        Dim baseLine As New LineSegment3d(pickPoint, cntrPoint)
+                        Dim baseLine As New LineSegment3d(pickPoint, secondPoint)
                         Dim midPoint As Point3d = baseLine.MidPoint
                         Dim startPoint As Point3d = baseLine.StartPoint
                         Dim endPoint As Point3d = baseLine.EndPoint
                         Dim length As Double = startPoint.DistanceTo(endPoint)
-                        Dim angle As Double = CustF.Angle(pickPoint, cntrPoint)
+                        Dim angle As Double = CustF.Angle(pickPoint, secondPoint)
                         ' Offset distance = height, on the same side of the line for every label,
                         ' so the drawing direction of the line decides which side the text lands
                         ' on.
@@ -527,13 +527,13 @@ Public Class TextUtils1
                             ' Converted from WCS to UCS so the transform at the end applies
                             ' uniformly to both input modes.
                             Dim pickPoint As Point3d = CustF.Wcs2Ucs(dimensionLine.StartPoint)
-                            Dim cntrPoint As Point3d = CustF.Wcs2Ucs(dimensionLine.EndPoint)
-                            Dim baseLine As New LineSegment3d(pickPoint, cntrPoint)
+                            Dim secondPoint As Point3d = CustF.Wcs2Ucs(dimensionLine.EndPoint)
+                            Dim baseLine As New LineSegment3d(pickPoint, secondPoint)
                             Dim midPoint As Point3d = baseLine.MidPoint
                             Dim startPoint As Point3d = baseLine.StartPoint
                             Dim endPoint As Point3d = baseLine.EndPoint
                             Dim length As Double = startPoint.DistanceTo(endPoint)
-                            Dim angle As Double = CustF.Angle(pickPoint, cntrPoint)
+                            Dim angle As Double = CustF.Angle(pickPoint, secondPoint)
                             Dim offsetPoint As Point3d = CustF.PolarPoint(midPoint, angle + CustF.Deg2Rad(90), defTextOffset + defTextHeight / 2)
                             Dim blockTbl As BlockTable = tr.GetObject(db.BlockTableId, OpenMode.ForRead)
                             Dim blockTableRec As BlockTableRecord = tr.GetObject(blockTbl(BlockTableRecord.ModelSpace), OpenMode.ForWrite)
