@@ -253,11 +253,11 @@ Public Class TextUtils2
         ' LUNITS is read once per call, and every result in the loop is formatted with it.
         Dim lunitsVal As Short = CShort(acad.GetSystemVariable("LUNITS"))
         Dim textVal As Double = 0
-        Dim res2 As PromptDoubleResult = Nothing
+        Dim resVal As PromptDoubleResult = Nothing
 
-        ' Root is the only operation that takes no second value. res2 stays Nothing on this
+        ' Root is the only operation that takes no second value. resVal stays Nothing on this
         ' path, so only the Root case may run when no value was asked for. Any new operation
-        ' that reads res2.Value must not be added to this bypass.
+        ' that reads resVal.Value must not be added to this bypass.
         If modAction <> "Root" Then
 
             Dim optVal As New PromptDistanceOptions(vbLf & " Enter Mod Value:")
@@ -267,18 +267,18 @@ Public Class TextUtils2
             ' formatting.
             optVal.AllowZero = True
             optVal.DefaultValue = distModVal
-            res2 = ed.GetDistance(optVal)
+            resVal = ed.GetDistance(optVal)
 
-            If res2.Status = PromptStatus.OK Then
+            If resVal.Status = PromptStatus.OK Then
                 ' Storing the value here makes it the default for the next run. In the cases
-                ' below, res2.Value equals this value.
-                distModVal = res2.Value
+                ' below, resVal.Value equals this value.
+                distModVal = resVal.Value
             Else
-                If res2.Status = PromptStatus.Cancel Then
+                If resVal.Status = PromptStatus.Cancel Then
                     ed.WriteMessage(vbLf & " Object selection ERROR")
                     Return
                 End If
-                If res2.Status = PromptStatus.Error Then
+                If resVal.Status = PromptStatus.Error Then
                     ed.WriteMessage(vbLf & " Value not entered ")
                     Return
                 End If
@@ -344,15 +344,15 @@ Public Class TextUtils2
 
                                 Select Case modAction
                                     Case "+"
-                                        txt.TextString = Converter.DistanceToString(textVal + res2.Value, DistanceUnitFormat.Decimal, lunitsVal)
+                                        txt.TextString = Converter.DistanceToString(textVal + resVal.Value, DistanceUnitFormat.Decimal, lunitsVal)
                                     Case "-"
-                                        txt.TextString = Converter.DistanceToString(textVal - res2.Value, DistanceUnitFormat.Decimal, lunitsVal)
+                                        txt.TextString = Converter.DistanceToString(textVal - resVal.Value, DistanceUnitFormat.Decimal, lunitsVal)
                                     Case "*"
-                                        txt.TextString = Converter.DistanceToString(textVal * res2.Value, DistanceUnitFormat.Decimal, lunitsVal)
+                                        txt.TextString = Converter.DistanceToString(textVal * resVal.Value, DistanceUnitFormat.Decimal, lunitsVal)
                                     Case "/"
-                                        txt.TextString = Converter.DistanceToString(textVal / res2.Value, DistanceUnitFormat.Decimal, lunitsVal)
+                                        txt.TextString = Converter.DistanceToString(textVal / resVal.Value, DistanceUnitFormat.Decimal, lunitsVal)
                                     Case "^"
-                                        txt.TextString = Converter.DistanceToString(textVal ^ res2.Value, DistanceUnitFormat.Decimal, lunitsVal)
+                                        txt.TextString = Converter.DistanceToString(textVal ^ resVal.Value, DistanceUnitFormat.Decimal, lunitsVal)
                                     Case "Root"
                                         txt.TextString = Converter.DistanceToString(Math.Sqrt(textVal), DistanceUnitFormat.Decimal, lunitsVal)
                                     Case "Pwr"
@@ -380,15 +380,15 @@ Public Class TextUtils2
                                     Case "+"
                                         ' The new string replaces the whole MText contents, so
                                         ' formatting in the original does not carry over.
-                                        mtxt.SetContentsRtf(Converter.DistanceToString(textVal + res2.Value, DistanceUnitFormat.Decimal, lunitsVal))
+                                        mtxt.SetContentsRtf(Converter.DistanceToString(textVal + resVal.Value, DistanceUnitFormat.Decimal, lunitsVal))
                                     Case "-"
-                                        mtxt.SetContentsRtf(Converter.DistanceToString(textVal - res2.Value, DistanceUnitFormat.Decimal, lunitsVal))
+                                        mtxt.SetContentsRtf(Converter.DistanceToString(textVal - resVal.Value, DistanceUnitFormat.Decimal, lunitsVal))
                                     Case "*"
-                                        mtxt.SetContentsRtf(Converter.DistanceToString(textVal * res2.Value, DistanceUnitFormat.Decimal, lunitsVal))
+                                        mtxt.SetContentsRtf(Converter.DistanceToString(textVal * resVal.Value, DistanceUnitFormat.Decimal, lunitsVal))
                                     Case "/"
-                                        mtxt.SetContentsRtf(Converter.DistanceToString(textVal / res2.Value, DistanceUnitFormat.Decimal, lunitsVal))
+                                        mtxt.SetContentsRtf(Converter.DistanceToString(textVal / resVal.Value, DistanceUnitFormat.Decimal, lunitsVal))
                                     Case "^"
-                                        mtxt.SetContentsRtf(Converter.DistanceToString(textVal ^ res2.Value, DistanceUnitFormat.Decimal, lunitsVal))
+                                        mtxt.SetContentsRtf(Converter.DistanceToString(textVal ^ resVal.Value, DistanceUnitFormat.Decimal, lunitsVal))
                                     Case "Root"
                                         mtxt.SetContentsRtf(Converter.DistanceToString(Math.Sqrt(textVal), DistanceUnitFormat.Decimal, lunitsVal))
                                     Case "Pwr"
@@ -416,15 +416,15 @@ Public Class TextUtils2
 
                                 Select Case modAction
                                     Case "+"
-                                        dts.DimensionText = Converter.DistanceToString(textVal + res2.Value, DistanceUnitFormat.Decimal, lunitsVal)
+                                        dts.DimensionText = Converter.DistanceToString(textVal + resVal.Value, DistanceUnitFormat.Decimal, lunitsVal)
                                     Case "-"
-                                        dts.DimensionText = Converter.DistanceToString(textVal - res2.Value, DistanceUnitFormat.Decimal, lunitsVal)
+                                        dts.DimensionText = Converter.DistanceToString(textVal - resVal.Value, DistanceUnitFormat.Decimal, lunitsVal)
                                     Case "*"
-                                        dts.DimensionText = Converter.DistanceToString(textVal * res2.Value, DistanceUnitFormat.Decimal, lunitsVal)
+                                        dts.DimensionText = Converter.DistanceToString(textVal * resVal.Value, DistanceUnitFormat.Decimal, lunitsVal)
                                     Case "/"
-                                        dts.DimensionText = Converter.DistanceToString(textVal / res2.Value, DistanceUnitFormat.Decimal, lunitsVal)
+                                        dts.DimensionText = Converter.DistanceToString(textVal / resVal.Value, DistanceUnitFormat.Decimal, lunitsVal)
                                     Case "^"
-                                        dts.DimensionText = Converter.DistanceToString(textVal ^ res2.Value, DistanceUnitFormat.Decimal, lunitsVal)
+                                        dts.DimensionText = Converter.DistanceToString(textVal ^ resVal.Value, DistanceUnitFormat.Decimal, lunitsVal)
                                     Case "Root"
                                         dts.DimensionText = Converter.DistanceToString(Math.Sqrt(textVal), DistanceUnitFormat.Decimal, lunitsVal)
                                     Case "Pwr"
@@ -494,25 +494,25 @@ Public Class TextUtils2
         Dim numSelObjs As Integer = 0
         Dim lunitsVal As Short = CShort(acad.GetSystemVariable("LUNITS"))
         Dim textVal As Double = 0
-        Dim res1 As PromptDoubleResult = Nothing
+        Dim resVal As PromptDoubleResult = Nothing
 
-        ' As in ModText, Root asks for no value and res1 stays Nothing.
+        ' As in ModText, Root asks for no value and resVal stays Nothing.
         If modAction <> "Root" Then
 
             Dim optVal As New PromptDistanceOptions(vbLf & " Enter Mod Value: ")
             optVal.AllowNone = False
             optVal.AllowZero = True
             optVal.DefaultValue = distModVal
-            res1 = ed.GetDistance(optVal)
+            resVal = ed.GetDistance(optVal)
 
-            If res1.Status = PromptStatus.OK Then
-                distModVal = res1.Value
+            If resVal.Status = PromptStatus.OK Then
+                distModVal = resVal.Value
             Else
-                If res1.Status = PromptStatus.Cancel Then
+                If resVal.Status = PromptStatus.Cancel Then
                     ed.WriteMessage(vbLf & " Object Selection ERROR")
                     Return
                 End If
-                If res1.Status = PromptStatus.Error Then
+                If resVal.Status = PromptStatus.Error Then
                     ed.WriteMessage(vbLf & " Value not Entered ")
                     Return
                 End If
@@ -556,15 +556,15 @@ Public Class TextUtils2
 
                         Select Case modAction
                             Case "+"
-                                txt.TextString = Converter.DistanceToString(textVal + res1.Value, DistanceUnitFormat.Decimal, lunitsVal)
+                                txt.TextString = Converter.DistanceToString(textVal + resVal.Value, DistanceUnitFormat.Decimal, lunitsVal)
                             Case "-"
-                                txt.TextString = Converter.DistanceToString(textVal - res1.Value, DistanceUnitFormat.Decimal, lunitsVal)
+                                txt.TextString = Converter.DistanceToString(textVal - resVal.Value, DistanceUnitFormat.Decimal, lunitsVal)
                             Case "*"
-                                txt.TextString = Converter.DistanceToString(textVal * res1.Value, DistanceUnitFormat.Decimal, lunitsVal)
+                                txt.TextString = Converter.DistanceToString(textVal * resVal.Value, DistanceUnitFormat.Decimal, lunitsVal)
                             Case "/"
-                                txt.TextString = Converter.DistanceToString(textVal / res1.Value, DistanceUnitFormat.Decimal, lunitsVal)
+                                txt.TextString = Converter.DistanceToString(textVal / resVal.Value, DistanceUnitFormat.Decimal, lunitsVal)
                             Case "^"
-                                txt.TextString = Converter.DistanceToString(textVal ^ res1.Value, DistanceUnitFormat.Decimal, lunitsVal)
+                                txt.TextString = Converter.DistanceToString(textVal ^ resVal.Value, DistanceUnitFormat.Decimal, lunitsVal)
                             Case "Root"
                                 txt.TextString = Converter.DistanceToString(Math.Sqrt(textVal), DistanceUnitFormat.Decimal, lunitsVal)
                             Case "Pwr"
