@@ -19,8 +19,8 @@ Public Class TextUtils3
     Private SelectText_res As String
     Private SelectText_msg As String
     Private SelectText_varValue As Double
-    Private res1 As PromptSelectionResult
-    Private res2 As PromptNestedEntityResult
+    Private selTextRes As PromptSelectionResult
+    Private selAttRes As PromptNestedEntityResult
 
     <CommandMethod("PXC_TAD")> _
     Public Sub TAD()
@@ -31,44 +31,44 @@ Public Class TextUtils3
             Dim acCurDb As Database = acDoc.Database
             Dim ed As Editor = acDoc.Editor
 
-            ' SelectText fills res1 or res2 as its result rather than returning one.
+            ' SelectText fills selTextRes or selAttRes as its result rather than returning one.
             SelectText()
 
             ' Both results are Nothing when SelectText returned before any pick: the exit
             ' keyword, a cancelled or failed keyword prompt, or a keyword that matched neither
             ' branch.
-            If res1 Is Nothing AndAlso res2 Is Nothing Then
+            If selTextRes Is Nothing AndAlso selAttRes Is Nothing Then
                 Exit Sub
             End If
 
-            If Not res1 Is Nothing Then
+            If Not selTextRes Is Nothing Then
                 ' Check the returned status
-                If res1.Status = PromptStatus.None Then
+                If selTextRes.Status = PromptStatus.None Then
                     ed.WriteMessage(c_1001)
                     Exit Sub
-                ElseIf res1.Status = PromptStatus.Cancel Then
+                ElseIf selTextRes.Status = PromptStatus.Cancel Then
                     ed.WriteMessage(c_1002)
                     Exit Sub
-                ElseIf res1.Status = PromptStatus.Error Then
+                ElseIf selTextRes.Status = PromptStatus.Error Then
                     Exit Sub
                 End If
             End If
-            If Not res2 Is Nothing Then
+            If Not selAttRes Is Nothing Then
                 ' Check the returned status
-                If res2.Status = PromptStatus.None Then
+                If selAttRes.Status = PromptStatus.None Then
                     ed.WriteMessage(c_1003)
                     Exit Sub
-                ElseIf res2.Status = PromptStatus.Cancel Then
+                ElseIf selAttRes.Status = PromptStatus.Cancel Then
                     Exit Sub
-                ElseIf res2.Status = PromptStatus.Error Then
+                ElseIf selAttRes.Status = PromptStatus.Error Then
                     Exit Sub
                 End If
             End If
             ' SelectText sets at most one of the two results per run, so only one path runs.
-            If Not res1 Is Nothing Then
-                AddUpText("+", res1)
-            ElseIf Not res2 Is Nothing Then
-                ModAttText("+", res2)
+            If Not selTextRes Is Nothing Then
+                AddUpText("+", selTextRes)
+            ElseIf Not selAttRes Is Nothing Then
+                ModAttText("+", selAttRes)
             End If
 
         Catch ex As System.Exception
@@ -85,8 +85,8 @@ Public Class TextUtils3
         Dim acCurDb As Database = acDoc.Database
 
         ' Both results are cleared so a pick from an earlier run is never reused.
-        res1 = Nothing
-        res2 = Nothing
+        selTextRes = Nothing
+        selAttRes = Nothing
 
         ' On the first run, or when the stored choice is "0", the default is the first keyword.
         If SelectText_res Is Nothing OrElse SelectText_res = "0" Then
@@ -108,8 +108,8 @@ Public Class TextUtils3
 
         Dim retVal As PromptResult
         retVal = ed.GetKeywords(pKeyOpts)
-        ' The exit keyword is checked before the status, so choosing it returns with res1 and
-        ' res2 both left as Nothing.
+        ' The exit keyword is checked before the status, so choosing it returns with selTextRes and
+        ' selAttRes both left as Nothing.
         If retVal.StringResult = c_1006 Then
             Exit Sub
         End If
@@ -165,21 +165,21 @@ Public Class TextUtils3
             ' Loop until an object is selected or the user cancels
             Do
                 ' GetSelection repeats on every status except Cancel and OK. Cancel leaves
-                ' res1 set with that status for TAD to see.
-                res1 = ed.GetSelection(pmtSS, sFilter)
-                If res1.Status = PromptStatus.Cancel Then
+                ' selTextRes set with that status for TAD to see.
+                selTextRes = ed.GetSelection(pmtSS, sFilter)
+                If selTextRes.Status = PromptStatus.Cancel Then
                     ed.WriteMessage(c_1020)
                     Exit Sub
                 End If
-            Loop Until res1.Status = PromptStatus.OK
-            If res1.Status = PromptStatus.OK Then
+            Loop Until selTextRes.Status = PromptStatus.OK
+            If selTextRes.Status = PromptStatus.OK Then
                 ' Do nothing
-            ElseIf res1.Status = PromptStatus.Cancel Then
+            ElseIf selTextRes.Status = PromptStatus.Cancel Then
                 Exit Sub
-            ElseIf res1.Status = PromptStatus.Error Then
+            ElseIf selTextRes.Status = PromptStatus.Error Then
                 Exit Sub
             Else
-                ed.WriteMessage(c_1022 + res1.Status.ToString + c_1023)
+                ed.WriteMessage(c_1022 + selTextRes.Status.ToString + c_1023)
                 Exit Sub
             End If
 
@@ -195,16 +195,16 @@ Public Class TextUtils3
             Dim pNestedEntOptions As New PromptNestedEntityOptions(c_1025)
             pNestedEntOptions.AllowNone = False
             ' Request for objects to be selected in the drawing area
-            res2 = ed.GetNestedEntity(pNestedEntOptions)
+            selAttRes = ed.GetNestedEntity(pNestedEntOptions)
 
-            If res2.Status = PromptStatus.OK Then
+            If selAttRes.Status = PromptStatus.OK Then
                 ' Do nothing
-            ElseIf res2.Status = PromptStatus.Cancel Then
+            ElseIf selAttRes.Status = PromptStatus.Cancel Then
                 Exit Sub
-            ElseIf res2.Status = PromptStatus.Error Then
+            ElseIf selAttRes.Status = PromptStatus.Error Then
                 Exit Sub
             Else
-                ed.WriteMessage(c_1026 + res2.Status.ToString + c_1023)
+                ed.WriteMessage(c_1026 + selAttRes.Status.ToString + c_1023)
                 Exit Sub
             End If
 
@@ -220,7 +220,7 @@ Public Class TextUtils3
     End Sub
 
     ' Apply an operation with an entered value to AutoCAD single-line or multi-line text
-    Sub AddUpText(ByVal modAction As String, ByVal res1 As PromptSelectionResult)
+    Sub AddUpText(ByVal modAction As String, ByVal selTextRes As PromptSelectionResult)
         Dim acDoc As Document = Application.DocumentManager.MdiActiveDocument
         Dim ed As Editor = acDoc.Editor
         Dim acCurDb As Database = acDoc.Database
@@ -255,11 +255,11 @@ Public Class TextUtils3
         End If
 
         ' If the prompt status is OK, objects were selected
-        If res1.Status = PromptStatus.OK Then
+        If selTextRes.Status = PromptStatus.OK Then
             Dim tm As Autodesk.AutoCAD.DatabaseServices.TransactionManager = acCurDb.TransactionManager
             Dim myT As Transaction = tm.StartTransaction()
             Try
-                Dim objIds As ObjectId() = res1.Value.GetObjectIds()
+                Dim objIds As ObjectId() = selTextRes.Value.GetObjectIds()
                 For Each objId As ObjectId In objIds
                     ' The count is raised for every selected id and lowered for each item that
                     ' is skipped, so at the end it holds only the items that were rewritten.
@@ -399,17 +399,17 @@ Public Class TextUtils3
                     ed.WriteMessage(c_1068, intModCnt)
                 End If
             End Try
-        ElseIf res1.Status = PromptStatus.Cancel Then
+        ElseIf selTextRes.Status = PromptStatus.Cancel Then
             ed.WriteMessage(c_1069)
-        ElseIf res1.Status = PromptStatus.Error Then
+        ElseIf selTextRes.Status = PromptStatus.Error Then
             Exit Sub
         Else
-            ed.WriteMessage(c_1070 + res1.Status.ToString + c_1071)
+            ed.WriteMessage(c_1070 + selTextRes.Status.ToString + c_1071)
         End If
     End Sub
 
     ' Apply an operation with an entered value to AutoCAD attributes text
-    Sub ModAttText(ByVal modAction As String, ByVal res2 As PromptEntityResult)
+    Sub ModAttText(ByVal modAction As String, ByVal selAttRes As PromptEntityResult)
         Dim acDoc As Document = Application.DocumentManager.MdiActiveDocument
         Dim ed As Editor = acDoc.Editor
         Dim db As Database = acDoc.Database
@@ -436,24 +436,24 @@ Public Class TextUtils3
         End If
 
         ' If the prompt status is OK, objects were selected
-        If res2.Status = PromptStatus.OK Then
+        If selAttRes.Status = PromptStatus.OK Then
             Dim tm As Autodesk.AutoCAD.DatabaseServices.TransactionManager = db.TransactionManager
             Dim myT As Transaction = tm.StartTransaction()
             Try
                 ' A single pick counts as one change. Each exit path below takes it back when
                 ' nothing was written.
                 intModCnt = intModCnt + 1
-                Dim id As ObjectId = res2.ObjectId
+                Dim id As ObjectId = selAttRes.ObjectId
                 ' This is the type name of the prompt result. Whether the pick is an attribute
                 ' is tested by the TryCast below.
-                Dim ent_Type As String = res2.GetType().Name
+                Dim ent_Type As String = selAttRes.GetType().Name
                 Dim attRefObj As AttributeReference
                 Select Case ent_Type
                     Case c_1077
                         ' TryCast gives Nothing when the picked object is not an attribute
                         ' reference. The routine then stops, and Finally still reports zero
                         ' changes.
-                        attRefObj = TryCast(myT.GetObject(res2.ObjectId, OpenMode.ForWrite, True), AttributeReference)
+                        attRefObj = TryCast(myT.GetObject(selAttRes.ObjectId, OpenMode.ForWrite, True), AttributeReference)
                         If attRefObj Is Nothing Then
                             intModCnt = intModCnt - 1
                             ed.WriteMessage(c_1078)
@@ -503,12 +503,12 @@ Public Class TextUtils3
                     ed.WriteMessage(c_1091, intModCnt)
                 End If
             End Try
-        ElseIf res2.Status = PromptStatus.Cancel Then
+        ElseIf selAttRes.Status = PromptStatus.Cancel Then
             ed.WriteMessage(c_1092)
-        ElseIf res2.Status = PromptStatus.Error Then
+        ElseIf selAttRes.Status = PromptStatus.Error Then
             Exit Sub
         Else
-            ed.WriteMessage(c_1093 + res2.Status.ToString + c_1094)
+            ed.WriteMessage(c_1093 + selAttRes.Status.ToString + c_1094)
         End If
 
     End Sub
