@@ -243,7 +243,7 @@ Public Class TextUtils2
     ''' the default at the next value prompt.
     ''' </summary>
     Dim distModVal As Double
-    Public Sub ModText(ByVal modAction As String, ByVal res1 As PromptSelectionResult)
+    Public Sub ModText(ByVal modAction As String, ByVal selTextRes As PromptSelectionResult)
 
         Dim doc As Document = acad.DocumentManager.MdiActiveDocument
         Dim ed As Editor = doc.Editor
@@ -286,14 +286,14 @@ Public Class TextUtils2
 
         End If
 
-        If res1.Status = PromptStatus.OK Then
+        If selTextRes.Status = PromptStatus.OK Then
 
             ' loop through selection set to execute mod of Text using entitiy loop 
             ' start transaction
             Dim tm As Autodesk.AutoCAD.DatabaseServices.TransactionManager = db.TransactionManager
             Dim myT = tm.StartTransaction
             Try
-                Dim myObjIDs() As ObjectId = res1.Value.GetObjectIds
+                Dim myObjIDs() As ObjectId = selTextRes.Value.GetObjectIds
                 Dim myE As Entity
                 Dim teststr As String
                 For Each myObj As ObjectId In myObjIDs
@@ -470,13 +470,13 @@ Public Class TextUtils2
 
             End Try
 
-        ElseIf res1.Status = PromptStatus.Cancel Then
+        ElseIf selTextRes.Status = PromptStatus.Cancel Then
             ed.WriteMessage(vbLf & " Object(s) selection CANCELLED - No selection ")
             Return
-        ElseIf res1.Status = PromptStatus.Error Then
+        ElseIf selTextRes.Status = PromptStatus.Error Then
             Return
         Else
-            ed.WriteMessage(String.Concat(vbLf & "ERROR - problem with object selection  ", res1.Status, " "))
+            ed.WriteMessage(String.Concat(vbLf & "ERROR - problem with object selection  ", selTextRes.Status, " "))
             Return
         End If
 
@@ -485,7 +485,7 @@ Public Class TextUtils2
     ''' <summary>
     ''' Handles one picked entity, so the reported count can only be 0 or 1.
     ''' </summary>
-    Public Sub ModAttText(ByVal modAction As String, ByVal res2 As PromptEntityResult)
+    Public Sub ModAttText(ByVal modAction As String, ByVal selAttRes As PromptEntityResult)
 
         Dim doc As Document = acad.DocumentManager.MdiActiveDocument
         Dim ed As Editor = doc.Editor
@@ -521,19 +521,19 @@ Public Class TextUtils2
         End If
 
         ' start transaction
-        If res2.Status = PromptStatus.OK Then
+        If selAttRes.Status = PromptStatus.OK Then
             Dim tm As Autodesk.AutoCAD.DatabaseServices.TransactionManager = db.TransactionManager
             Dim myT = tm.StartTransaction
             Try
                 numSelObjs += 1
 
-                Dim myID As ObjectId = res2.ObjectId
-                Dim teststr As String = myT.GetObject(res2.ObjectId, OpenMode.ForRead, True).GetType().Name
+                Dim myID As ObjectId = selAttRes.ObjectId
+                Dim teststr As String = myT.GetObject(selAttRes.ObjectId, OpenMode.ForRead, True).GetType().Name
 
                 'get object type for individual and perform mod
                 Select Case teststr
                     Case "AttributeReference"
-                        Dim txt As AttributeReference = TryCast(myT.GetObject(res2.ObjectId, OpenMode.ForWrite, True), AttributeReference)
+                        Dim txt As AttributeReference = TryCast(myT.GetObject(selAttRes.ObjectId, OpenMode.ForWrite, True), AttributeReference)
                         If txt Is Nothing Then
                             numSelObjs -= 1
                             ed.WriteMessage(vbLf & "ERROR - Attribute Text not found to Modify")
