@@ -145,9 +145,6 @@ Public Class TextUtils1
                 Try
                     Dim baseLine As New LineSegment3d(pickPoint, secondPoint)
                     Dim midPoint As Point3d = baseLine.MidPoint
-                    Dim startPoint As Point3d = baseLine.StartPoint
-                    Dim endPoint As Point3d = baseLine.EndPoint
-                    Dim length As Double = startPoint.DistanceTo(endPoint)
                     ' The same angle drives the offset direction and the text rotation, which
                     ' keeps the text parallel to the line.
                     Dim angle As Double = CustF.Angle(pickPoint, secondPoint)
@@ -223,9 +220,6 @@ Public Class TextUtils1
                         Dim secondPoint As Point3d = CustF.Wcs2Ucs(dimensionLine.EndPoint)
                         Dim baseLine As New LineSegment3d(pickPoint, secondPoint)
                         Dim midPoint As Point3d = baseLine.MidPoint
-                        Dim startPoint As Point3d = baseLine.StartPoint
-                        Dim endPoint As Point3d = baseLine.EndPoint
-                        Dim length As Double = startPoint.DistanceTo(endPoint)
                         Dim angle As Double = CustF.Angle(pickPoint, secondPoint)
                         Dim offsetPoint As Point3d = CustF.PolarPoint(midPoint, angle + CustF.Deg2Rad(90), defTextOffset + defTextHeight / 2)
                         Dim dimText As String = Converter.DistanceToString(pickPoint.DistanceTo(secondPoint), DistanceUnitFormat.Decimal, linearPrecision)
@@ -463,9 +457,6 @@ Public Class TextUtils1
                     Try
                         Dim baseLine As New LineSegment3d(pickPoint, secondPoint)
                         Dim midPoint As Point3d = baseLine.MidPoint
-                        Dim startPoint As Point3d = baseLine.StartPoint
-                        Dim endPoint As Point3d = baseLine.EndPoint
-                        Dim length As Double = startPoint.DistanceTo(endPoint)
                         Dim angle As Double = CustF.Angle(pickPoint, secondPoint)
                         ' Offset distance = height, on the same side of the line for every label,
                         ' so the drawing direction of the line decides which side the text lands
@@ -530,9 +521,6 @@ Public Class TextUtils1
                             Dim secondPoint As Point3d = CustF.Wcs2Ucs(dimensionLine.EndPoint)
                             Dim baseLine As New LineSegment3d(pickPoint, secondPoint)
                             Dim midPoint As Point3d = baseLine.MidPoint
-                            Dim startPoint As Point3d = baseLine.StartPoint
-                            Dim endPoint As Point3d = baseLine.EndPoint
-                            Dim length As Double = startPoint.DistanceTo(endPoint)
                             Dim angle As Double = CustF.Angle(pickPoint, secondPoint)
                             Dim offsetPoint As Point3d = CustF.PolarPoint(midPoint, angle + CustF.Deg2Rad(90), defTextOffset + defTextHeight / 2)
                             Dim blockTbl As BlockTable = tr.GetObject(db.BlockTableId, OpenMode.ForRead)
