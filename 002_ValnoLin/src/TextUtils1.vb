@@ -158,7 +158,6 @@ Public Class TextUtils1
                     Dim blockTbl As BlockTable = tr.GetObject(db.BlockTableId, OpenMode.ForRead)
                     ' Text always goes into model space, even when a layout is current.
                     Dim blockTableRec As BlockTableRecord = tr.GetObject(blockTbl(BlockTableRecord.ModelSpace), OpenMode.ForWrite)
-                    Dim textStyleId As ObjectId = ObjectId.Null
                     Dim textStyleR As TextStyleTableRecord = Nothing
                     Dim textStyleT As TextStyleTable
                     textStyleT = tr.GetObject(db.TextStyleTableId, OpenMode.ForRead)
@@ -227,7 +226,6 @@ Public Class TextUtils1
                         Dim blockTbl As BlockTable = tr.GetObject(db.BlockTableId, OpenMode.ForRead)
                         Dim blockTableRec As BlockTableRecord = tr.GetObject(blockTbl(BlockTableRecord.ModelSpace), OpenMode.ForWrite)
                         'Get TextStyleRecord
-                        Dim textStyleId As ObjectId = ObjectId.Null
                         Dim textStyleR As TextStyleTableRecord = Nothing
                         Dim textStyleT As TextStyleTable
                         textStyleT = tr.GetObject(db.TextStyleTableId, OpenMode.ForRead)
@@ -464,7 +462,6 @@ Public Class TextUtils1
                         Dim offsetPoint As Point3d = CustF.PolarPoint(midPoint, angle + CustF.Deg2Rad(90), defTextOffset + defTextHeight / 2)
                         Dim blockTbl As BlockTable = tr.GetObject(db.BlockTableId, OpenMode.ForRead)
                         Dim blockTableRec As BlockTableRecord = tr.GetObject(blockTbl(BlockTableRecord.ModelSpace), OpenMode.ForWrite)
-                        Dim textStyleId As ObjectId = ObjectId.Null
                         Dim textStyleR As TextStyleTableRecord = Nothing
                         Dim textStyleT As TextStyleTable
                         textStyleT = tr.GetObject(db.TextStyleTableId, OpenMode.ForRead)
@@ -525,7 +522,6 @@ Public Class TextUtils1
                             Dim offsetPoint As Point3d = CustF.PolarPoint(midPoint, angle + CustF.Deg2Rad(90), defTextOffset + defTextHeight / 2)
                             Dim blockTbl As BlockTable = tr.GetObject(db.BlockTableId, OpenMode.ForRead)
                             Dim blockTableRec As BlockTableRecord = tr.GetObject(blockTbl(BlockTableRecord.ModelSpace), OpenMode.ForWrite)
-                            Dim textStyleId As ObjectId = ObjectId.Null
                             Dim textStyleR As TextStyleTableRecord = Nothing
                             Dim textStyleT As TextStyleTable
                             textStyleT = tr.GetObject(db.TextStyleTableId, OpenMode.ForRead)
