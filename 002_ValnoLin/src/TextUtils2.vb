@@ -306,7 +306,6 @@ Public Class TextUtils2
                     ' before changing it.
                     myE = CType(myT.GetObject(myObj, OpenMode.ForRead, True), Entity)
 
-                    Dim myID As ObjectId = myE.ObjectId
                     ' The match is on the exact runtime class name. A subclass has its own
                     ' name and falls to Case Else, even if it derives from a listed class.
                     teststr = myE.GetType().Name
@@ -527,7 +526,6 @@ Public Class TextUtils2
             Try
                 numSelObjs += 1
 
-                Dim myID As ObjectId = selAttRes.ObjectId
                 Dim teststr As String = myT.GetObject(selAttRes.ObjectId, OpenMode.ForRead, True).GetType().Name
 
                 'get object type for individual and perform mod
