@@ -267,7 +267,6 @@ Public Class TextUtils3
                     ' The object is opened for read only to learn its type. The matching
                     ' branch reopens it for write. Passing True also opens erased objects.
                     Dim ent As Entity = CType(myT.GetObject(objId, OpenMode.ForRead, True), Entity)
-                    Dim id As ObjectId = ent.ObjectId
                     ' Items are dispatched on the name of their runtime type, compared against
                     ' the constants in each Case.
                     Dim ent_Type As String = ent.GetType().Name
@@ -443,7 +442,6 @@ Public Class TextUtils3
                 ' A single pick counts as one change. Each exit path below takes it back when
                 ' nothing was written.
                 intModCnt = intModCnt + 1
-                Dim id As ObjectId = selAttRes.ObjectId
                 ' This is the type name of the prompt result. Whether the pick is an attribute
                 ' is tested by the TryCast below.
                 Dim ent_Type As String = selAttRes.GetType().Name
