@@ -295,7 +295,7 @@ Public Class TextUtils2
             Try
                 Dim myObjIDs() As ObjectId = selTextRes.Value.GetObjectIds
                 Dim myE As Entity
-                Dim teststr As String
+                Dim ent_Type As String
                 For Each myObj As ObjectId In myObjIDs
 
                     ' The counter goes up for every object and down again on each skip path
@@ -308,11 +308,11 @@ Public Class TextUtils2
 
                     ' The match is on the exact runtime class name. A subclass has its own
                     ' name and falls to Case Else, even if it derives from a listed class.
-                    teststr = myE.GetType().Name
+                    ent_Type = myE.GetType().Name
 
                     'get object type for individual and perform mod
                     Try
-                        Select Case teststr
+                        Select Case ent_Type
                             Case "DBText"
                                 Dim txt As DBText = CType(myT.GetObject(myObj, OpenMode.ForWrite, True), DBText)
 
@@ -442,7 +442,7 @@ Public Class TextUtils2
 
                             Case Else
                                 numSelObjs -= 1
-                                ed.WriteMessage(vbLf & "Error - No Valid Object Seclected {0}", teststr)
+                                ed.WriteMessage(vbLf & "Error - No Valid Object Seclected {0}", ent_Type)
                         End Select
                     Catch ex As System.Exception
                         ' A string with no letters that is still no distance, such as "%", is
@@ -526,10 +526,10 @@ Public Class TextUtils2
             Try
                 numSelObjs += 1
 
-                Dim teststr As String = myT.GetObject(selAttRes.ObjectId, OpenMode.ForRead, True).GetType().Name
+                Dim ent_Type As String = myT.GetObject(selAttRes.ObjectId, OpenMode.ForRead, True).GetType().Name
 
                 'get object type for individual and perform mod
-                Select Case teststr
+                Select Case ent_Type
                     Case "AttributeReference"
                         Dim txt As AttributeReference = TryCast(myT.GetObject(selAttRes.ObjectId, OpenMode.ForWrite, True), AttributeReference)
                         If txt Is Nothing Then
@@ -574,7 +574,7 @@ Public Class TextUtils2
 
                     Case Else
                         numSelObjs -= 1
-                        ed.WriteMessage(vbLf & "ERROR - No Valid Object Selected {0}", teststr)
+                        ed.WriteMessage(vbLf & "ERROR - No Valid Object Selected {0}", ent_Type)
                 End Select
 
 
