@@ -40,7 +40,6 @@ Public Class TextUtils1
         Try
             Dim Doc As Document = Application.DocumentManager.MdiActiveDocument
             Dim ed As Editor = Doc.Editor
-            Dim db As Database = Doc.Database
             'ckecks drawTextBy
             If _drawDimTextBy Is Nothing OrElse _drawDimTextBy = TextCommands.cDrawDimBy_NotDefined Then _drawDimTextBy = TextCommands.cDrawDimBy_Enter
             'Set keywords
@@ -268,7 +267,6 @@ Public Class TextUtils1
     Private Shared Function GetColorIndex(ByVal lname As String) As Integer
         Dim aciVal As Integer = -1
         Dim Doc As Document = Application.DocumentManager.MdiActiveDocument
-        Dim ed As Editor = Doc.Editor
         Dim db As Database = Doc.Database
         ' Start a transaction
         Using tr As Transaction = db.TransactionManager.StartTransaction()
@@ -321,7 +319,6 @@ Public Class TextUtils1
         Try
             Dim Doc As Document = Application.DocumentManager.MdiActiveDocument
             Dim ed As Editor = Doc.Editor
-            Dim db As Database = Doc.Database
             'Last text Check/Update
             _DrawTextLastString = text
             If _DrawTextLastString Is Nothing Then _DrawTextLastString = TextCommands.cDrawTextNone
