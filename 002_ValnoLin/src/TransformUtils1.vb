@@ -15,7 +15,7 @@ Public Class TransformUtils1
     ''' Angle in degrees last used by PXC_COR. It is Shared, so the default carries over between
     ''' documents in the session.
     ''' </summary>
-    Private Shared bi As Double
+    Private Shared corAngle As Double
 
     <CommandMethod("PXC_COR")> _
     Public Sub COR()
@@ -56,26 +56,26 @@ Public Class TransformUtils1
                 p1.AllowNone = False
                 p1.Message = RM.TUCO042
 
-                Dim result1 As PromptPointResult = edtCurent.GetPoint(p1)
+                Dim baseResult As PromptPointResult = edtCurent.GetPoint(p1)
                 ' Picked points come back in UCS. The UCS matrix brings them to world coordinates,
                 ' where entities are transformed.
-                Dim point11 As Point3d = result1.Value.TransformBy(matCrnt) ' conversion de coordonnees
+                Dim basePoint As Point3d = baseResult.Value.TransformBy(matCrnt) ' conversion de coordonnees
 
                 Dim p2 As PromptPointOptions = New PromptPointOptions(" ")
                 p2.AllowNone = False
                 p2.Message = RM.TUCO043
-                Dim result2 As PromptPointResult = edtCurent.GetPoint(p2)
-                Dim point22 As Point3d = result2.Value.TransformBy(matCrnt)
+                Dim targetResult As PromptPointResult = edtCurent.GetPoint(p2)
+                Dim targetPoint As Point3d = targetResult.Value.TransformBy(matCrnt)
 
                 ' Get the rotation angle
                 Dim peti As PromptDistanceOptions = New PromptDistanceOptions(RM.TUCO045)
                 peti.AllowNone = False
                 peti.AllowZero = False
                 ' The angle is read as a distance, in degrees, and zero is refused.
-                peti.DefaultValue = bi
+                peti.DefaultValue = corAngle
 
                 Dim pval = edtCurent.GetDistance(peti)
-                bi = pval.Value
+                corAngle = pval.Value
 
                 If (pval.Status = PromptStatus.Error) Then
                     edtCurent.WriteMessage(RM.TUCO046)
@@ -86,8 +86,8 @@ Public Class TransformUtils1
 
 
                 If (selsRes.Status = PromptStatus.OK) Then
-                    If (result1.Status = 5100) Then ' Si le point1 est correct
-                        If (result2.Status = 5100) Then ' Si le point2 est correct
+                    If (baseResult.Status = PromptStatus.OK) Then ' Si le point1 est correct
+                        If (targetResult.Status = PromptStatus.OK) Then ' Si le point2 est correct
 
 
                             ' Begin transaction
@@ -107,15 +107,15 @@ Public Class TransformUtils1
                                     ' Clone gives a copy that is not yet in the database. The
                                     ' source is only read and stays unchanged.
                                     cln = TryCast(ent.Clone(), Entity) ' This produces a clone of the entity (a copy of the object)
-                                    Dim v03 As Vector3d = New Vector3d(point11.GetVectorTo(point22).ToArray()) ' translation
-                                    Dim mov As Matrix3d = Matrix3d.Displacement(v03) ' regenerate a matrix for the displacement starting by the vector displacement computed before
+                                    Dim displacement As Vector3d = basePoint.GetVectorTo(targetPoint) ' translation
+                                    Dim mov As Matrix3d = Matrix3d.Displacement(displacement) ' regenerate a matrix for the displacement starting by the vector displacement computed before
                                     ' Degrees are converted to radians, so 90 gives PI/2.
-                                    Dim rot As Matrix3d = Matrix3d.Rotation(bi * Math.PI / 180.0, pzvector, point22) ' rotation matrix 
+                                    Dim rot As Matrix3d = Matrix3d.Rotation(corAngle * Math.PI / 180.0, pzvector, targetPoint) ' rotation matrix 
                                     ' Transform the cloned entity            
                                     cln.TransformBy(mov) 'translation
                                     ' Order matters here. The move first brings the base point
-                                    ' onto point22, and the rotation about point22 then turns the
-                                    ' copy around its new base. With point11 at 0,0,0, point22 at
+                                    ' onto targetPoint, and the rotation about targetPoint then turns the
+                                    ' copy around its new base. With basePoint at 0,0,0, targetPoint at
                                     ' 10,0,0 and 90 degrees, a vertex at 1,0,0 moves to 11,0,0 and
                                     ' then turns to 10,1,0.
                                     cln.TransformBy(rot) ' rotation
@@ -155,7 +155,7 @@ Public Class TransformUtils1
     ''' <summary>
     ''' Angle in degrees last used by PXC_MOR, kept apart from the PXC_COR default.
     ''' </summary>
-    Private Shared bj0 As Double
+    Private Shared morAngle As Double
 
     <CommandMethod("PXC_MOR")> _
     Public Sub MOR()
@@ -189,23 +189,23 @@ Public Class TransformUtils1
                 Dim p1 As PromptPointOptions = New PromptPointOptions(" ")
                 p1.AllowNone = False
                 p1.Message = RM.TUMO042
-                Dim result1 As PromptPointResult = edtCurent.GetPoint(p1)
-                Dim point11 As Point3d = result1.Value.TransformBy(matCrnt) ' conversion de coordonnees
+                Dim baseResult As PromptPointResult = edtCurent.GetPoint(p1)
+                Dim basePoint As Point3d = baseResult.Value.TransformBy(matCrnt) ' conversion de coordonnees
 
                 Dim p2 As PromptPointOptions = New PromptPointOptions(" ")
                 p2.AllowNone = False
                 p2.Message = RM.TUCO043
-                Dim result2 As PromptPointResult = edtCurent.GetPoint(p2)
-                Dim point22 As Point3d = result2.Value.TransformBy(matCrnt)
+                Dim targetResult As PromptPointResult = edtCurent.GetPoint(p2)
+                Dim targetPoint As Point3d = targetResult.Value.TransformBy(matCrnt)
 
                 ' Get the rotation angle
                 Dim peti As PromptDistanceOptions = New PromptDistanceOptions(RM.TUMO044)
                 peti.AllowNone = False
                 peti.AllowZero = False
-                peti.DefaultValue = bj0
+                peti.DefaultValue = morAngle
 
                 Dim pval = edtCurent.GetDistance(peti)
-                bj0 = pval.Value
+                morAngle = pval.Value
 
                 If (pval.Status = PromptStatus.Error) Then
                     edtCurent.WriteMessage(RM.TUMO045)
@@ -216,8 +216,8 @@ Public Class TransformUtils1
 
 
                 If (selsRes.Status = PromptStatus.OK) Then
-                    If (result1.Status = 5100) Then ' Si le point1 est correct
-                        If (result2.Status = 5100) Then ' Si le point2 est correct
+                    If (baseResult.Status = PromptStatus.OK) Then ' Si le point1 est correct
+                        If (targetResult.Status = PromptStatus.OK) Then ' Si le point2 est correct
 
 
                             ' Begin transaction
@@ -235,12 +235,12 @@ Public Class TransformUtils1
                                     ' dtrans. ForWrite is needed because the originals are changed
                                     ' in place.
                                     ent = tranx.GetObject(id, OpenMode.ForWrite)
-                                    Dim v03 As Vector3d = New Vector3d(point11.GetVectorTo(point22).ToArray()) ' translation vector
-                                    Dim mov As Matrix3d = Matrix3d.Displacement(v03)
-                                    Dim rot As Matrix3d = Matrix3d.Rotation(bj0 * Math.PI / 180.0, pzvector, point22) ' rotation matrix
+                                    Dim displacement As Vector3d = basePoint.GetVectorTo(targetPoint) ' translation vector
+                                    Dim mov As Matrix3d = Matrix3d.Displacement(displacement)
+                                    Dim rot As Matrix3d = Matrix3d.Rotation(morAngle * Math.PI / 180.0, pzvector, targetPoint) ' rotation matrix
                                     ent.TransformBy(mov) 'translation
                                     ' Same move-then-rotate order as PXC_COR: the base point lands
-                                    ' on point22 and the rotation turns the objects around it.
+                                    ' on targetPoint and the rotation turns the objects around it.
                                     ent.TransformBy(rot) ' rotation
                                 Next
                             Finally
