@@ -17,12 +17,12 @@ Public Class T2
     ''' Last distance entered in PXC_X2. It is shared, so it stays as the prompt default for later
     ''' runs in the same session, and it starts at 0.
     ''' </summary>
-    Private Shared fdd As Double
+    Private Shared x2Distance As Double
     ''' <summary>
-    ''' Last distance entered in PXC_X1, kept the same way as fdd but separately, so the two
+    ''' Last distance entered in PXC_X1, kept the same way as x2Distance but separately, so the two
     ''' commands remember different values.
     ''' </summary>
-    Private Shared fde As Double
+    Private Shared x1Distance As Double
 
     <CommandMethod("PXC_SLE")>
     Public Sub SLE()
@@ -281,7 +281,7 @@ Public Class T2
             Dim pdo As New PromptDistanceOptions(Msg.dcj)
             pdo.AllowNone = False
             pdo.AllowZero = False
-            pdo.DefaultValue = fdd
+            pdo.DefaultValue = x2Distance
             Dim pdr As PromptDoubleResult
             Do
                 pdr = ed.GetDistance(pdo)
@@ -300,7 +300,7 @@ Public Class T2
 
             ' The value is stored only after a valid entry, so cancelling keeps the previous
             ' default.
-            fdd = pdr.Value
+            x2Distance = pdr.Value
             Dim tvs(0) As TypedValue
             ' The filter limits the selection by entity type name, and the cast to Line below
             ' relies on it.
@@ -315,26 +315,26 @@ Public Class T2
             Dim psr As PromptSelectionResult = ed.GetSelection(pso, sf)
 
             If psr.Status = PromptStatus.OK Then
-                Dim db As TransactionManager = ACAD.DocumentManager.MdiActiveDocument.Database.TransactionManager
-                Dim tr As Transaction = db.StartTransaction
+                Dim tm As TransactionManager = ACAD.DocumentManager.MdiActiveDocument.Database.TransactionManager
+                Dim tr As Transaction = tm.StartTransaction
                 Try
                     Dim ids() As ObjectId = psr.Value.GetObjectIds()
                     Dim ent As Line
                     For Each id As ObjectId In ids
-                        ent = db.GetObject(id, OpenMode.ForWrite)
+                        ent = tm.GetObject(id, OpenMode.ForWrite)
                         Dim ps As Geometry.Point3d = ent.StartPoint
                         Dim pe As Geometry.Point3d = ent.EndPoint
                         Dim ls As New Geometry.LineSegment3d(ps, pe)
-                        ' Parameter 0 is the start and 1 the end, so -fdd / length lies fdd beyond
-                        ' the start. Example: length 10 and fdd 2 give -0.2, a point 2 units
+                        ' Parameter 0 is the start and 1 the end, so -x2Distance / length lies x2Distance beyond
+                        ' the start. Example: length 10 and x2Distance 2 give -0.2, a point 2 units
                         ' before the start.
-                        Dim pus As Geometry.Point3d = ls.EvaluatePoint(-fdd / ls.Length)
+                        Dim pus As Geometry.Point3d = ls.EvaluatePoint(-x2Distance / ls.Length)
                         ent.StartPoint = pus
                         ' The segment is built again, reversed from the saved original points, so
                         ' the same negative parameter extends past the end by the original
                         ' length's share.
                         ls = New Geometry.LineSegment3d(pe, ps)
-                        Dim pue As Geometry.Point3d = ls.EvaluatePoint(-fdd / ls.Length)
+                        Dim pue As Geometry.Point3d = ls.EvaluatePoint(-x2Distance / ls.Length)
                         ent.EndPoint = pue
                     Next
                     tr.Commit()
@@ -356,7 +356,7 @@ Public Class T2
             Dim pdo As New PromptDistanceOptions(Msg.ddd)
             pdo.AllowNone = False
             pdo.AllowZero = False
-            pdo.DefaultValue = fde
+            pdo.DefaultValue = x1Distance
             Dim pdr As PromptDoubleResult
             Do
                 pdr = ed.GetDistance(pdo)
@@ -375,7 +375,7 @@ Public Class T2
 
             ' The distance is stored before lines are picked, so it stays as the default even if
             ' the pick is cancelled.
-            fde = pdr.Value
+            x1Distance = pdr.Value
             Dim pec As New PromptEntityOptions(Msg.ddp)
             pec.SetRejectMessage(Msg.ddr)
             pec.AddAllowedClass(GetType(Line), True)
@@ -408,12 +408,12 @@ Public Class T2
                         If ds < de Then
                             ls = New Geometry.LineSegment3d(ps, pe)
                             ' This works the same way as PXC_X2, for one end only. For example,
-                            ' length 8 and fde 4 give -0.5, which is 4 units past the chosen end.
-                            pu = ls.EvaluatePoint(-fde / ls.Length)
+                            ' length 8 and x1Distance 4 give -0.5, which is 4 units past the chosen end.
+                            pu = ls.EvaluatePoint(-x1Distance / ls.Length)
                             ln.StartPoint = pu
                         Else
                             ls = New Geometry.LineSegment3d(pe, ps)
-                            pu = ls.EvaluatePoint(-fde / ls.Length)
+                            pu = ls.EvaluatePoint(-x1Distance / ls.Length)
                             ln.EndPoint = pu
                         End If
                         ' Each pick is committed on its own, so earlier picks remain if a later
@@ -494,8 +494,8 @@ Public Class T2
             ed.WriteMessage(Msg.dex + pnt.ToString)
             ' The snapped point is in UCS and converted to WCS here. Both are printed so they can
             ' be compared.
-            Dim p2 As Point3d = pnt.UcsToWcs(db)
-            ed.WriteMessage(Msg.dez + p2.ToString)
+            Dim wcsPnt As Point3d = pnt.UcsToWcs(db)
+            ed.WriteMessage(Msg.dez + wcsPnt.ToString)
             Dim id1 As ObjectId = per.ObjectId
             ed.WriteMessage(Msg.dfb + per.ObjectId.ToString)
             ' The entity stays open in this transaction until the listing ends.
