@@ -143,15 +143,13 @@ Public Class T2
                 pec.SetRejectMessage(Msg.dbb)
                 pec.AddAllowedClass(GetType(Line), True)
                 pec.AllowNone = True
-                per = Nothing
                 per = ed.GetEntity(pec)
             Loop While per.Status = PromptStatus.None And per.Status <> PromptStatus.Cancel
             Dim pecj As New PromptEntityOptions(Msg.dbd)
             pecj.SetRejectMessage(Msg.dbf)
             pecj.AddAllowedClass(GetType(Line), True)
             pecj.AllowNone = True
-            Dim perj As PromptEntityResult = Nothing
-            perj = ed.GetEntity(pecj)
+            Dim perj As PromptEntityResult = ed.GetEntity(pecj)
             If per.Status = PromptStatus.OK And perj.Status = PromptStatus.OK Then
                 Using tr As Transaction = ed.Document.TransactionManager().StartTransaction()
                     Dim ln1 As Line = tr.GetObject(per.ObjectId, OpenMode.ForWrite)
@@ -210,8 +208,7 @@ Public Class T2
             Dim pec As New PromptEntityOptions(Msg.dbn)
             pec.SetRejectMessage(Msg.dbp)
             pec.AddAllowedClass(GetType(Line), True)
-            Dim per As PromptEntityResult = Nothing
-            per = ed.GetEntity(pec)
+            Dim per As PromptEntityResult = ed.GetEntity(pec)
 
             If per.Status = PromptStatus.OK Then
                 ' The snapped pick point chooses which end moves: the nearer one.
@@ -496,7 +493,6 @@ Public Class T2
             ' be compared.
             Dim wcsPnt As Point3d = pnt.UcsToWcs(db)
             ed.WriteMessage(Msg.dez + wcsPnt.ToString)
-            Dim id1 As ObjectId = per.ObjectId
             ed.WriteMessage(Msg.dfb + per.ObjectId.ToString)
             ' The entity stays open in this transaction until the listing ends.
             Using tr As Transaction = ACAD.DocumentManager.MdiActiveDocument.TransactionManager.StartTransaction
