@@ -9,8 +9,6 @@ Imports Autodesk.AutoCAD.ApplicationServices
 
 Public Module CustF
 
-    Private Const ezs As Double = 3.1415926535897931
-
     ''' <summary>
     ''' The angle is in radians and Z is kept from the base point.
     ''' </summary>
@@ -109,12 +107,12 @@ Public Module CustF
     '==================================================================================================
     ' 下面是网上发布的角度计算方法，此方法能综合考虑角度起点和方向。
     '==================================================================================================
-    Private Function ezt(ByVal e As Double, ByVal s As Double) As Double
+    Private Function AngleDifference(ByVal e As Double, ByVal s As Double) As Double
         Dim x As Double
-        If e > s + ezs Then
-            x = s + ezs + ezs - e
-        ElseIf s > e + ezs Then
-            x = s - e - ezs - ezs
+        If e > s + Math.PI Then
+            x = s + Math.PI + Math.PI - e
+        ElseIf s > e + Math.PI Then
+            x = s - e - Math.PI - Math.PI
         Else
             x = s - e
         End If
