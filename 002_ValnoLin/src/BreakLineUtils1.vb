@@ -44,13 +44,13 @@ Public Class BreakLineUtils1
                     secondPointoption.Message = My.Resources.mgspickfirstpoint
                     ' DirectCast does no conversion, so this needs the value boxed as a Short.
                     ' The user's setting is saved here so every exit path can put it back.
-                    Dim Ocmode As Integer = DirectCast(Application.GetSystemVariable(My.Resources.OSMODE), Short)
+                    Dim savedOsmode As Integer = DirectCast(Application.GetSystemVariable(My.Resources.OSMODE), Short)
                     ' A fixed snap mode is used only while the point is picked.
                     Call Application.SetSystemVariable(My.Resources.OSMODE, 32)
                     Dim secondPointInput As PromptPointResult = cadLocal.GetPoint(secondPointoption)
                     If secondPointInput.Status = PromptStatus.Cancel Then
                         cadLocal.WriteMessage(My.Resources.MSGbreakoperationcancelled)
-                        Call Application.SetSystemVariable(My.Resources.OSMODE, Ocmode)
+                        Call Application.SetSystemVariable(My.Resources.OSMODE, savedOsmode)
                         Exit Sub
                     ElseIf secondPointInput.Status = PromptStatus.OK Then
                         Dim secondPoint As Point3d = secondPointInput.Value
@@ -82,14 +82,14 @@ Public Class BreakLineUtils1
                             ' The user's snap setting is put back and Commit runs even when the
                             ' break throws, before the exception reaches the outer Catch.
                             Call _
-                                Application.SetSystemVariable(My.Resources.OSMODE, Ocmode)
+                                Application.SetSystemVariable(My.Resources.OSMODE, savedOsmode)
                             trans.Commit()
                             trans.Dispose()
                         End Try
                     Else
                         ' Enter at the point prompt restores the setting, and the loop then
                         ' asks for another entity.
-                        Call Application.SetSystemVariable(My.Resources.OSMODE, Ocmode)
+                        Call Application.SetSystemVariable(My.Resources.OSMODE, savedOsmode)
                     End If
                 End If
             Loop While breakResult.Status = PromptStatus.OK
