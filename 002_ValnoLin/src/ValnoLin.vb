@@ -20,7 +20,7 @@ Public Class MakeSelectionSet
     ''' Holds the last keyword chosen. Being Shared, it lasts between runs of the command while the
     ''' assembly stays loaded, and it becomes the default of the next prompt.
     ''' </summary>
-    Private Shared first As String
+    Private Shared lastKeyword As String
 
     <CommandMethod("PXC_MSS")> _
     Public Sub MSS()
@@ -30,51 +30,51 @@ Public Class MakeSelectionSet
 
             ' Only the first run takes the default from resources. Later runs offer the previous
             ' answer.
-            If first Is Nothing Then
-                first = My.Resources.selByCLRorLayr
+            If lastKeyword Is Nothing Then
+                lastKeyword = My.Resources.selByCLRorLayr
             End If
 
-            Dim wobbleOpts As New PromptKeywordOptions("")
+            Dim keywordOpts As New PromptKeywordOptions("")
             ' With AllowNone False, an empty answer is not returned as PromptStatus.None.
-            wobbleOpts.AllowNone = False
-            wobbleOpts.Keywords.Add(My.Resources.selByLayer)
-            wobbleOpts.Keywords.Add(My.Resources.selByCLR)
-            wobbleOpts.AppendKeywordsToMessage = True
-            wobbleOpts.Keywords.Default = first
-            wobbleOpts.Message = My.Resources.whatToSel
-            Dim wobbleRes As PromptResult = _
-                ed.GetKeywords(wobbleOpts)
+            keywordOpts.AllowNone = False
+            keywordOpts.Keywords.Add(My.Resources.selByLayer)
+            keywordOpts.Keywords.Add(My.Resources.selByCLR)
+            keywordOpts.AppendKeywordsToMessage = True
+            keywordOpts.Keywords.Default = lastKeyword
+            keywordOpts.Message = My.Resources.whatToSel
+            Dim keywordRes As PromptResult = _
+                ed.GetKeywords(keywordOpts)
 
             ' Statuses other than OK, Cancel and Error end the command without a message.
-            If wobbleRes.Status = PromptStatus.OK Then
+            If keywordRes.Status = PromptStatus.OK Then
                 ' The choice is stored before dispatching, so it is remembered even when its
                 ' branch exits early.
-                first = wobbleRes.StringResult
+                lastKeyword = keywordRes.StringResult
 
                 ' Cases are compared as text against resource values at run time. If two resources
                 ' hold the same text, only the first matching case runs.
-                Select Case wobbleRes.StringResult
+                Select Case keywordRes.StringResult
                     Case My.Resources.selByLayer
-                        SelectObjects(first)
+                        SelectObjects(lastKeyword)
                     Case My.Resources.selByCLRorLayr
-                        SelectObjects(first)
+                        SelectObjects(lastKeyword)
                     Case "Закрыть"
-                        SelectObjects(first)
-                        ed.WriteMessage(My.Resources.property1 & wobbleRes.StringResult & My.Resources.property2)
+                        SelectObjects(lastKeyword)
+                        ed.WriteMessage(My.Resources.property1 & keywordRes.StringResult & My.Resources.property2)
 
                     ' This keyword only prints a message. No selection is started for it.
                     Case My.Resources.selByCLR
-                        ed.WriteMessage(My.Resources.property3 & wobbleRes.StringResult & My.Resources.property4)
+                        ed.WriteMessage(My.Resources.property3 & keywordRes.StringResult & My.Resources.property4)
                     Case My.Resources.exitNode
                         Exit Sub
                     Case Else
                         ed.WriteMessage(My.Resources.smthgWrong)
                 End Select
 
-            ElseIf wobbleRes.Status = PromptStatus.Cancel Then
+            ElseIf keywordRes.Status = PromptStatus.Cancel Then
                 ed.WriteMessage(My.Resources.okayWeLeave)
                 Exit Sub
-            ElseIf wobbleRes.Status = PromptStatus.Error Then
+            ElseIf keywordRes.Status = PromptStatus.Error Then
                 ed.WriteMessage(My.Resources.okayWeLeave)
                 Exit Sub
             End If
