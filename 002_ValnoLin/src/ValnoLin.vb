@@ -230,8 +230,8 @@ Public Class MakeSelectionSet
     Public Shared Function GetColorByEnt(ByVal res As PromptSelectionResult) As String
 
         Dim ed As Editor = Application.DocumentManager.MdiActiveDocument.Editor
-        Dim red As String = Nothing
-        Dim subsredclr As String = Nothing
+        Dim colorList As String = Nothing
+        Dim layerColor As String = Nothing
         Dim counter As Integer = 0
 
         Dim tm As Autodesk.AutoCAD.DatabaseServices.TransactionManager = _
@@ -252,16 +252,16 @@ Public Class MakeSelectionSet
 
                     ' A ByLayer entity reports index 256, so the colour it shows is read from its
                     ' layer record.
-                    subsredclr = ColorIndexToStr(GetColorIndexByLayerName(obEnt.Layer), False)
+                    layerColor = ColorIndexToStr(GetColorIndexByLayerName(obEnt.Layer), False)
 
-                    If red Is Nothing Then
-                        red = subsredclr
+                    If colorList Is Nothing Then
+                        colorList = layerColor
                     Else
-                        If red.Length > 0 Then
+                        If colorList.Length > 0 Then
                             If counter >= 1 Then
-                                If Not red.Split(","c).Contains(subsredclr) Then
+                                If Not colorList.Split(","c).Contains(layerColor) Then
 
-                                    red = red & "," & subsredclr
+                                    colorList = colorList & "," & layerColor
 
                                 End If
                             End If
@@ -270,14 +270,14 @@ Public Class MakeSelectionSet
 
                     If obEnt.Color.IsByBlock = True Then
                         ed.WriteMessage(My.Resources.byBlock)
-                        If red Is Nothing Then
-                            red = subsredclr
+                        If colorList Is Nothing Then
+                            colorList = layerColor
                         Else
-                            If red.Length > 0 Then
+                            If colorList.Length > 0 Then
                                 If counter >= 1 Then
-                                    If Not red.Split(","c).Contains(subsredclr) Then
+                                    If Not colorList.Split(","c).Contains(layerColor) Then
 
-                                        red = red & "," & subsredclr
+                                        colorList = colorList & "," & layerColor
 
                                     End If
                                 End If
@@ -289,16 +289,16 @@ Public Class MakeSelectionSet
 
                     If obEnt.Color.IsByAci Then
                         ed.WriteMessage(My.Resources.byAci)
-                        subsredclr = ColorIndexToStr(GetColorIndexByLayerName(obEnt.Layer), False)
+                        layerColor = ColorIndexToStr(GetColorIndexByLayerName(obEnt.Layer), False)
 
-                        If red Is Nothing Then
-                            red = subsredclr
+                        If colorList Is Nothing Then
+                            colorList = layerColor
                         Else
-                            If red.Length > 0 Then
+                            If colorList.Length > 0 Then
                                 If counter >= 1 Then
-                                    If Not red.Split(","c).Contains(subsredclr) Then
+                                    If Not colorList.Split(","c).Contains(layerColor) Then
 
-                                        red = red & "," & subsredclr
+                                        colorList = colorList & "," & layerColor
 
                                     End If
                                 End If
@@ -309,7 +309,7 @@ Public Class MakeSelectionSet
 
                     If obEnt.Color.IsByColor = True Then
                         ed.WriteMessage(My.Resources.byColor)
-                        Return red
+                        Return colorList
                     End If
 
                 End If
@@ -318,7 +318,7 @@ Public Class MakeSelectionSet
                 ' Later objects are not read.
                 If obEnt.Color.IsByPen = True Then
                     ed.WriteMessage(My.Resources.byPen)
-                    Return red
+                    Return colorList
 
                 End If
 
@@ -326,7 +326,7 @@ Public Class MakeSelectionSet
             Next
 
         End Using
-        Return red
+        Return colorList
 
     End Function
 
