@@ -52,29 +52,29 @@ Public Class TransformUtils1
 
 
             If (selsRes.Status = PromptStatus.OK) AndAlso selsRes IsNot Nothing Then
-                Dim p1 As PromptPointOptions = New PromptPointOptions(" ")
-                p1.AllowNone = False
-                p1.Message = RM.TUCO042
+                Dim basePointOpt As PromptPointOptions = New PromptPointOptions(" ")
+                basePointOpt.AllowNone = False
+                basePointOpt.Message = RM.TUCO042
 
-                Dim baseResult As PromptPointResult = edtCurent.GetPoint(p1)
+                Dim baseResult As PromptPointResult = edtCurent.GetPoint(basePointOpt)
                 ' Picked points come back in UCS. The UCS matrix brings them to world coordinates,
                 ' where entities are transformed.
                 Dim basePoint As Point3d = baseResult.Value.TransformBy(matCrnt) ' conversion de coordonnees
 
-                Dim p2 As PromptPointOptions = New PromptPointOptions(" ")
-                p2.AllowNone = False
-                p2.Message = RM.TUCO043
-                Dim targetResult As PromptPointResult = edtCurent.GetPoint(p2)
+                Dim targetPointOpt As PromptPointOptions = New PromptPointOptions(" ")
+                targetPointOpt.AllowNone = False
+                targetPointOpt.Message = RM.TUCO043
+                Dim targetResult As PromptPointResult = edtCurent.GetPoint(targetPointOpt)
                 Dim targetPoint As Point3d = targetResult.Value.TransformBy(matCrnt)
 
                 ' Get the rotation angle
-                Dim peti As PromptDistanceOptions = New PromptDistanceOptions(RM.TUCO045)
-                peti.AllowNone = False
-                peti.AllowZero = False
+                Dim angleOpt As PromptDistanceOptions = New PromptDistanceOptions(RM.TUCO045)
+                angleOpt.AllowNone = False
+                angleOpt.AllowZero = False
                 ' The angle is read as a distance, in degrees, and zero is refused.
-                peti.DefaultValue = corAngle
+                angleOpt.DefaultValue = corAngle
 
-                Dim pval = edtCurent.GetDistance(peti)
+                Dim pval = edtCurent.GetDistance(angleOpt)
                 corAngle = pval.Value
 
                 If (pval.Status = PromptStatus.Error) Then
@@ -186,25 +186,25 @@ Public Class TransformUtils1
             End If
 
             If (selsRes.Status = PromptStatus.OK) AndAlso selsRes IsNot Nothing Then
-                Dim p1 As PromptPointOptions = New PromptPointOptions(" ")
-                p1.AllowNone = False
-                p1.Message = RM.TUMO042
-                Dim baseResult As PromptPointResult = edtCurent.GetPoint(p1)
+                Dim basePointOpt As PromptPointOptions = New PromptPointOptions(" ")
+                basePointOpt.AllowNone = False
+                basePointOpt.Message = RM.TUMO042
+                Dim baseResult As PromptPointResult = edtCurent.GetPoint(basePointOpt)
                 Dim basePoint As Point3d = baseResult.Value.TransformBy(matCrnt) ' conversion de coordonnees
 
-                Dim p2 As PromptPointOptions = New PromptPointOptions(" ")
-                p2.AllowNone = False
-                p2.Message = RM.TUCO043
-                Dim targetResult As PromptPointResult = edtCurent.GetPoint(p2)
+                Dim targetPointOpt As PromptPointOptions = New PromptPointOptions(" ")
+                targetPointOpt.AllowNone = False
+                targetPointOpt.Message = RM.TUCO043
+                Dim targetResult As PromptPointResult = edtCurent.GetPoint(targetPointOpt)
                 Dim targetPoint As Point3d = targetResult.Value.TransformBy(matCrnt)
 
                 ' Get the rotation angle
-                Dim peti As PromptDistanceOptions = New PromptDistanceOptions(RM.TUMO044)
-                peti.AllowNone = False
-                peti.AllowZero = False
-                peti.DefaultValue = morAngle
+                Dim angleOpt As PromptDistanceOptions = New PromptDistanceOptions(RM.TUMO044)
+                angleOpt.AllowNone = False
+                angleOpt.AllowZero = False
+                angleOpt.DefaultValue = morAngle
 
-                Dim pval = edtCurent.GetDistance(peti)
+                Dim pval = edtCurent.GetDistance(angleOpt)
                 morAngle = pval.Value
 
                 If (pval.Status = PromptStatus.Error) Then
