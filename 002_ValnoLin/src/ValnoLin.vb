@@ -492,7 +492,6 @@ Public Class color
         Dim db As Database = doc.Database
 
         Dim red As String = Nothing
-        Dim subsredclr As String = Nothing
         Dim counter As Integer = 0
 
         Dim tm As Autodesk.AutoCAD.DatabaseServices.TransactionManager = doc.TransactionManager
