@@ -536,8 +536,8 @@ Public Class color
 
                     Dim clr As System.Drawing.Color = New System.Drawing.Color
                     clr = obEnt.Color.ColorValue
-                    Dim ent_esl As System.Drawing.Color = System.Drawing.Color.FromArgb(clr.A, obEnt.Color.ColorValue.R, obEnt.Color.ColorValue.G, obEnt.Color.ColorValue.B)
-                    ed.WriteMessage(String.Concat(My.Resources.dataTyp, ent_esl, My.Resources.sysDrawClr))
+                    Dim argbColor As System.Drawing.Color = System.Drawing.Color.FromArgb(clr.A, obEnt.Color.ColorValue.R, obEnt.Color.ColorValue.G, obEnt.Color.ColorValue.B)
+                    ed.WriteMessage(String.Concat(My.Resources.dataTyp, argbColor, My.Resources.sysDrawClr))
 
                     Dim clrECfromSD As Integer = EntityColor.LookUpRgb(obEnt.Color.ColorIndex)
                     ed.WriteMessage(My.Resources.net_dataTyp & clrECfromSD & My.Resources.net_sysDrawClr)
@@ -558,8 +558,8 @@ Public Class color
                     ed.WriteMessage(My.Resources.clrIsSpecAsArgb)
                     Dim clr As System.Drawing.Color = New System.Drawing.Color
                     clr = obEnt.Color.ColorValue
-                    Dim ent_esl As System.Drawing.Color = System.Drawing.Color.FromArgb(clr.A, obEnt.Color.ColorValue.R, obEnt.Color.ColorValue.G, obEnt.Color.ColorValue.B)
-                    ed.WriteMessage(String.Concat(My.Resources.dataTypComplexclr, ent_esl, My.Resources.sysDrawClr))
+                    Dim argbColor As System.Drawing.Color = System.Drawing.Color.FromArgb(clr.A, obEnt.Color.ColorValue.R, obEnt.Color.ColorValue.G, obEnt.Color.ColorValue.B)
+                    ed.WriteMessage(String.Concat(My.Resources.dataTypComplexclr, argbColor, My.Resources.sysDrawClr))
 
                     Dim clrECfromSD As Integer = EntityColor.LookUpRgb(obEnt.Color.ColorIndex)
                     ed.WriteMessage(My.Resources.clrInADCITable & clrECfromSD & My.Resources.dRG)
