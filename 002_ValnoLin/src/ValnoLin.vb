@@ -460,7 +460,6 @@ Public Class color
 
         Dim doc As Document = Autodesk.AutoCAD.ApplicationServices.Application.DocumentManager.MdiActiveDocument
         Dim ed As Editor = doc.Editor
-        Dim db As Database = doc.Database
 
 
         Dim pso As New PromptSelectionOptions()
@@ -489,7 +488,6 @@ Public Class color
 
         Dim doc As Document = Autodesk.AutoCAD.ApplicationServices.Application.DocumentManager.MdiActiveDocument
         Dim ed As Editor = doc.Editor
-        Dim db As Database = doc.Database
 
         Dim red As String = Nothing
         Dim counter As Integer = 0
