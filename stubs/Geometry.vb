@@ -43,14 +43,6 @@ Namespace Autodesk.AutoCAD.Geometry
             Return m.Apply(X, Y, Z, 0).AsVector()
         End Function
 
-        Public Sub New(ByVal xyz As Double())
-            Me.New(xyz(0), xyz(1), xyz(2))
-        End Sub
-
-        Public Function ToArray() As Double()
-            Return {X, Y, Z}
-        End Function
-
         Public Shared Operator +(ByVal a As Vector3d, ByVal b As Vector3d) As Vector3d
             Return New Vector3d(a.X + b.X, a.Y + b.Y, a.Z + b.Z)
         End Operator
