@@ -41,6 +41,8 @@ EndCode:
     End Function
 
     Public Shared Sub Message(ByVal ex As Exception)
+        Dim document As Document = Autodesk.AutoCAD.ApplicationServices.Application.DocumentManager.MdiActiveDocument
+        Dim editor As Editor = document.Editor
         ' Anything thrown while filtering or showing is swallowed, so reporting an error never
         ' raises another.
         Try
