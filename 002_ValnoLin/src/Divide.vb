@@ -45,16 +45,16 @@ Public Class Divide
                     Application.DocumentManager.MdiActiveDocument.Editor
 
             'Gets values as whole numbers from the current system variables:
-            Dim auvar_deg As Short = DirectCast(Application.GetSystemVariable(sysDIMAUNIT), Short)
-            Dim auvar_dim As Double = DirectCast(Application.GetSystemVariable(sysDIMUNIT), Double)
+            Dim pointStyle As Short = DirectCast(Application.GetSystemVariable(sysPDMODE), Short)
+            Dim pointSize As Double = DirectCast(Application.GetSystemVariable(sysPDSIZE), Double)
 
             ' These system variable changes stay in effect after the command ends.
-            If auvar_deg = 0 Then                                   'If result is 0, then...
-                Application.SetSystemVariable(sysUNITMODE, 3)       'reset system variable to centesimal
+            If pointStyle = 0 Then                                  'If result is 0, then...
+                Application.SetSystemVariable(sysPDMODE, 3)         'reset system variable to centesimal
             End If
 
-            If auvar_dim = 0 Then                                   'If result is 0, then...
-                Application.SetSystemVariable(sysUNITS, -2.0)       'reset system variable
+            If pointSize = 0 Then                                   'If result is 0, then...
+                Application.SetSystemVariable(sysPDSIZE, -2.0)      'reset system variable
             End If
 
             'Current default value to C_DIVIDE:
@@ -684,8 +684,8 @@ Public Class Divide
                         Dim enta As Autodesk.AutoCAD.DatabaseServices.Entity = acTrans.GetObject(objID, OpenMode.ForRead)
                         ' The variable is set to 0 while the command runs and given back its
                         ' earlier value afterwards, also when the command fails.
-                        Dim measurement As Object = Application.GetSystemVariable(sysMEASUREMENT)
-                        Application.SetSystemVariable(sysMEASUREMENT, 0)
+                        Dim savedCmdEcho As Object = Application.GetSystemVariable(sysCMDECHO)
+                        Application.SetSystemVariable(sysCMDECHO, 0)
                         Try
 
                             Dim tv As ResultBuffer = New ResultBuffer() 'Create temporary result buffer
@@ -700,7 +700,7 @@ Public Class Divide
                             acedCmd(tv.UnmanagedObject) 'Run the command based on the contents of the result buffer
                             tv.Dispose() 'Dispose of the object
                         Finally
-                            Application.SetSystemVariable(sysMEASUREMENT, measurement)
+                            Application.SetSystemVariable(sysCMDECHO, savedCmdEcho)
                         End Try
 
                     End If

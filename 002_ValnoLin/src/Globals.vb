@@ -70,14 +70,12 @@ Public Module Globals
     ' ---- PXC_DI (Divide) ----
 
     ' System variables. The point display mode and size are set when they are 0, so the points show.
-    Public Const sysDIMAUNIT As String = "PDMODE"
-    Public Const sysUNITMODE As String = "PDMODE"
-    Public Const sysDIMUNIT As String = "PDSIZE"
-    Public Const sysUNITS As String = "PDSIZE"
+    Public Const sysPDMODE As String = "PDMODE"
+    Public Const sysPDSIZE As String = "PDSIZE"
     ' Decimal places of the rounding.
     Public Const sysLUPREC As String = "LUPREC"
     ' Command echo: 0 while DIVIDE runs through acedCmd, its earlier value afterwards.
-    Public Const sysMEASUREMENT As String = "CMDECHO"
+    Public Const sysCMDECHO As String = "CMDECHO"
 
     ' Host commands: UCS gets "w" before the point run and "p" after it; DIVIDE gets the object and the count.
     Public Const _repeat_cmd As String = "_.UCS"
