@@ -84,7 +84,7 @@ Public Class Divide
                 divideBy = pkr.StringResult
 
                 If divideBy = __points Then
-                    CommandLine.Command(_repeat_cmd, "w")
+                    CommandLine.Command(_ucs_cmd, "w")
                     divideMode = p_di_point
 
                     'Call the method to allow the user to selecte the points and valid integer:
@@ -111,7 +111,7 @@ Public Class Divide
                 ' After a finished or interrupted point run, the command is issued again with the
                 ' "p" keyword.
                 If divideMode = p_di_point Then
-                    CommandLine.Command(_repeat_cmd, "p")
+                    CommandLine.Command(_ucs_cmd, "p")
                 End If
 
             ElseIf (pkr.Status = PromptStatus.Cancel) Then
@@ -171,15 +171,15 @@ Public Class Divide
                 If pr.Status = PromptStatus.Cancel Then
 
                     ed.WriteMessage(_cancel_PXC_DI)
-                    ' Every exit from the point path issues _repeat_cmd with "p", as DI does after
+                    ' Every exit from the point path issues _ucs_cmd with "p", as DI does after
                     ' a point run.
-                    CommandLine.Command(_repeat_cmd, "p")                               'Sends 'Point' keyword back to 'Divide' method.
+                    CommandLine.Command(_ucs_cmd, "p")                                  'Sends 'Point' keyword back to 'Divide' method.
                     Exit Sub
 
                 ElseIf pr.Status = PromptStatus.Error Then
 
                     ed.WriteMessage(_invalid_PXC_DI)
-                    CommandLine.Command(_repeat_cmd, "p")                               'Sends 'Point' keyword back to 'Divide' method.
+                    CommandLine.Command(_ucs_cmd, "p")                                  'Sends 'Point' keyword back to 'Divide' method.
                     Exit Sub
 
                 End If
@@ -204,13 +204,13 @@ Public Class Divide
                 If pr2.Status = PromptStatus.Cancel Then
 
                     ed.WriteMessage(_cancel_PXC_DI)
-                    CommandLine.Command(_repeat_cmd, "p")                               'Sends 'Point' keyword back to 'Divide' method.
+                    CommandLine.Command(_ucs_cmd, "p")                                  'Sends 'Point' keyword back to 'Divide' method.
                     Exit Sub
 
                 ElseIf pr2.Status = PromptStatus.Error Then
 
                     ed.WriteMessage(_invalid_PXC_DI)
-                    CommandLine.Command(_repeat_cmd, "p")                               'Sends 'Point' keyword back to 'Divide' method.
+                    CommandLine.Command(_ucs_cmd, "p")                                  'Sends 'Point' keyword back to 'Divide' method.
                     Exit Sub
 
                 End If
@@ -292,7 +292,7 @@ Public Class Divide
                     If (re.Status = PromptStatus.Cancel) Then               'If the user escapes out of the procedure...
                         ed.WriteMessage(_cancel_PXC_DIV_int_break)
                         If (divideMode = p_di_point) Then
-                            CommandLine.Command(_repeat_cmd, "p")
+                            CommandLine.Command(_ucs_cmd, "p")
                         End If
                         userBreak = True
                         Exit Sub
@@ -301,7 +301,7 @@ Public Class Divide
                     If (re.Status = PromptStatus.Error) Then               'If the prompt fails...
                         ed.WriteMessage(_cancel_PXC_DI)             'Display error message
                         If divideMode = p_di_point Then               'If the command is instigated through the point divide method...
-                            CommandLine.Command(_repeat_cmd, "p")         'Send back to the 'Divide' method, respecting the point selection
+                            CommandLine.Command(_ucs_cmd, "p")            'Send back to the 'Divide' method, respecting the point selection
                         End If
                         userBreak = True                                  'Set boolean to true to break loop
                         Exit Sub                                    'Exit subroutine
@@ -339,7 +339,7 @@ Public Class Divide
                     If (re.Status = PromptStatus.Cancel) Then               'If the user escapes out of the procedure...
                         ed.WriteMessage(_cancel_PXC_DIV_int_break)
                         If (divideMode = p_di_point) Then
-                            CommandLine.Command(_repeat_cmd, "p")
+                            CommandLine.Command(_ucs_cmd, "p")
                         End If
                         userBreak = True
                         Exit Sub
@@ -348,7 +348,7 @@ Public Class Divide
                     If (re.Status = PromptStatus.Error) Then               'If the prompt fails...
                         ed.WriteMessage(_cancel_PXC_DI)             'Display error message
                         If divideMode = p_di_point Then               'If the command is instigated through the point divide method...
-                            CommandLine.Command(_repeat_cmd, "p")         'Send back to the 'Divide' method, respecting the point selection
+                            CommandLine.Command(_ucs_cmd, "p")            'Send back to the 'Divide' method, respecting the point selection
                         End If
                         userBreak = True                                  'Set boolean to true to break loop
                         Exit Sub                                    'Exit subroutine
@@ -361,7 +361,7 @@ Public Class Divide
                 ed.WriteMessage(_cancel_PXC_DIV_int_break)                  'Display cancel message
                 userBreak = True                                                  'Set boolean to true to break loop
                 If divideMode = p_di_point Then               'If the command is instigated through the point divide method...
-                    CommandLine.Command(_repeat_cmd, "p")         'Send back to the 'Divide' method, respecting the point selection
+                    CommandLine.Command(_ucs_cmd, "p")            'Send back to the 'Divide' method, respecting the point selection
                 End If
                 Exit Sub
             Else
@@ -436,7 +436,7 @@ Public Class Divide
             If pir.Status = PromptStatus.Cancel Then                                'If the user escapes out of the Integer Selection...
                 ed.WriteMessage(_PXC_DI_cancel_integer)                                 'Display error message
                 If divideMode = p_di_point Then                       'If the command is instigated through the point divide method...
-                    CommandLine.Command(_repeat_cmd, "p")                 'Send back to the 'Divide' method, respecting the point selection
+                    CommandLine.Command(_ucs_cmd, "p")                    'Send back to the 'Divide' method, respecting the point selection
                 End If
                 userBreak = True                                               'Set boolean to true to break the loop
                 Return userBreak
@@ -445,7 +445,7 @@ Public Class Divide
             If pir.Status = PromptStatus.Error Then                               'If the prompt fails, then...
                 ed.WriteMessage(_invaild_entry_pXC_DI_integer)                       'Display error message
                 If divideMode = p_di_point Then                       'If the command is instigated through the point divide method...
-                    CommandLine.Command(_repeat_cmd, "p")                 'Send back to the 'Divide' method, respecting the point selection
+                    CommandLine.Command(_ucs_cmd, "p")                    'Send back to the 'Divide' method, respecting the point selection
                 End If
                 userBreak = True                                               'Set boolean to true to break loop
                 Return userBreak
@@ -476,7 +476,7 @@ Public Class Divide
             If pdr.Status = PromptStatus.Cancel Then                                        'If the user escapes out of the Distance Selection...
                 ed.WriteMessage(_cancel_PXC_DI_distance)                                    'Display error message
                 If divideMode = p_di_point Then                                    'If the command is instigated through the point divide method...
-                    CommandLine.Command(_repeat_cmd, "p")                          'Send back to the 'Divide' method, respecting the point selection
+                    CommandLine.Command(_ucs_cmd, "p")                             'Send back to the 'Divide' method, respecting the point selection
                 End If
                 userBreak = True                                                           'Set boolean to true to break the loop
                 Return userBreak
@@ -485,7 +485,7 @@ Public Class Divide
             If pdr.Status = PromptStatus.Error Then                                       'If the prompt fails, then...
                 ed.WriteMessage(_invalid_entry_pXC_DI_distance)                             'Display error message
                 If divideMode = p_di_point Then                                    'If the command is instigated through the point divide method...
-                    CommandLine.Command(_repeat_cmd, "p")                          'Send back to the 'Divide' method, respecting the point selection
+                    CommandLine.Command(_ucs_cmd, "p")                             'Send back to the 'Divide' method, respecting the point selection
                 End If
                 userBreak = True                                                           'Set boolean to true to break loop
                 Return userBreak
@@ -691,7 +691,7 @@ Public Class Divide
                             Dim tv As ResultBuffer = New ResultBuffer() 'Create temporary result buffer
                             ' acedCmd reads this result buffer as a command list: 5005 is a string,
                             ' 5006 an entity name and 5003 a short integer.
-                            tv.Add(New TypedValue(5005, _fontLinear)) ' Make it a point
+                            tv.Add(New TypedValue(5005, _divide_cmd)) ' Make it a point
                             tv.Add(New TypedValue(5006, objID)) 'Set point to selected entity
                             ' The last prompt's segmentCount is passed as the number of parts.
                             tv.Add(New TypedValue(5003, segmentCount)) 'Filtered value

@@ -78,8 +78,8 @@ Public Module Globals
     Public Const sysCMDECHO As String = "CMDECHO"
 
     ' Host commands: UCS gets "w" before the point run and "p" after it; DIVIDE gets the object and the count.
-    Public Const _repeat_cmd As String = "_.UCS"
-    Public Const _fontLinear As String = "_.DIVIDE"
+    Public Const _ucs_cmd As String = "_.UCS"
+    Public Const _divide_cmd As String = "_.DIVIDE"
 
     ' Mode keywords; the default is Points.
     Public Const __points As String = "Points"
