@@ -12,10 +12,10 @@ Public Module Globals
     ' Default style of the first run. Not TEXTSTYLE1, which TB swaps for TEXTSTYLE9.
     Public Const STYLE_SAVE1 As String = TEXTSTYLE2
 
-    ' Tags of the chosen style: STYLE1 draws TextBox3*, STYLE2 TextBox2*, STYLE3 TextBox1*.
-    Public Const STYLE1 As String = "STYLE_SQUARE"
-    Public Const STYLE2 As String = "STYLE_ROUNDED"
-    Public Const STYLE3 As String = "STYLE_CROSSED"
+    ' Tags of the chosen style: STYLE_SQUARE draws TextBox3*, STYLE_ROUNDED TextBox2*, STYLE_CROSSED TextBox1*.
+    Public Const STYLE_SQUARE As String = "STYLE_SQUARE"
+    Public Const STYLE_ROUNDED As String = "STYLE_ROUNDED"
+    Public Const STYLE_CROSSED As String = "STYLE_CROSSED"
 
     ' Variant keywords; their first letters differ. TEXTTYPE1 maps to no variant, so nothing is drawn for it.
     Public Const TEXTTYPE1 As String = "Blank"
@@ -28,10 +28,10 @@ Public Module Globals
     Public Const TEXTTYPE_SAVE1 As String = TEXTTYPE4
 
     ' Tags of the chosen variant.
-    Public Const TEXTTYPE21 As String = "VARIANT_LARGE"
-    Public Const TEXTTYPE31 As String = "VARIANT_NARROW"
-    Public Const TEXTTYPE41 As String = "VARIANT_STANDARD"
-    Public Const TEXTTYPE91 As String = "VARIANT_EXIT"
+    Public Const VARIANT_LARGE As String = "VARIANT_LARGE"
+    Public Const VARIANT_NARROW As String = "VARIANT_NARROW"
+    Public Const VARIANT_STANDARD As String = "VARIANT_STANDARD"
+    Public Const VARIANT_EXIT As String = "VARIANT_EXIT"
 
     ' Keywords of the first-corner prompt: pick a text to frame, or abort.
     Public Const PROMPTC1 As String = "Text"

@@ -22,14 +22,14 @@ Public Class TextBoxes
     Private Shared txtsize As Double
     Private sversion As String = StartApp.acadVersion
     ''' <summary>
-    ''' txtht × CELTSCALE is the corner radius and inset of the STYLE2 frames. TB uses twice it as
+    ''' txtht × CELTSCALE is the corner radius and inset of the STYLE_ROUNDED frames. TB uses twice it as
     ''' the least height for the TEXTTYPE2 variant.
     ''' </summary>
     Private Shared txtht As Double = 4.5
 
     ''' <summary>
     ''' Asks for a style, then a variant, then either two corners or a text to frame, and draws the
-    ''' matching frame in the current space. STYLE3 with the TEXTTYPE2 variant has no drawing
+    ''' matching frame in the current space. STYLE_CROSSED with the TEXTTYPE2 variant has no drawing
     ''' method, so nothing is drawn for it.
     ''' </summary>
     <CommandMethod("PXC_TB")> _
@@ -65,18 +65,18 @@ Public Class TextBoxes
             pKeyOpts.Keywords.Default = textstyle
             pKeyOpts.Message = STYLE_SELECT
             'Prompting User to enter Keyword
-            Dim exStatus1 As String = Nothing
+            Dim styleTag As String = Nothing
             Dim kRes As PromptResult = ed.GetKeywords(pKeyOpts)
             'If enter Option Proceed else exit
             If kRes.Status = PromptStatus.OK Then
                 textstyle = kRes.StringResult
                 Select Case textstyle
                     Case TEXTSTYLE1
-                        exStatus1 = STYLE1
+                        styleTag = STYLE_SQUARE
                     Case TEXTSTYLE2
-                        exStatus1 = STYLE2
+                        styleTag = STYLE_ROUNDED
                     Case TEXTSTYLE3
-                        exStatus1 = STYLE3
+                        styleTag = STYLE_CROSSED
                     ' TEXTSTYLE9 ends the command without drawing.
                     Case TEXTSTYLE9
                         CommandLine.Command("_-Layer", "p")
@@ -87,7 +87,7 @@ Public Class TextBoxes
                 CommandLine.Command("_-Layer", "p")
                 Exit Sub
             Else
-                ' On any status other than OK or Cancel, exStatus1 stays Nothing, no dispatch
+                ' On any status other than OK or Cancel, styleTag stays Nothing, no dispatch
                 ' below matches, and nothing is drawn.
                 ed.WriteMessage(PROMPT_ERROR & kRes.Status.ToString)
             End If
@@ -98,14 +98,14 @@ Public Class TextBoxes
             If texttype = TEXTTYPE1 Then
                 texttype = TEXTTYPE9
             End If
-            If texttype = TEXTTYPE2 And exStatus1 = STYLE1 Then
+            If texttype = TEXTTYPE2 And styleTag = STYLE_SQUARE Then
                 texttype = TEXTTYPE1
             End If
             Dim pKeyOpte As New PromptKeywordOptions("")
             pKeyOpte.AllowNone = True
 
-            ' TEXTTYPE1 is offered only for STYLE1 and STYLE2.
-            If exStatus1 = STYLE1 Or exStatus1 = STYLE2 Then
+            ' TEXTTYPE1 is offered only for STYLE_SQUARE and STYLE_ROUNDED.
+            If styleTag = STYLE_SQUARE Or styleTag = STYLE_ROUNDED Then
                 pKeyOpte.Keywords.Add(TEXTTYPE1)
             End If
             pKeyOpte.Keywords.Add(TEXTTYPE2)
@@ -115,7 +115,7 @@ Public Class TextBoxes
             pKeyOpte.Message = TEXTTYPE_SELECT
 
             'Prompting User to enter Keyword
-            Dim exStatus2 As String = Nothing
+            Dim variantTag As String = Nothing
             Dim eRes As PromptResult = ed.GetKeywords(pKeyOpte)
             'If enter Option Proceed else exit
             If eRes.Status = PromptStatus.OK Then
@@ -123,13 +123,13 @@ Public Class TextBoxes
                 ' Only TEXTTYPE2, TEXTTYPE3 and TEXTTYPE4 map to a variant that the drawing
                 ' dispatch below handles.
                 If texttype = TEXTTYPE2 Then
-                    exStatus2 = TEXTTYPE21
+                    variantTag = VARIANT_LARGE
                 End If
                 If texttype = TEXTTYPE3 Then
-                    exStatus2 = TEXTTYPE31
+                    variantTag = VARIANT_NARROW
                 End If
                 If texttype = TEXTTYPE4 Then
-                    exStatus2 = TEXTTYPE41
+                    variantTag = VARIANT_STANDARD
                 End If
                 If texttype = TEXTTYPE9 Then
                     Exit Sub
@@ -176,7 +176,7 @@ Public Class TextBoxes
                             ' txtht × CELTSCALE, so a box lower than about twice that would make
                             ' the side run backwards. For example, with CELTSCALE 1, ht1 is 9, and
                             ' text 2.5 high padded to 7.5 is refused.
-                            If yspace < ht1 And exStatus2 = TEXTTYPE21 Then
+                            If yspace < ht1 And variantTag = VARIANT_LARGE Then
                                 ed.WriteMessage("Large format is not applicable to selected text" & vbLf & _
                                 "Text is too large to fit inside the textbox. ")
                                 CommandLine.Command("_-Layer", "p")
@@ -273,51 +273,51 @@ Public Class TextBoxes
             End If
 
             'draw normal textbox
-            If exStatus2 = TEXTTYPE41 And exStatus1 = STYLE3 Then
+            If variantTag = VARIANT_STANDARD And styleTag = STYLE_CROSSED Then
                 TextBox1(p1, p2, p3, p4)
 
             End If
 
             'draw narrow from textbox
-            If exStatus2 = TEXTTYPE31 And exStatus1 = STYLE3 Then
+            If variantTag = VARIANT_NARROW And styleTag = STYLE_CROSSED Then
                 TextBox1a(p1, p2, p3, p4)
 
             End If
 
             'draw normal textbox
-            If exStatus2 = TEXTTYPE41 And exStatus1 = STYLE2 Then
+            If variantTag = VARIANT_STANDARD And styleTag = STYLE_ROUNDED Then
                 TextBox2(p1, p2, p3, p4)
 
             End If
 
             'draw narrow from textbox
-            If exStatus2 = TEXTTYPE31 And exStatus1 = STYLE2 Then
+            If variantTag = VARIANT_NARROW And styleTag = STYLE_ROUNDED Then
                 TextBox2a(p1, p2, p3, p4)
 
             End If
 
             'draw large from textbox
-            If exStatus2 = TEXTTYPE21 And exStatus1 = STYLE2 Then
+            If variantTag = VARIANT_LARGE And styleTag = STYLE_ROUNDED Then
                 TextBox2b(p1, p2, p3, p4)
 
             End If
 
-            If exStatus2 = TEXTTYPE41 And exStatus1 = STYLE1 Then
+            If variantTag = VARIANT_STANDARD And styleTag = STYLE_SQUARE Then
                 TextBox3(p1, p2, p3, p4)
 
             End If
 
-            If exStatus2 = TEXTTYPE31 And exStatus1 = STYLE1 Then
+            If variantTag = VARIANT_NARROW And styleTag = STYLE_SQUARE Then
                 TextBox3a(p1, p2, p3, p4)
 
             End If
 
-            If exStatus2 = TEXTTYPE21 And exStatus1 = STYLE1 Then
+            If variantTag = VARIANT_LARGE And styleTag = STYLE_SQUARE Then
                 TextBox3b(p1, p2, p3, p4)
 
             End If
 
-            If exStatus2 = TEXTTYPE91 Then
+            If variantTag = VARIANT_EXIT Then
                 CommandLine.Command("_-Layer", "p")
                 Exit Sub
             End If
