@@ -33,15 +33,10 @@ Public Module Globals
     Public Const VARIANT_STANDARD As String = "VARIANT_STANDARD"
     Public Const VARIANT_EXIT As String = "VARIANT_EXIT"
 
-    ' Keywords of the first-corner prompt: pick a text to frame, or abort.
-    Public Const PROMPTC1 As String = "Text"
-    Public Const PROMPTC3 As String = "Exit"
-    ' The abort keyword as tested; the same text as PROMPTC3.
-    Public Const PROMPTC12 As String = PROMPTC3
-    ' Default when PROMPTC1 is offered.
-    Public Const PROMPTC18 As String = PROMPTC1
-    ' Default when only PROMPTC3 is offered.
-    Public Const PROMPTC3L1 As String = PROMPTC3
+    ' Keywords of the first-corner prompt: pick a text to frame, or abort. The default is
+    ' CORNER_TEXT, or CORNER_EXIT when only that is offered.
+    Public Const CORNER_TEXT As String = "Text"
+    Public Const CORNER_EXIT As String = "Exit"
 
     ' Keyword of the text selection prompt that stops PXC_TB.
     Public Const CANCEL_UC As String = "Cancel"
@@ -53,8 +48,8 @@ Public Module Globals
     ' Prompts. AutoCAD adds the keywords and the default before the final colon.
     Public Const STYLE_SELECT As String = "Select the frame style: "
     Public Const TEXTTYPE_SELECT As String = "Select the frame variant: "
-    Public Const PROMPTC19 As String = "Specify first corner: "
-    Public Const PROMPTC20 As String = "Specify opposite corner: "
+    Public Const FIRST_CORNER_SELECT As String = "Specify first corner: "
+    Public Const OPPOSITE_CORNER_SELECT As String = "Specify opposite corner: "
     Public Const SELECT_TEXT As String = "Select text to frame: "
 
     ' Messages. No braces, because WriteMessage may format them.

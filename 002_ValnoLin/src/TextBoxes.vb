@@ -145,23 +145,23 @@ Public Class TextBoxes
             'get first point
             Dim pPtOptA As New PromptPointOptions("")
             pPtOptA.AllowNone = False
-            ' When sversion is "171", the PROMPTC1 keyword is not offered and the default becomes
-            ' PROMPTC3L1.
-            If sversion <> "171" Then pPtOptA.Keywords.Add(PROMPTC1)
-            pPtOptA.Keywords.Add(PROMPTC3)
+            ' When sversion is "171", the CORNER_TEXT keyword is not offered and the default becomes
+            ' CORNER_EXIT.
+            If sversion <> "171" Then pPtOptA.Keywords.Add(CORNER_TEXT)
+            pPtOptA.Keywords.Add(CORNER_EXIT)
             If sversion <> "171" Then
-                pPtOptA.Keywords.Default = PROMPTC18
+                pPtOptA.Keywords.Default = CORNER_TEXT
             Else
-                pPtOptA.Keywords.Default = PROMPTC3L1
+                pPtOptA.Keywords.Default = CORNER_EXIT
             End If
             pPtOptA.AppendKeywordsToMessage = True
-            pPtOptA.Message = PROMPTC19
+            pPtOptA.Message = FIRST_CORNER_SELECT
             Dim pPtRes As PromptPointResult = ed.GetPoint(pPtOptA)
             ' Picking a point returns OK and falls through to the corner prompt; only a typed
             ' keyword lands here.
             If pPtRes.Status = PromptStatus.Keyword Then
                 Select Case pPtRes.StringResult
-                    Case PROMPTC1
+                    Case CORNER_TEXT
                         dyngotpoints = True
                         allowclick = False
                         GetTextSize()
@@ -186,7 +186,7 @@ Public Class TextBoxes
                             CommandLine.Command("_-Layer", "p")
                             Exit Sub
                         End If
-                    Case PROMPTC12
+                    Case CORNER_EXIT
                         'abort command
                         CommandLine.Command("_-Layer", "p")
                         Exit Sub
@@ -210,7 +210,7 @@ Public Class TextBoxes
                 pPtOptB.AllowNone = True
                 pPtOptB.AppendKeywordsToMessage = False
                 pPtOptB.UseDashedLine = False
-                pPtOptB.Message = PROMPTC20
+                pPtOptB.Message = OPPOSITE_CORNER_SELECT
                 Dim pPtResb As PromptPointResult = ed.GetCorner(pPtOptB)
                 ' AllowNone lets Enter return None, which is treated as an abort.
                 If pPtResb.Status = PromptStatus.None Then
