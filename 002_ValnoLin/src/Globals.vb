@@ -4,28 +4,28 @@ Public Module Globals
     ' ---- PXC_TB (TextBoxes) ----
 
     ' Style keywords. StringResult returns them as written here; their first letters differ.
-    Public Const TEXTSTYLE1 As String = "Square"
-    Public Const TEXTSTYLE2 As String = "Rounded"
-    Public Const TEXTSTYLE3 As String = "Crossed"
+    Public Const TEXTSTYLE_SQUARE As String = "Square"
+    Public Const TEXTSTYLE_ROUNDED As String = "Rounded"
+    Public Const TEXTSTYLE_CROSSED As String = "Crossed"
     ' Ends PXC_TB without drawing.
-    Public Const TEXTSTYLE9 As String = "Exit"
-    ' Default style of the first run. Not TEXTSTYLE1, which TB swaps for TEXTSTYLE9.
-    Public Const STYLE_SAVE1 As String = TEXTSTYLE2
+    Public Const TEXTSTYLE_EXIT As String = "Exit"
+    ' Default style of the first run. Not TEXTSTYLE_SQUARE, which TB swaps for TEXTSTYLE_EXIT.
+    Public Const TEXTSTYLE_DEFAULT As String = TEXTSTYLE_ROUNDED
 
     ' Tags of the chosen style: STYLE_SQUARE draws TextBox3*, STYLE_ROUNDED TextBox2*, STYLE_CROSSED TextBox1*.
     Public Const STYLE_SQUARE As String = "STYLE_SQUARE"
     Public Const STYLE_ROUNDED As String = "STYLE_ROUNDED"
     Public Const STYLE_CROSSED As String = "STYLE_CROSSED"
 
-    ' Variant keywords; their first letters differ. TEXTTYPE1 maps to no variant, so nothing is drawn for it.
-    Public Const TEXTTYPE1 As String = "Blank"
-    Public Const TEXTTYPE2 As String = "Large"
-    Public Const TEXTTYPE3 As String = "Narrow"
-    Public Const TEXTTYPE4 As String = "Standard"
+    ' Variant keywords; their first letters differ. TEXTTYPE_BLANK maps to no variant, so nothing is drawn for it.
+    Public Const TEXTTYPE_BLANK As String = "Blank"
+    Public Const TEXTTYPE_LARGE As String = "Large"
+    Public Const TEXTTYPE_NARROW As String = "Narrow"
+    Public Const TEXTTYPE_STANDARD As String = "Standard"
     ' Not offered as a keyword; TB ends when the variant answer is this.
-    Public Const TEXTTYPE9 As String = "Exit"
+    Public Const TEXTTYPE_EXIT As String = "Exit"
     ' Default variant of the first run; offered for every style.
-    Public Const TEXTTYPE_SAVE1 As String = TEXTTYPE4
+    Public Const TEXTTYPE_DEFAULT As String = TEXTTYPE_STANDARD
 
     ' Tags of the chosen variant.
     Public Const VARIANT_LARGE As String = "VARIANT_LARGE"

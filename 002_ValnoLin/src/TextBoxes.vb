@@ -23,13 +23,13 @@ Public Class TextBoxes
     Private sversion As String = StartApp.acadVersion
     ''' <summary>
     ''' txtht × CELTSCALE is the corner radius and inset of the STYLE_ROUNDED frames. TB uses twice it as
-    ''' the least height for the TEXTTYPE2 variant.
+    ''' the least height for the TEXTTYPE_LARGE variant.
     ''' </summary>
     Private Shared txtht As Double = 4.5
 
     ''' <summary>
     ''' Asks for a style, then a variant, then either two corners or a text to frame, and draws the
-    ''' matching frame in the current space. STYLE_CROSSED with the TEXTTYPE2 variant has no drawing
+    ''' matching frame in the current space. STYLE_CROSSED with the TEXTTYPE_LARGE variant has no drawing
     ''' method, so nothing is drawn for it.
     ''' </summary>
     <CommandMethod("PXC_TB")> _
@@ -48,20 +48,20 @@ Public Class TextBoxes
 
             'Opions definition
             If textstyle Is Nothing Then
-                textstyle = STYLE_SAVE1
+                textstyle = TEXTSTYLE_DEFAULT
             End If
-            ' The remembered style is offered as the default, except TEXTSTYLE1, which is replaced
-            ' by TEXTSTYLE9.
-            If textstyle = TEXTSTYLE1 Then
-                textstyle = TEXTSTYLE9
+            ' The remembered style is offered as the default, except TEXTSTYLE_SQUARE, which is replaced
+            ' by TEXTSTYLE_EXIT.
+            If textstyle = TEXTSTYLE_SQUARE Then
+                textstyle = TEXTSTYLE_EXIT
             End If
             Dim pKeyOpts As New PromptKeywordOptions("")
 
             pKeyOpts.AllowNone = True
-            pKeyOpts.Keywords.Add(TEXTSTYLE1)
-            pKeyOpts.Keywords.Add(TEXTSTYLE2)
-            pKeyOpts.Keywords.Add(TEXTSTYLE3)
-            pKeyOpts.Keywords.Add(TEXTSTYLE9)
+            pKeyOpts.Keywords.Add(TEXTSTYLE_SQUARE)
+            pKeyOpts.Keywords.Add(TEXTSTYLE_ROUNDED)
+            pKeyOpts.Keywords.Add(TEXTSTYLE_CROSSED)
+            pKeyOpts.Keywords.Add(TEXTSTYLE_EXIT)
             pKeyOpts.Keywords.Default = textstyle
             pKeyOpts.Message = STYLE_SELECT
             'Prompting User to enter Keyword
@@ -71,14 +71,14 @@ Public Class TextBoxes
             If kRes.Status = PromptStatus.OK Then
                 textstyle = kRes.StringResult
                 Select Case textstyle
-                    Case TEXTSTYLE1
+                    Case TEXTSTYLE_SQUARE
                         styleTag = STYLE_SQUARE
-                    Case TEXTSTYLE2
+                    Case TEXTSTYLE_ROUNDED
                         styleTag = STYLE_ROUNDED
-                    Case TEXTSTYLE3
+                    Case TEXTSTYLE_CROSSED
                         styleTag = STYLE_CROSSED
-                    ' TEXTSTYLE9 ends the command without drawing.
-                    Case TEXTSTYLE9
+                    ' TEXTSTYLE_EXIT ends the command without drawing.
+                    Case TEXTSTYLE_EXIT
                         CommandLine.Command("_-Layer", "p")
                         Exit Sub
                 End Select
@@ -93,24 +93,24 @@ Public Class TextBoxes
             End If
 
             If texttype Is Nothing Then
-                texttype = TEXTTYPE_SAVE1
+                texttype = TEXTTYPE_DEFAULT
             End If
-            If texttype = TEXTTYPE1 Then
-                texttype = TEXTTYPE9
+            If texttype = TEXTTYPE_BLANK Then
+                texttype = TEXTTYPE_EXIT
             End If
-            If texttype = TEXTTYPE2 And styleTag = STYLE_SQUARE Then
-                texttype = TEXTTYPE1
+            If texttype = TEXTTYPE_LARGE And styleTag = STYLE_SQUARE Then
+                texttype = TEXTTYPE_BLANK
             End If
             Dim pKeyOpte As New PromptKeywordOptions("")
             pKeyOpte.AllowNone = True
 
-            ' TEXTTYPE1 is offered only for STYLE_SQUARE and STYLE_ROUNDED.
+            ' TEXTTYPE_BLANK is offered only for STYLE_SQUARE and STYLE_ROUNDED.
             If styleTag = STYLE_SQUARE Or styleTag = STYLE_ROUNDED Then
-                pKeyOpte.Keywords.Add(TEXTTYPE1)
+                pKeyOpte.Keywords.Add(TEXTTYPE_BLANK)
             End If
-            pKeyOpte.Keywords.Add(TEXTTYPE2)
-            pKeyOpte.Keywords.Add(TEXTTYPE3)
-            pKeyOpte.Keywords.Add(TEXTTYPE4)
+            pKeyOpte.Keywords.Add(TEXTTYPE_LARGE)
+            pKeyOpte.Keywords.Add(TEXTTYPE_NARROW)
+            pKeyOpte.Keywords.Add(TEXTTYPE_STANDARD)
             pKeyOpte.Keywords.Default = texttype
             pKeyOpte.Message = TEXTTYPE_SELECT
 
@@ -120,18 +120,18 @@ Public Class TextBoxes
             'If enter Option Proceed else exit
             If eRes.Status = PromptStatus.OK Then
                 texttype = eRes.StringResult
-                ' Only TEXTTYPE2, TEXTTYPE3 and TEXTTYPE4 map to a variant that the drawing
+                ' Only TEXTTYPE_LARGE, TEXTTYPE_NARROW and TEXTTYPE_STANDARD map to a variant that the drawing
                 ' dispatch below handles.
-                If texttype = TEXTTYPE2 Then
+                If texttype = TEXTTYPE_LARGE Then
                     variantTag = VARIANT_LARGE
                 End If
-                If texttype = TEXTTYPE3 Then
+                If texttype = TEXTTYPE_NARROW Then
                     variantTag = VARIANT_NARROW
                 End If
-                If texttype = TEXTTYPE4 Then
+                If texttype = TEXTTYPE_STANDARD Then
                     variantTag = VARIANT_STANDARD
                 End If
-                If texttype = TEXTTYPE9 Then
+                If texttype = TEXTTYPE_EXIT Then
                     Exit Sub
                 End If
             ElseIf eRes.Status = PromptStatus.Cancel Then
@@ -171,7 +171,7 @@ Public Class TextBoxes
                             Dim ht1 As Double = txtht * 2 * CDbl(Application.GetSystemVariable("celtscale"))
                             Dim yspace As Double
                             yspace = endpoint.Y - initpoint.Y
-                            ' This check applies only to the TEXTTYPE2 variant and only on the
+                            ' This check applies only to the TEXTTYPE_LARGE variant and only on the
                             ' text-selection path. TextBox2b insets both ends of its left side by
                             ' txtht × CELTSCALE, so a box lower than about twice that would make
                             ' the side run backwards. For example, with CELTSCALE 1, ht1 is 9, and
