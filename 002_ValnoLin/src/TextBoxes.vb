@@ -14,7 +14,7 @@ Public Class TextBoxes
     Private Shared textstyle As String
     Private Shared initpoint As Point3d
     Private Shared endpoint As Point3d
-    Private Shared allowclick As Boolean
+    Private Shared textPickCancelled As Boolean
     ''' <summary>
     ''' True when the corners came from selected text, so the corner prompt is skipped.
     ''' </summary>
@@ -163,11 +163,11 @@ Public Class TextBoxes
                 Select Case pPtRes.StringResult
                     Case CORNER_TEXT
                         dyngotpoints = True
-                        allowclick = False
+                        textPickCancelled = False
                         GetTextSize()
-                        ' GetTextSize sets allowclick True when the user chose its cancel keyword or
-                        ' the pick was cancelled.
-                        If allowclick = False Then
+                        ' GetTextSize sets textPickCancelled True when the user chose its cancel keyword
+                        ' or the pick was cancelled.
+                        If textPickCancelled = False Then
                             Dim ht1 As Double = txtht * 2 * CDbl(Application.GetSystemVariable("celtscale"))
                             Dim yspace As Double
                             yspace = endpoint.Y - initpoint.Y
@@ -182,7 +182,7 @@ Public Class TextBoxes
                                 CommandLine.Command("_-Layer", "p")
                                 Exit Sub
                             End If
-                        ElseIf allowclick = True Then
+                        ElseIf textPickCancelled = True Then
                             CommandLine.Command("_-Layer", "p")
                             Exit Sub
                         End If
@@ -876,8 +876,8 @@ Public Class TextBoxes
 
     ''' <summary>
     ''' Lets the user pick one DBText or MText. Stores its padded extents in initpoint/endpoint and
-    ''' its height in txtsize. Choosing CANCEL_UC or cancelling the pick sets allowclick instead, so
-    ''' TB stops.
+    ''' its height in txtsize. Choosing CANCEL_UC or cancelling the pick sets textPickCancelled
+    ''' instead, so TB stops.
     ''' </summary>
     Public Sub GetTextSize()
 
@@ -907,7 +907,7 @@ Public Class TextBoxes
                 If res.Status = PromptStatus.Keyword Then
                     Select Case res.StringResult
                         Case CANCEL_UC
-                            allowclick = True
+                            textPickCancelled = True
                             Exit Sub
 
                     End Select
@@ -921,7 +921,7 @@ Public Class TextBoxes
                 Exit Sub
             ElseIf res.Status = PromptStatus.Cancel Then
                 ed.WriteMessage(COMMAND_CANCELLED)
-                allowclick = True
+                textPickCancelled = True
                 Exit Sub
 
             ElseIf res.Status = PromptStatus.OK Then
