@@ -261,16 +261,16 @@ Public Class Divide
 
                 If segmentMode = _integer_variable Then
 
-                    Dim loopstr As String = _select_quantity
+                    Dim loopstr As String = _select_again
                     Dim pkp As PromptKeywordOptions = New PromptKeywordOptions("")
                     pkp.AllowNone = True
 
                     pkp.Keywords.Add(__repeat_divide)
-                    pkp.Keywords.Add(_cancel_option)
+                    pkp.Keywords.Add(__exit)
 
-                    pkp.Keywords.Default = _enter_var
+                    pkp.Keywords.Default = __exit
 
-                    pkp.Message = _select_quantity
+                    pkp.Message = _select_again
                     Dim re As PromptResult
 
                     Do
@@ -278,7 +278,7 @@ Public Class Divide
                         ' userBreak is already set.
                         If DivGetSpaceQty(length, segmentMode) Then : Exit Sub : End If        'If the user interrupts the procedure, then exit
 
-                        ed.WriteMessage(_select_quantity_again, segmentCount, If(segmentCount = 1, _segment, _segments), segmentDistance, length)
+                        ed.WriteMessage(_divide_result, segmentCount, If(segmentCount = 1, _segment, _segments), segmentDistance, length)
 
                         ' The loop prompts for the count again until the exit keyword or Cancel.
                         ' Choosing exit leaves the last count and distance in place for
@@ -317,11 +317,11 @@ Public Class Divide
                     pkg.AllowNone = True
 
                     pkg.Keywords.Add(__repeat_divide)
-                    pkg.Keywords.Add(_cancel_option)
+                    pkg.Keywords.Add(__exit)
 
-                    pkg.Keywords.Default = _enter_var
+                    pkg.Keywords.Default = __exit
 
-                    pkg.Message = _select_quantity
+                    pkg.Message = _select_again
                     Dim re As PromptResult
 
                     Do
@@ -329,7 +329,7 @@ Public Class Divide
                         ' Same flow as the integer branch, but the value asked for is a distance.
                         If DivGetSpaceQty(length, segmentMode) Then : Exit Sub : End If        'If the user interrupts the procedure, then exit
 
-                        ed.WriteMessage(_select_quantity_again, segmentCount, If(segmentCount = 1, _segment, _segments), segmentDistance, length)
+                        ed.WriteMessage(_divide_result, segmentCount, If(segmentCount = 1, _segment, _segments), segmentDistance, length)
 
                         re = ed.GetKeywords(pkg)
                         rloopstr = re.StringResult
@@ -613,7 +613,7 @@ Public Class Divide
             ' A Cancel only prints a message. An empty reply, allowed by AllowNone, ends the
             ' method silently.
             If per.Status = PromptStatus.Cancel Then
-                ed.WriteMessage(_find_trim_pXC_DI_entity_first_selection)
+                ed.WriteMessage(_cancel_PXC_DI_selection)
             End If
 
             If per.Status = PromptStatus.OK Then 'If the user selects something, then...

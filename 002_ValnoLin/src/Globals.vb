@@ -92,14 +92,12 @@ Public Module Globals
 
     ' Keywords after each result: ask again, or keep the result. Enter keeps it.
     Public Const __repeat_divide As String = "Repeat"
-    Public Const _cancel_option As String = "Exit"
-    Public Const _enter_var As String = _cancel_option
-    Public Const __exit As String = _cancel_option
+    Public Const __exit As String = "Exit"
 
     ' Prompts. AutoCAD adds the keywords and the default before the final colon.
     Public Const _keyword_divide As String = "Select what to divide: "
     Public Const _select_method As String = "Divide by number of segments or by distance: "
-    Public Const _select_quantity As String = "Divide again or keep this result: "
+    Public Const _select_again As String = "Divide again or keep this result: "
     Public Const _select_distance As String = "Specify the segment distance: "
     Public Const _select_point As String = "Specify first point: "
     Public Const _select_second_point As String = "Specify second point: "
@@ -118,7 +116,7 @@ Public Module Globals
 
     ' Result line: {0} count, {1} _segment or _segments, {2} segment distance, {3} length. It ends
     ' the line, because the Repeat/Exit prompt follows at once.
-    Public Const _select_quantity_again As String = "{0} {1} of {2} along a length of {3}." & Microsoft.VisualBasic.Constants.vbLf
+    Public Const _divide_result As String = "{0} {1} of {2} along a length of {3}." & Microsoft.VisualBasic.Constants.vbLf
     Public Const _segment As String = "segment"
     Public Const _segments As String = "segments"
 
@@ -132,7 +130,7 @@ Public Module Globals
     Public Const _invaild_entry_pXC_DI_integer As String = "The number of segments is not valid."
     Public Const _cancel_PXC_DI_distance As String = "Segment distance cancelled."
     Public Const _invalid_entry_pXC_DI_distance As String = "The segment distance is not valid."
-    Public Const _find_trim_pXC_DI_entity_first_selection As String = "Object selection cancelled."
+    Public Const _cancel_PXC_DI_selection As String = "Object selection cancelled."
     ' Followed by the type name and "]".
     Public Const _invalid_divide_selection As String = "This object cannot be divided ["
     ' Caption of the message box that shows an exception.
