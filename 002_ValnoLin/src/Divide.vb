@@ -261,7 +261,7 @@ Public Class Divide
 
                 If segmentMode = _integer_variable Then
 
-                    Dim loopstr As String = _select_again
+                    Dim loopstr As String
                     Dim pkp As PromptKeywordOptions = New PromptKeywordOptions("")
                     pkp.AllowNone = True
 
@@ -312,7 +312,7 @@ Public Class Divide
                 If segmentMode = _distance_variable Then
                     'Call the GetSpaceQty() function with the current length and 'distance' selection:
 
-                    Dim rloopstr As String = _select_distance
+                    Dim rloopstr As String
                     Dim pkg As PromptKeywordOptions = New PromptKeywordOptions("")
                     pkg.AllowNone = True
 
@@ -517,9 +517,6 @@ Public Class Divide
 
         Try
 
-            Dim ed As Editor = _
-                Application.DocumentManager.MdiActiveDocument.Editor
-
             'I have to move this up before the variable declarations because it causes
             'the loop to crash as the variable are updated dynamically.
             'Draws points at user defined distance intervals:
@@ -607,8 +604,7 @@ Public Class Divide
 
             Dim peo As PromptEntityOptions = New PromptEntityOptions(_first_entity_selection)        'Get the first entity from user
             peo.AllowNone = True
-            Dim per As PromptEntityResult = Nothing
-            per = ed.GetEntity(peo)
+            Dim per As PromptEntityResult = ed.GetEntity(peo)
 
             ' A Cancel only prints a message. An empty reply, allowed by AllowNone, ends the
             ' method silently.
@@ -680,8 +676,6 @@ Public Class Divide
                     ' without a break.
                     If Not userBreak Then
 
-
-                        Dim enta As Autodesk.AutoCAD.DatabaseServices.Entity = acTrans.GetObject(objID, OpenMode.ForRead)
                         ' The variable is set to 0 while the command runs and given back its
                         ' earlier value afterwards, also when the command fails.
                         Dim savedCmdEcho As Object = Application.GetSystemVariable(sysCMDECHO)

@@ -98,7 +98,6 @@ Public Module Globals
     Public Const _keyword_divide As String = "Select what to divide: "
     Public Const _select_method As String = "Divide by number of segments or by distance: "
     Public Const _select_again As String = "Divide again or keep this result: "
-    Public Const _select_distance As String = "Specify the segment distance: "
     Public Const _select_point As String = "Specify first point: "
     Public Const _select_second_point As String = "Specify second point: "
     Public Const _first_entity_selection As String = "Select an object to divide: "
