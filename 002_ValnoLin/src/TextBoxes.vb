@@ -38,7 +38,6 @@ Public Class TextBoxes
         Try
             'Get Current document and Database
             Dim acDoc As Document = Application.DocumentManager.MdiActiveDocument
-            Dim acCurDb As Database = acDoc.Database
             Dim ed As Editor = acDoc.Editor
 
             're-Initialize global variables
@@ -716,7 +715,6 @@ Public Class TextBoxes
             Dim ed As Editor = acDoc.Editor
             Dim hscale As Double = Application.GetSystemVariable("celtscale")
             Dim wid1 As Double = hscale * 1.75
-            Dim rd As Double = wid1 / 3
             'corner1
             Dim pt5 As Point3d = CustF.PolarPoint(pt1, CustF.Deg2Rad(0), wid1)
             Dim pt6 As Point3d = CustF.PolarPoint(pt5, CustF.Deg2Rad(270), wid1)
@@ -772,7 +770,6 @@ Public Class TextBoxes
             Dim ed As Editor = acDoc.Editor
             Dim hscale As Double = Application.GetSystemVariable("celtscale")
             Dim wid1 As Double = hscale * 1.75
-            Dim rd As Double = wid1 / 3
 
             'create point 5
             Dim pt5 As Point3d = CustF.PolarPoint(pt1, CustF.Deg2Rad(0), wid1)
@@ -831,7 +828,6 @@ Public Class TextBoxes
             Dim ed As Editor = acDoc.Editor
             Dim hscale As Double = Application.GetSystemVariable("celtscale")
             Dim wid1 As Double = hscale * 1.75
-            Dim rd As Double = wid1 / 3
             'P5
             Dim pt5 As Point3d = CustF.PolarPoint(pt1, CustF.Deg2Rad(0), wid1)
             Dim pt6 As Point3d = CustF.PolarPoint(pt5, CustF.Deg2Rad(270), wid1 / 2)
@@ -885,7 +881,6 @@ Public Class TextBoxes
 
             'get the current document and database
             Dim acDoc As Document = Application.DocumentManager.MdiActiveDocument
-            Dim acCurDb As Database = acDoc.Database
             Dim ed As Editor = acDoc.Editor
 
             Dim PPE1 As New PromptEntityOptions(SELECT_TEXT)
@@ -931,7 +926,6 @@ Public Class TextBoxes
                 Try
                     Dim pObjectId As ObjectId = res.ObjectId
                     Dim item As Entity = DirectCast(pTrans.GetObject(pObjectId, OpenMode.ForRead, True), Entity)
-                    Dim handle As Object = item.ObjectId
                     Dim pType As String = (item.GetType.Name)
                     Select Case pType
                         Case PARAMETER_DBText
