@@ -713,17 +713,6 @@ Public Class TextBoxes
             Dim acDoc As Document = Application.DocumentManager.MdiActiveDocument
             Dim acCurDb As Database = acDoc.Database
             Dim ed As Editor = acDoc.Editor
-            Dim hscale As Double = Application.GetSystemVariable("celtscale")
-            Dim wid1 As Double = hscale * 1.75
-            'corner1
-            Dim pt5 As Point3d = CustF.PolarPoint(pt1, CustF.Deg2Rad(0), wid1)
-            Dim pt6 As Point3d = CustF.PolarPoint(pt5, CustF.Deg2Rad(270), wid1)
-            'corner2
-            Dim pt7 As Point3d = CustF.PolarPoint(pt3, CustF.Deg2Rad(270), wid1)
-            Dim pt8 As Point3d = CustF.PolarPoint(pt7, CustF.Deg2Rad(0), wid1)
-            'corner3
-            Dim pt9 As Point3d = CustF.PolarPoint(pt4, CustF.Deg2Rad(0), wid1)
-            Dim pt10 As Point3d = CustF.PolarPoint(pt9, CustF.Deg2Rad(270), wid1)
 
             Using pTrans As Transaction = acCurDb.TransactionManager.StartTransaction
                 Dim acBlockTable As BlockTableRecord
