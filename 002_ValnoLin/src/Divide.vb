@@ -365,7 +365,7 @@ Public Class Divide
                 End If
                 Exit Sub
             Else
-                ed.WriteMessage(_result_string & pk.Status.ToString())
+                ed.WriteMessage(_unexpected_status & pk.Status.ToString())
             End If
 
         Catch ex As System.Exception
@@ -655,8 +655,8 @@ Public Class Divide
                             curveLength = polyPGood.Length
                             Call DividePoints()
                         Case "Polyline3d"
-                            Dim polyPTreeG As Polyline3d = acTrans.GetObject(objGood, OpenMode.ForWrite)
-                            curveLength = polyPTreeG.Length
+                            Dim poly3dGood As Polyline3d = acTrans.GetObject(objGood, OpenMode.ForWrite)
+                            curveLength = poly3dGood.Length
                             Call DividePoints()
                         Case "Spline"
                             Dim splineGood As Spline = acTrans.GetObject(objGood, OpenMode.ForWrite)

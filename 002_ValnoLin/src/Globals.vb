@@ -123,7 +123,7 @@ Public Module Globals
     Public Const _cancel_PXC_DI As String = "PXC_DI cancelled."
     ' Shown alone or followed by the prompt status.
     Public Const _invalid_PXC_DI As String = "Invalid input in PXC_DI. "
-    Public Const _result_string As String = "Unexpected prompt status: "
+    Public Const _unexpected_status As String = "Unexpected prompt status: "
     Public Const _cancel_PXC_DIV_int_break As String = "Division cancelled."
     Public Const _PXC_DI_cancel_integer As String = "Number of segments cancelled."
     Public Const _invaild_entry_pXC_DI_integer As String = "The number of segments is not valid."
