@@ -53,7 +53,7 @@ Public Module Globals
     Public Const SELECT_TEXT As String = "Select text to frame: "
 
     ' Messages. No braces, because WriteMessage may format them.
-    Public Const INVALID_COMMAND As String = "The object must be a single-line or multiline text."
+    Public Const INVALID_OBJECT As String = "The object must be a single-line or multiline text."
     Public Const COMMAND_CANCELLED As String = "Command cancelled."
     ' Shown alone or followed by the prompt status.
     Public Const PROMPT_ERROR As String = "Invalid input. "

@@ -873,7 +873,7 @@ Public Class TextBoxes
             Dim ed As Editor = acDoc.Editor
 
             Dim PPE1 As New PromptEntityOptions(SELECT_TEXT)
-            PPE1.SetRejectMessage(INVALID_COMMAND)
+            PPE1.SetRejectMessage(INVALID_OBJECT)
             ' exactMatch True rejects classes derived from DBText or MText.
             PPE1.AddAllowedClass(GetType(DBText), True)
             PPE1.AddAllowedClass(GetType(MText), True)
