@@ -516,13 +516,6 @@ Public Class TextBoxes
             Dim p7 As Point3d = CustF.PolarPoint(pt4, CustF.Deg2Rad(90), txthdia)
             Dim p8 As Point3d = CustF.PolarPoint(pt4, CustF.Deg2Rad(180), txthdia)
 
-            Dim p9 As Point3d = CustF.PolarPoint(p2, CustF.Deg2Rad(165.48058905), hscale * 2.256371852)
-            Dim p10 As Point3d = CustF.PolarPoint(p9, CustF.Deg2Rad(329.51941095), hscale * 4.565217841)
-            Dim p11 As Point3d = CustF.PolarPoint(p10, CustF.Deg2Rad(0), p8.X - p2.X)
-            Dim p12 As Point3d = CustF.PolarPoint(p11, CustF.Deg2Rad(45), hscale * 6.363961031)
-            Dim p13 As Point3d = CustF.PolarPoint(p12, CustF.Deg2Rad(90), p5.Y - p7.Y)
-            Dim p14 As Point3d = CustF.PolarPoint(p13, CustF.Deg2Rad(120.48058905), hscale * 4.565217841)
-
             Using pTrans As Transaction = acCurDb.TransactionManager.StartTransaction
                 Dim acBlockTable As BlockTableRecord
                 acBlockTable = DirectCast(pTrans.GetObject(acCurDb.CurrentSpaceId, OpenMode.ForWrite), _
