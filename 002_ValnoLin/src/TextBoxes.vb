@@ -344,7 +344,6 @@ Public Class TextBoxes
             'get the current database
             Dim acDoc As Document = Application.DocumentManager.MdiActiveDocument
             Dim acCurDb As Database = acDoc.Database
-            Dim ed As Editor = acDoc.Editor
             ' Every size is scaled by CELTSCALE as read at draw time, so a frame follows the
             ' current entity linetype scale.
             Dim hscale As Double = Application.GetSystemVariable("celtscale")
@@ -407,7 +406,6 @@ Public Class TextBoxes
             'get the current database
             Dim acDoc As Document = Application.DocumentManager.MdiActiveDocument
             Dim acCurDb As Database = acDoc.Database
-            Dim ed As Editor = acDoc.Editor
             Dim hscale As Double = Application.GetSystemVariable("celtscale")
             Dim txthdia As Double = hscale * 3
             Dim hdia As Double = hscale * 1
@@ -502,7 +500,6 @@ Public Class TextBoxes
             'get the current database
             Dim acDoc As Document = Application.DocumentManager.MdiActiveDocument
             Dim acCurDb As Database = acDoc.Database
-            Dim ed As Editor = acDoc.Editor
             Dim hscale As Double = Application.GetSystemVariable("celtscale")
             Dim txthdia As Double = hscale * txtht
             ' Each side is inset txthdia from both of its corners. A box narrower or lower than 2
@@ -564,7 +561,6 @@ Public Class TextBoxes
             'get the current database
             Dim acDoc As Document = Application.DocumentManager.MdiActiveDocument
             Dim acCurDb As Database = acDoc.Database
-            Dim ed As Editor = acDoc.Editor
             Dim hscale As Double = Application.GetSystemVariable("celtscale")
             Dim txthdia As Double = hscale * txtht
             Dim p1 As Point3d = CustF.PolarPoint(pt1, CustF.Deg2Rad(90), txthdia)
@@ -637,7 +633,6 @@ Public Class TextBoxes
             'get the current database
             Dim acDoc As Document = Application.DocumentManager.MdiActiveDocument
             Dim acCurDb As Database = acDoc.Database
-            Dim ed As Editor = acDoc.Editor
             Dim hscale As Double = Application.GetSystemVariable("celtscale")
             Dim txthdia As Double = hscale * txtht
             Dim hdia As Double = hscale * 3.5 / 2
@@ -705,7 +700,6 @@ Public Class TextBoxes
             'get the current database
             Dim acDoc As Document = Application.DocumentManager.MdiActiveDocument
             Dim acCurDb As Database = acDoc.Database
-            Dim ed As Editor = acDoc.Editor
 
             Using pTrans As Transaction = acCurDb.TransactionManager.StartTransaction
                 Dim acBlockTable As BlockTableRecord
@@ -749,7 +743,6 @@ Public Class TextBoxes
             'get the current database
             Dim acDoc As Document = Application.DocumentManager.MdiActiveDocument
             Dim acCurDb As Database = acDoc.Database
-            Dim ed As Editor = acDoc.Editor
             Dim hscale As Double = Application.GetSystemVariable("celtscale")
             Dim wid1 As Double = hscale * 1.75
 
@@ -807,7 +800,6 @@ Public Class TextBoxes
         Try
             Dim acDoc As Document = Application.DocumentManager.MdiActiveDocument
             Dim acCurDb As Database = acDoc.Database
-            Dim ed As Editor = acDoc.Editor
             Dim hscale As Double = Application.GetSystemVariable("celtscale")
             Dim wid1 As Double = hscale * 1.75
             'P5
