@@ -22,10 +22,10 @@ Public Class TextBoxes
     Private Shared txtsize As Double
     Private sversion As String = StartApp.acadVersion
     ''' <summary>
-    ''' txtht × CELTSCALE is the corner radius and inset of the STYLE_ROUNDED frames. TB uses twice it as
+    ''' cornerRadius × CELTSCALE is the corner radius and inset of the STYLE_ROUNDED frames. TB uses twice it as
     ''' the least height for the TEXTTYPE_LARGE variant.
     ''' </summary>
-    Private Shared txtht As Double = 4.5
+    Private Shared cornerRadius As Double = 4.5
 
     ''' <summary>
     ''' Asks for a style, then a variant, then either two corners or a text to frame, and draws the
@@ -167,12 +167,12 @@ Public Class TextBoxes
                         ' GetTextSize sets textPickCancelled True when the user chose its cancel keyword
                         ' or the pick was cancelled.
                         If textPickCancelled = False Then
-                            Dim ht1 As Double = txtht * 2 * CDbl(Application.GetSystemVariable("celtscale"))
+                            Dim ht1 As Double = cornerRadius * 2 * CDbl(Application.GetSystemVariable("celtscale"))
                             Dim yspace As Double
                             yspace = endpoint.Y - initpoint.Y
                             ' This check applies only to the TEXTTYPE_LARGE variant and only on the
                             ' text-selection path. TextBox2b insets both ends of its left side by
-                            ' txtht × CELTSCALE, so a box lower than about twice that would make
+                            ' cornerRadius × CELTSCALE, so a box lower than about twice that would make
                             ' the side run backwards. For example, with CELTSCALE 1, ht1 is 9, and
                             ' text 2.5 high padded to 7.5 is refused.
                             If yspace < ht1 And variantTag = VARIANT_LARGE Then
@@ -489,7 +489,7 @@ Public Class TextBoxes
     End Sub
 
     ''' <summary>
-    ''' Rounded rectangle with corner radius txtht × CELTSCALE, drawn as one closed zero-width
+    ''' Rounded rectangle with corner radius cornerRadius × CELTSCALE, drawn as one closed zero-width
     ''' polyline. Expects the corner order set up by TB.
     ''' </summary>
     Public Sub TextBox2(ByVal pt1 As Point3d, ByVal pt2 As Point3d, _
@@ -501,7 +501,7 @@ Public Class TextBoxes
             Dim acDoc As Document = Application.DocumentManager.MdiActiveDocument
             Dim acCurDb As Database = acDoc.Database
             Dim hscale As Double = Application.GetSystemVariable("celtscale")
-            Dim txthdia As Double = hscale * txtht
+            Dim txthdia As Double = hscale * cornerRadius
             ' Each side is inset txthdia from both of its corners. A box narrower or lower than 2
             ' × txthdia (9 × CELTSCALE) makes the inset points cross.
             Dim p1 As Point3d = CustF.PolarPoint(pt1, CustF.Deg2Rad(90), txthdia)
@@ -562,7 +562,7 @@ Public Class TextBoxes
             Dim acDoc As Document = Application.DocumentManager.MdiActiveDocument
             Dim acCurDb As Database = acDoc.Database
             Dim hscale As Double = Application.GetSystemVariable("celtscale")
-            Dim txthdia As Double = hscale * txtht
+            Dim txthdia As Double = hscale * cornerRadius
             Dim p1 As Point3d = CustF.PolarPoint(pt1, CustF.Deg2Rad(90), txthdia)
             Dim p2 As Point3d = CustF.PolarPoint(pt1, CustF.Deg2Rad(0), txthdia)
             Dim p3 As Point3d = CustF.PolarPoint(pt2, CustF.Deg2Rad(270), txthdia)
@@ -634,7 +634,7 @@ Public Class TextBoxes
             Dim acDoc As Document = Application.DocumentManager.MdiActiveDocument
             Dim acCurDb As Database = acDoc.Database
             Dim hscale As Double = Application.GetSystemVariable("celtscale")
-            Dim txthdia As Double = hscale * txtht
+            Dim txthdia As Double = hscale * cornerRadius
             Dim hdia As Double = hscale * 3.5 / 2
             Dim hstart As Double = 0.2 * hscale
             ' Polyline width straddles the path. Moving the bottom down and the right side out by
