@@ -24,7 +24,6 @@ Public Class TextUtils2
         Try
             Dim doc As Document = acad.DocumentManager.MdiActiveDocument
             Dim ed As Editor = doc.Editor
-            Dim db As Database = doc.Database
 
             ' Civil 3D is refused before any prompt, so nothing is selected or changed there.
             If acadVersion = "C3D" Then
@@ -128,7 +127,6 @@ Public Class TextUtils2
         Dim doc As Document = acad.DocumentManager.MdiActiveDocument
         Dim ed As Editor = doc.Editor
 
-        Dim db As Database = doc.Database
         ' Both results are cleared first, so a selection left from an earlier run is never
         ' reused. At most one of them is set by the time this returns.
         psr_text = Nothing
@@ -611,7 +609,6 @@ Public Class TextUtils2
         Dim c_mod As Integer = -1
 
         Dim doc As Document = acad.DocumentManager.MdiActiveDocument
-        Dim ed As Editor = doc.Editor
         Dim db As Database = doc.Database
 
 
