@@ -601,12 +601,12 @@ Public Class TextUtils2
     End Sub
 
     ''' <summary>
-    ''' Returns the color index of the layer whose name equals e, or -1 when no layer has that
+    ''' Returns the color index of the layer whose name equals layerName, or -1 when no layer has that
     ''' name. The string = is case-sensitive under the default Option Compare Binary.
     ''' </summary>
-    Private Shared Function mod_color(ByVal e As String) As Integer
+    Private Shared Function mod_color(ByVal layerName As String) As Integer
 
-        Dim c_mod As Integer = -1
+        Dim colorIndex As Integer = -1
 
         Dim doc As Document = acad.DocumentManager.MdiActiveDocument
         Dim db As Database = doc.Database
@@ -625,16 +625,16 @@ Public Class TextUtils2
             For Each itm As ObjectId In lt
                 ltr = myT.GetObject(itm, OpenMode.ForRead)
 
-                If e = ltr.Name Then
-                    c_mod = ltr.Color.ColorIndex
-                    Return c_mod
+                If layerName = ltr.Name Then
+                    colorIndex = ltr.Color.ColorIndex
+                    Return colorIndex
                 End If
 
             Next
 
         End Using
 
-        Return c_mod
+        Return colorIndex
     End Function
 
 
