@@ -28,7 +28,6 @@ Public Class TextUtils3
 
             ' Get the current document and database,
             Dim acDoc As Document = Application.DocumentManager.MdiActiveDocument
-            Dim acCurDb As Database = acDoc.Database
             Dim ed As Editor = acDoc.Editor
 
             ' SelectText fills selTextRes or selAttRes as its result rather than returning one.
@@ -82,7 +81,6 @@ Public Class TextUtils3
 
         Dim acDoc As Document = Application.DocumentManager.MdiActiveDocument
         Dim ed As Editor = acDoc.Editor
-        Dim acCurDb As Database = acDoc.Database
 
         ' Both results are cleared so a pick from an earlier run is never reused.
         selTextRes = Nothing
@@ -215,7 +213,6 @@ Public Class TextUtils3
     Private Sub PromptStatusResultHandling(ByVal sender As System.Object, ByVal e As SelectionTextInputEventArgs)
         Dim acDoc As Document = Application.DocumentManager.MdiActiveDocument
         Dim ed As Editor = acDoc.Editor
-        Dim acCurDb As Database = acDoc.Database
         ed.WriteMessage("You have selected an Entity Text. Please modify the offset, if you need.")
     End Sub
 
@@ -518,7 +515,6 @@ Public Class TextUtils3
         Dim lColor As Integer = -1
 
         Dim doc As Document = Application.DocumentManager.MdiActiveDocument
-        Dim ed As Editor = doc.Editor
         Dim db As Database = doc.Database
         Dim idtb As ObjectId
         Using trans As Transaction = db.TransactionManager.StartTransaction()
