@@ -104,27 +104,26 @@ Public Class TextUtils3
         pKeyOpts.Keywords.Default = SelectText_res
         pKeyOpts.Message = c_1007 + SelectText_res + c_1008
 
-        Dim retVal As PromptResult
-        retVal = ed.GetKeywords(pKeyOpts)
+        Dim pKeyRes As PromptResult = ed.GetKeywords(pKeyOpts)
         ' The exit keyword is checked before the status, so choosing it returns with selTextRes and
         ' selAttRes both left as Nothing.
-        If retVal.StringResult = c_1006 Then
+        If pKeyRes.StringResult = c_1006 Then
             Exit Sub
         End If
 
-        If retVal.Status = PromptStatus.Cancel Then
+        If pKeyRes.Status = PromptStatus.Cancel Then
             ed.WriteMessage(c_1009)
             Exit Sub
-        ElseIf retVal.Status = PromptStatus.Error Then
+        ElseIf pKeyRes.Status = PromptStatus.Error Then
             ed.WriteMessage(c_1010)
             Exit Sub
         End If
 
         ' Only this keyword leads to a selection of text objects through the filter below.
-        If retVal.StringResult = c_1011 Then
+        If pKeyRes.StringResult = c_1011 Then
 
             ' Keep the chosen keyword as the next default
-            SelectText_res = retVal.StringResult
+            SelectText_res = pKeyRes.StringResult
 
             ' Set the selection filter
             Dim values() As TypedValue = { _
@@ -183,10 +182,10 @@ Public Class TextUtils3
 
         End If
 
-        If retVal.StringResult = c_1024 Then
+        If pKeyRes.StringResult = c_1024 Then
 
             ' Keep the chosen keyword as the next default
-            SelectText_res = retVal.StringResult
+            SelectText_res = pKeyRes.StringResult
 
             ' A nested pick reaches an object inside a block reference, which lets the user
             ' pick one attribute directly.
