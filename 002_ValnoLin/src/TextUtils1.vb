@@ -198,8 +198,7 @@ Public Class TextUtils1
             Dim acSelFtr As New SelectionFilter(acTypValAr)
             'Get multiple selection options
             Dim selPickPoint As New PromptSelectionOptions()
-            Dim selPickPointMsg As String = TextCommands.cMsgPromptSelDimLines
-            selPickPoint.MessageForAdding = selPickPointMsg
+            selPickPoint.MessageForAdding = TextCommands.cMsgPromptSelDimLines
             ' Each line is labelled once, even if the user picks it twice. Lines on locked layers
             ' are left out of the selection.
             selPickPoint.AllowDuplicates = False
@@ -497,8 +496,7 @@ Public Class TextUtils1
                 Dim acSelFtr As New SelectionFilter(acTypValAr)
                 'Get multiple selection options
                 Dim selPickPoint As New PromptSelectionOptions()
-                Dim selPickPointMsg As String = TextCommands.cMsgPromptSelDimLines
-                selPickPoint.MessageForAdding = selPickPointMsg
+                selPickPoint.MessageForAdding = TextCommands.cMsgPromptSelDimLines
                 selPickPoint.AllowDuplicates = False
                 selPickPoint.RejectObjectsOnLockedLayers = True
                 Dim selRes As PromptSelectionResult = ed.GetSelection(selPickPoint, acSelFtr)
