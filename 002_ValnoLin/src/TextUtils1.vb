@@ -158,8 +158,7 @@ Public Class TextUtils1
                     ' Text always goes into model space, even when a layout is current.
                     Dim blockTableRec As BlockTableRecord = tr.GetObject(blockTbl(BlockTableRecord.ModelSpace), OpenMode.ForWrite)
                     Dim textStyleR As TextStyleTableRecord = Nothing
-                    Dim textStyleT As TextStyleTable
-                    textStyleT = tr.GetObject(db.TextStyleTableId, OpenMode.ForRead)
+                    Dim textStyleT As TextStyleTable = tr.GetObject(db.TextStyleTableId, OpenMode.ForRead)
                     textStyleR = TryCast(tr.GetObject(textStyleT(currTextStyle), OpenMode.ForRead), TextStyleTableRecord)
                     Dim dimensionedText As New DBText
                     dimensionedText.TextString = dimText
@@ -225,8 +224,7 @@ Public Class TextUtils1
                         Dim blockTableRec As BlockTableRecord = tr.GetObject(blockTbl(BlockTableRecord.ModelSpace), OpenMode.ForWrite)
                         'Get TextStyleRecord
                         Dim textStyleR As TextStyleTableRecord = Nothing
-                        Dim textStyleT As TextStyleTable
-                        textStyleT = tr.GetObject(db.TextStyleTableId, OpenMode.ForRead)
+                        Dim textStyleT As TextStyleTable = tr.GetObject(db.TextStyleTableId, OpenMode.ForRead)
                         textStyleR = TryCast(tr.GetObject(textStyleT(currTextStyle), OpenMode.ForRead), TextStyleTableRecord)
                         'Draw DBText
                         Dim dimensionedText As New DBText
@@ -459,8 +457,7 @@ Public Class TextUtils1
                         Dim blockTbl As BlockTable = tr.GetObject(db.BlockTableId, OpenMode.ForRead)
                         Dim blockTableRec As BlockTableRecord = tr.GetObject(blockTbl(BlockTableRecord.ModelSpace), OpenMode.ForWrite)
                         Dim textStyleR As TextStyleTableRecord = Nothing
-                        Dim textStyleT As TextStyleTable
-                        textStyleT = tr.GetObject(db.TextStyleTableId, OpenMode.ForRead)
+                        Dim textStyleT As TextStyleTable = tr.GetObject(db.TextStyleTableId, OpenMode.ForRead)
                         textStyleR = TryCast(tr.GetObject(textStyleT(currTextStyle), OpenMode.ForRead), TextStyleTableRecord)
                         Dim dimensionedText As New DBText
                         dimensionedText.TextString = text
@@ -518,8 +515,7 @@ Public Class TextUtils1
                             Dim blockTbl As BlockTable = tr.GetObject(db.BlockTableId, OpenMode.ForRead)
                             Dim blockTableRec As BlockTableRecord = tr.GetObject(blockTbl(BlockTableRecord.ModelSpace), OpenMode.ForWrite)
                             Dim textStyleR As TextStyleTableRecord = Nothing
-                            Dim textStyleT As TextStyleTable
-                            textStyleT = tr.GetObject(db.TextStyleTableId, OpenMode.ForRead)
+                            Dim textStyleT As TextStyleTable = tr.GetObject(db.TextStyleTableId, OpenMode.ForRead)
                             textStyleR = TryCast(tr.GetObject(textStyleT(currTextStyle), OpenMode.ForRead), TextStyleTableRecord)
                             Dim dimensionedText As New DBText
                             dimensionedText.TextString = text
