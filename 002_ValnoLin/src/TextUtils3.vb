@@ -26,7 +26,7 @@ Public Class TextUtils3
     Public Sub TAD()
         Try
 
-            ' Get the current document and database,
+            ' Get the current document and its editor,
             Dim acDoc As Document = Application.DocumentManager.MdiActiveDocument
             Dim ed As Editor = acDoc.Editor
 
