@@ -496,7 +496,7 @@ Public Class T2
             ed.WriteMessage(Msg.dfb + per.ObjectId.ToString)
             ' The entity stays open in this transaction until the listing ends.
             Using tr As Transaction = ACAD.DocumentManager.MdiActiveDocument.TransactionManager.StartTransaction
-                Dim ent As Entity = norrevexGetEntity(per.ObjectId)
+                Dim ent As Entity = GetEntityForRead(per.ObjectId)
                 ed.WriteMessage(Msg.dfd + (ent.ToString) + Msg.dff)
                 ' List writes the entity's own details to the command line.
                 ent.List()
@@ -510,7 +510,7 @@ Public Class T2
             End Using
         End If
     End Sub
-    Public Shared Function norrevexGetEntity(ByVal id As ObjectId) As Entity
+    Public Shared Function GetEntityForRead(ByVal id As ObjectId) As Entity
         Dim ent As Entity
         Dim tm As TransactionManager = ACAD.DocumentManager.MdiActiveDocument.TransactionManager
         Using tr As Transaction = tm.StartTransaction
