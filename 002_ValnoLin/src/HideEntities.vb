@@ -867,8 +867,8 @@ Public Class HideEntities
     End Function
 
 
-    ''' ****************** LAYER IS OFF
-    Public Shared Sub layerIsOff()
+    ''' ****************** LAYER BLANKED ON
+    Public Shared Sub layerBlankedOn()
         Dim acCurDb = HostApplicationServices.WorkingDatabase
 
         Try
