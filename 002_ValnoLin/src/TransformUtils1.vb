@@ -74,13 +74,13 @@ Public Class TransformUtils1
                 ' The angle is read as a distance, in degrees, and zero is refused.
                 angleOpt.DefaultValue = corAngle
 
-                Dim pval = edtCurent.GetDistance(angleOpt)
-                corAngle = pval.Value
+                Dim angleRes = edtCurent.GetDistance(angleOpt)
+                corAngle = angleRes.Value
 
-                If (pval.Status = PromptStatus.Error) Then
+                If (angleRes.Status = PromptStatus.Error) Then
                     edtCurent.WriteMessage(RM.TUCO046)
                     Return
-                ElseIf (pval.Status = PromptStatus.Cancel) Then
+                ElseIf (angleRes.Status = PromptStatus.Cancel) Then
                     Return
                 End If
 
@@ -204,13 +204,13 @@ Public Class TransformUtils1
                 angleOpt.AllowZero = False
                 angleOpt.DefaultValue = morAngle
 
-                Dim pval = edtCurent.GetDistance(angleOpt)
-                morAngle = pval.Value
+                Dim angleRes = edtCurent.GetDistance(angleOpt)
+                morAngle = angleRes.Value
 
-                If (pval.Status = PromptStatus.Error) Then
+                If (angleRes.Status = PromptStatus.Error) Then
                     edtCurent.WriteMessage(RM.TUMO045)
                     Return
-                ElseIf (pval.Status = PromptStatus.Cancel) Then
+                ElseIf (angleRes.Status = PromptStatus.Cancel) Then
                     Return
                 End If
 
