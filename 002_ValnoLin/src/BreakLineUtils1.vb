@@ -69,10 +69,10 @@ Public Class BreakLineUtils1
                             ' The items must stay in this order: the text item, then the
                             ' entity, then the point, matching the order in which the command
                             ' reads its input.
-                            resbuf.Add(New TypedValue(CInt(LispDataType.Text), _
+                            resbuf.Add(New TypedValue(LispDataType.Text, _
                                 My.Resources.Breaking))
-                            resbuf.Add(New TypedValue(CInt(LispDataType.ObjectId), entId))
-                            resbuf.Add(New TypedValue(CInt(LispDataType.Point3d), secondPoint))
+                            resbuf.Add(New TypedValue(LispDataType.ObjectId, entId))
+                            resbuf.Add(New TypedValue(LispDataType.Point3d, secondPoint))
                             ' The buffer is disposed only after acedCmd returns, so the native
                             ' call never sees freed memory.
                             acedCmd(resbuf.UnmanagedObject)
