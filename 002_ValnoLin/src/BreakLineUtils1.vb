@@ -15,7 +15,7 @@ Public Class BreakLineUtils1
     <CommandMethod("PXC_BI")> _
     Public Sub BreakAtIntersection()
         Try
-            Dim cadLocal As Editor = Application.DocumentManager.MdiActiveDocument.Editor
+            Dim ed As Editor = Application.DocumentManager.MdiActiveDocument.Editor
             'Request objects to be selected
             Dim breakoptions As New PromptEntityOptions(My.Resources.MSGBreakAtIntersection)
             breakoptions.SetRejectMessage(My.Resources.MSGRejectMessage)
@@ -34,9 +34,9 @@ Public Class BreakLineUtils1
             breakoptions.AllowNone = True
             Dim breakResult As PromptEntityResult = Nothing
             Do
-                breakResult = cadLocal.GetEntity(breakoptions)
+                breakResult = ed.GetEntity(breakoptions)
                 If breakResult.Status = PromptStatus.Cancel Then
-                    cadLocal.WriteMessage(My.Resources.MSGbreakoperationcancelled)
+                    ed.WriteMessage(My.Resources.MSGbreakoperationcancelled)
                     Exit Sub
                 ElseIf breakResult.Status = PromptStatus.OK Then
                     Dim secondPointoption As New PromptPointOptions(" ")
@@ -47,9 +47,9 @@ Public Class BreakLineUtils1
                     Dim savedOsmode As Integer = DirectCast(Application.GetSystemVariable(My.Resources.OSMODE), Short)
                     ' A fixed snap mode is used only while the point is picked.
                     Call Application.SetSystemVariable(My.Resources.OSMODE, 32)
-                    Dim secondPointInput As PromptPointResult = cadLocal.GetPoint(secondPointoption)
+                    Dim secondPointInput As PromptPointResult = ed.GetPoint(secondPointoption)
                     If secondPointInput.Status = PromptStatus.Cancel Then
-                        cadLocal.WriteMessage(My.Resources.MSGbreakoperationcancelled)
+                        ed.WriteMessage(My.Resources.MSGbreakoperationcancelled)
                         Call Application.SetSystemVariable(My.Resources.OSMODE, savedOsmode)
                         Exit Sub
                     ElseIf secondPointInput.Status = PromptStatus.OK Then
@@ -101,8 +101,8 @@ Public Class BreakLineUtils1
     <CommandMethod("PXC_BMI")> _
     Public Sub BreakAtMultiIntersection()
         Try
-            Dim cadLocal As Editor = Application.DocumentManager.MdiActiveDocument.Editor
-            cadLocal.WriteMessage(My.Resources.ComingSoon)
+            Dim ed As Editor = Application.DocumentManager.MdiActiveDocument.Editor
+            ed.WriteMessage(My.Resources.ComingSoon)
         Catch ex As System.Exception
             Message(ex)
         End Try
