@@ -143,7 +143,7 @@ Public Class MakeSelectionSet
             opts.AllowDuplicates = False
             opts.RejectObjectsOnLockedLayers = True
             opts.MessageForAdding = My.Resources.selectBy1 & selectedOption & My.Resources.selectBy3 & selOpt & My.Resources.selectBy4
-            Dim filteredRes As PromptSelectionResult = ed.GetSelection(opts, filt)
+            ed.GetSelection(opts, filt)
 
 
         End If
