@@ -337,7 +337,6 @@ Public Class MakeSelectionSet
     Private Shared Function GetColorIndexByLayerName(ByVal layerName As String) As Integer
         Dim result As Integer = -1
         Dim doc As Document = Autodesk.AutoCAD.ApplicationServices.Application.DocumentManager.MdiActiveDocument
-        Dim ed As Editor = doc.Editor
         Dim db As Database = doc.Database
 
         Using trans As Transaction = db.TransactionManager.StartTransaction()
@@ -584,7 +583,6 @@ Public Class color
     Private Shared Function GetColorIndexByLayerName(ByVal layerName As String) As Integer
         Dim result As Integer
         Dim doc As Document = Autodesk.AutoCAD.ApplicationServices.Application.DocumentManager.MdiActiveDocument
-        Dim ed As Editor = doc.Editor
         Dim db As Database = doc.Database
 
         Using trans As Transaction = db.TransactionManager.StartTransaction()
