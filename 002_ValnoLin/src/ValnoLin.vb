@@ -373,12 +373,6 @@ Public Class MakeSelectionSet
             For Each myId As ObjectId In selObs
 
                 ent = tm.GetObject(myId, OpenMode.ForRead)
-                Dim colorIndex As String
-
-                Dim idx As Integer = ent.ColorIndex
-                colorIndex = ColorIndexToStr(ent.ColorIndex, True)
-                Dim entColor As EntityColor = ent.EntityColor
-                Dim colorText As String = ent.Color.ToString
 
 
                 counter = counter + 1
