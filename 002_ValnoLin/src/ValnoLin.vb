@@ -482,9 +482,6 @@ Public Class color
         Dim doc As Document = Autodesk.AutoCAD.ApplicationServices.Application.DocumentManager.MdiActiveDocument
         Dim ed As Editor = doc.Editor
 
-        Dim red As String = Nothing
-        Dim counter As Integer = 0
-
         Dim tm As Autodesk.AutoCAD.DatabaseServices.TransactionManager = doc.TransactionManager
 
 
@@ -561,12 +558,10 @@ Public Class color
                     ed.WriteMessage(My.Resources.clrInACADACITable & clrECfromSD & My.Resources.clrInACADWithoutXent)
 
                 End If
-
-                counter = counter + 1
             Next
 
         End Using
-        Return red
+        Return Nothing
 
     End Function
 
