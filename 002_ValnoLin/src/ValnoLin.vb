@@ -522,8 +522,7 @@ Public Class color
                 If obEnt.Color.IsByAci = True Then
                     ed.WriteMessage(My.Resources.clrIsSpecAsColor)
 
-                    Dim clr As System.Drawing.Color = New System.Drawing.Color
-                    clr = obEnt.Color.ColorValue
+                    Dim clr As System.Drawing.Color = obEnt.Color.ColorValue
                     Dim argbColor As System.Drawing.Color = System.Drawing.Color.FromArgb(clr.A, obEnt.Color.ColorValue.R, obEnt.Color.ColorValue.G, obEnt.Color.ColorValue.B)
                     ed.WriteMessage(String.Concat(My.Resources.dataTyp, argbColor, My.Resources.sysDrawClr))
 
@@ -544,8 +543,7 @@ Public Class color
 
                 If obEnt.Color.IsByColor = True Then
                     ed.WriteMessage(My.Resources.clrIsSpecAsArgb)
-                    Dim clr As System.Drawing.Color = New System.Drawing.Color
-                    clr = obEnt.Color.ColorValue
+                    Dim clr As System.Drawing.Color = obEnt.Color.ColorValue
                     Dim argbColor As System.Drawing.Color = System.Drawing.Color.FromArgb(clr.A, obEnt.Color.ColorValue.R, obEnt.Color.ColorValue.G, obEnt.Color.ColorValue.B)
                     ed.WriteMessage(String.Concat(My.Resources.dataTypComplexclr, argbColor, My.Resources.sysDrawClr))
 
