@@ -443,7 +443,7 @@ Public Class Divide
             End If
 
             If pir.Status = PromptStatus.Error Then                               'If the prompt fails, then...
-                ed.WriteMessage(_invaild_entry_pXC_DI_integer)                       'Display error message
+                ed.WriteMessage(_invalid_entry_pXC_DI_integer)                       'Display error message
                 If divideMode = p_di_point Then                       'If the command is instigated through the point divide method...
                     CommandLine.Command(_ucs_cmd, "p")                    'Send back to the 'Divide' method, respecting the point selection
                 End If

@@ -126,7 +126,7 @@ Public Module Globals
     Public Const _unexpected_status As String = "Unexpected prompt status: "
     Public Const _cancel_PXC_DIV_int_break As String = "Division cancelled."
     Public Const _PXC_DI_cancel_integer As String = "Number of segments cancelled."
-    Public Const _invaild_entry_pXC_DI_integer As String = "The number of segments is not valid."
+    Public Const _invalid_entry_pXC_DI_integer As String = "The number of segments is not valid."
     Public Const _cancel_PXC_DI_distance As String = "Segment distance cancelled."
     Public Const _invalid_entry_pXC_DI_distance As String = "The segment distance is not valid."
     Public Const _cancel_PXC_DI_selection As String = "Object selection cancelled."
