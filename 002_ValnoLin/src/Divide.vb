@@ -683,12 +683,11 @@ Public Class Divide
                         Try
 
                             Dim tv As ResultBuffer = New ResultBuffer() 'Create temporary result buffer
-                            ' acedCmd reads this result buffer as a command list: 5005 is a string,
-                            ' 5006 an entity name and 5003 a short integer.
-                            tv.Add(New TypedValue(5005, _divide_cmd)) ' Make it a point
-                            tv.Add(New TypedValue(5006, objID)) 'Set point to selected entity
+                            ' acedCmd reads this result buffer as a command list.
+                            tv.Add(New TypedValue(LispDataType.Text, _divide_cmd)) ' Make it a point
+                            tv.Add(New TypedValue(LispDataType.ObjectId, objID)) 'Set point to selected entity
                             ' The last prompt's segmentCount is passed as the number of parts.
-                            tv.Add(New TypedValue(5003, segmentCount)) 'Filtered value
+                            tv.Add(New TypedValue(LispDataType.Int16, segmentCount)) 'Filtered value
                             ' The buffer must be passed as its unmanaged pointer, because acedCmd is a
                             ' native export of acad.exe.
                             acedCmd(tv.UnmanagedObject) 'Run the command based on the contents of the result buffer

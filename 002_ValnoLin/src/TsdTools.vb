@@ -67,7 +67,7 @@ Public Class TsdTools
             Dim resvrtls As TypedValue() = New TypedValue(0) {}
             ' DXF group code 0 is the entity type name, so SelectAll returns only objects of the
             ' type named in the resource.
-            resvrtls(0) = New TypedValue(0, My.Resources.bmr)
+            resvrtls(0) = New TypedValue(DxfCode.Start, My.Resources.bmr)
             Dim filtr As New Autodesk.AutoCAD.EditorInput.SelectionFilter(resvrtls)
 
             tvs = ed.SelectAll(filtr)

@@ -125,7 +125,7 @@ Public Class MakeSelectionSet
                 ' DXF group code 8 matches the layer name. A comma-separated value such as
                 ' "0,Walls" matches objects on either layer, which is the form GetLayerByEnt
                 ' returns.
-                typedvals(0) = New TypedValue(8, lay)
+                typedvals(0) = New TypedValue(DxfCode.LayerName, lay)
             ElseIf selectedOption = My.Resources.filterKeywordColor Then
 
             End If
